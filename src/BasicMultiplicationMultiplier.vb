@@ -1,0 +1,122 @@
+Imports System.ComponentModel
+Imports VisualHint.SmartPropertyGrid
+
+''' <summary>
+''' Range and distribution settings for the multiplier, edited in the property grid.
+''' </summary>
+Public Class BasicMultiplicationMultiplier
+    Implements ICloneable
+
+#Region "Declarations"
+
+    ''' <summary>
+    ''' The defaults of 1 to 9 give single-digit multipliers.
+    ''' </summary>
+    Private _rangeHigh As Integer = 9
+    Private _rangeLow As Integer = 1
+    Private _distribution As Enumerations.DistributionEnumeration = Enumerations.DistributionEnumeration.Normal
+
+#End Region
+
+
+#Region "Methods"
+
+    Public Sub GetProperties(ByVal propGrid As PropertyGrid, _
+                ByVal categoryEnum As PropertyEnumerator, _
+                ByVal subcategoryName As String)
+
+        ' NameOf yields "propGrid" and follows any rename of the parameter.
+        If (propGrid Is Nothing) Then Throw New ArgumentNullException(NameOf(propGrid))
+
+        Dim propEnumSubCategory As PropertyEnumerator = Nothing
+        Dim propEnumProperty As PropertyEnumerator = Nothing
+        ' A subcategory titled subcategoryName is added under categoryEnum. The three properties
+        ' below go into it.
+        propEnumSubCategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+
+        'RangeHigh property
+        Dim strRange As String = BasicMultiplication.LOWVALUE.ToString(Globalization.CultureInfo.CurrentCulture) & _
+                    " to " & BasicMultiplication.HIGHVALUE.ToString(Globalization.CultureInfo.CurrentCulture)
+        ' The range text and the validators both use LOWVALUE and HIGHVALUE, so they stay in step.
+        ' No "N0" format is applied, so no group separators appear.
+        propEnumProperty = propGrid.AppendProperty(propEnumSubCategory, 1, "Range High", Me, "RangeHigh", "")
+        propEnumProperty.Property.Comment = "Sets the high end of the value range. Valid values: " & strRange
+        propEnumProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+
+        'RangeLow property
+        propEnumProperty = propGrid.AppendProperty(propEnumSubCategory, 1, "Range Low", Me, "RangeLow", "")
+        propEnumProperty.Property.Comment = "Sets the low end of the value range. Valid values: " & strRange
+        propEnumProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+
+        'Distribution property
+        propEnumProperty = propGrid.AppendProperty(propEnumSubCategory, 3, "Distribution", Me, "Distribution", "")
+        propEnumProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+        propEnumProperty.Property.Value.Look = New PropertyRadioButtonLook
+        ' One row per radio button. The two displayed values give a height of two rows.
+        propEnumProperty.Property.HeightMultiplier = propEnumProperty.Property.Value.GetDisplayedValues.Length
+        propEnumProperty.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
+        propEnumProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+
+    End Sub
+
+#End Region
+
+
+#Region "Properties"
+
+    ''' <summary>
+    ''' Attribute arguments must be constants, so LOWVALUE and HIGHVALUE must stay Const. The
+    ''' validator applies only to grid edits; the setter stores any value.
+    ''' </summary>
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), BasicMultiplication.LOWVALUE, BasicMultiplication.HIGHVALUE)> _
+    Public Property RangeHigh As Integer
+        Get
+            Return Me._rangeHigh
+        End Get
+        Set(value As Integer)
+            Me._rangeHigh = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Nothing here requires RangeLow to be at most RangeHigh.
+    ''' </summary>
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), BasicMultiplication.LOWVALUE, BasicMultiplication.HIGHVALUE)> _
+    Public Property RangeLow As Integer
+        Get
+            Return Me._rangeLow
+        End Get
+        Set(value As Integer)
+            Me._rangeLow = value
+        End Set
+    End Property
+
+    <Browsable(True), PropertyValueDisplayedAs("Normal", "Balanced")> _
+    Public Property Distribution As Enumerations.DistributionEnumeration
+        Get
+            Return Me._distribution
+        End Get
+        Set(value As Enumerations.DistributionEnumeration)
+            Me._distribution = value
+        End Set
+    End Property
+
+#End Region
+
+#Region "ICloneable"
+
+    ''' <summary>
+    ''' A memberwise copy is a full copy because every field is an Integer or an enum value.
+    ''' </summary>
+    Public Function Clone() As Object Implements ICloneable.Clone
+
+        Dim MyMultiplier As BasicMultiplicationMultiplier = _
+            DirectCast(Me.MemberwiseClone(), BasicMultiplicationMultiplier)
+        Return MyMultiplier
+
+    End Function
+
+#End Region
+
+
+End Class

@@ -1,0 +1,146 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FormAbout
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.PictureBox2 = New System.Windows.Forms.PictureBox()
+        Me.PanelEx1 = New DevComponents.DotNetBar.PanelEx()
+        Me.ButtonOk = New DevComponents.DotNetBar.ButtonX()
+        Me.LabelVersion = New System.Windows.Forms.Label()
+        Me.LabelApplicationName = New System.Windows.Forms.Label()
+        Me.LabelCopyright = New System.Windows.Forms.Label()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelEx1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PictureBox2
+        '
+        Me.PictureBox2.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PictureBox2.Image = My.Resources.Resources.logo
+        Me.PictureBox2.Location = New System.Drawing.Point(10, 2)
+        Me.PictureBox2.Name = "PictureBox2"
+        Me.PictureBox2.Size = New System.Drawing.Size(484, 100)
+        Me.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        Me.PictureBox2.TabIndex = 20
+        Me.PictureBox2.TabStop = False
+        '
+        'PanelEx1
+        '
+        Me.PanelEx1.CanvasColor = System.Drawing.SystemColors.Control
+        Me.PanelEx1.ColorSchemeStyle = DevComponents.DotNetBar.eDotNetBarStyle.Office2007
+        Me.PanelEx1.Controls.Add(Me.ButtonOk)
+        Me.PanelEx1.Controls.Add(Me.LabelVersion)
+        Me.PanelEx1.Controls.Add(Me.LabelApplicationName)
+        Me.PanelEx1.Controls.Add(Me.LabelCopyright)
+        Me.PanelEx1.Controls.Add(Me.PictureBox2)
+        Me.PanelEx1.DisabledBackColor = System.Drawing.Color.Empty
+        Me.PanelEx1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PanelEx1.Location = New System.Drawing.Point(0, 0)
+        Me.PanelEx1.Name = "PanelEx1"
+        Me.PanelEx1.Padding = New System.Windows.Forms.Padding(10, 2, 10, 5)
+        Me.PanelEx1.Size = New System.Drawing.Size(504, 321)
+        Me.PanelEx1.Style.Alignment = System.Drawing.StringAlignment.Center
+        Me.PanelEx1.Style.BackColor1.Color = System.Drawing.Color.White
+        Me.PanelEx1.Style.BackColor2.Color = System.Drawing.Color.White
+        Me.PanelEx1.Style.Border = DevComponents.DotNetBar.eBorderType.SingleLine
+        Me.PanelEx1.Style.BorderColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.BarDockedBorder
+        Me.PanelEx1.Style.BorderSide = DevComponents.DotNetBar.eBorderSide.None
+        Me.PanelEx1.Style.ForeColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.DockTabItemText
+        Me.PanelEx1.Style.GradientAngle = 90
+        Me.PanelEx1.TabIndex = 2
+        '
+        'ButtonOk
+        '
+        Me.ButtonOk.AccessibleRole = System.Windows.Forms.AccessibleRole.PushButton
+        Me.ButtonOk.ColorTable = DevComponents.DotNetBar.eButtonColor.OrangeWithBackground
+        Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.ButtonOk.Location = New System.Drawing.Point(404, 282)
+        Me.ButtonOk.Name = "ButtonOk"
+        Me.ButtonOk.Size = New System.Drawing.Size(87, 27)
+        Me.ButtonOk.Style = DevComponents.DotNetBar.eDotNetBarStyle.Office2007
+        Me.ButtonOk.TabIndex = 27
+        Me.ButtonOk.Text = "OK"
+        '
+        'LabelVersion
+        '
+        Me.LabelVersion.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.LabelVersion.Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelVersion.ForeColor = System.Drawing.SystemColors.ControlDarkDark
+        Me.LabelVersion.ImeMode = System.Windows.Forms.ImeMode.NoControl
+        Me.LabelVersion.Location = New System.Drawing.Point(10, 215)
+        Me.LabelVersion.Name = "LabelVersion"
+        Me.LabelVersion.Size = New System.Drawing.Size(484, 28)
+        Me.LabelVersion.TabIndex = 26
+        Me.LabelVersion.Text = "Version"
+        Me.LabelVersion.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'LabelApplicationName
+        '
+        Me.LabelApplicationName.Dock = System.Windows.Forms.DockStyle.Top
+        Me.LabelApplicationName.Font = New System.Drawing.Font("Microsoft Sans Serif", 21.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelApplicationName.ForeColor = System.Drawing.SystemColors.ControlDarkDark
+        Me.LabelApplicationName.ImeMode = System.Windows.Forms.ImeMode.NoControl
+        Me.LabelApplicationName.Location = New System.Drawing.Point(10, 102)
+        Me.LabelApplicationName.Name = "LabelApplicationName"
+        Me.LabelApplicationName.Size = New System.Drawing.Size(484, 97)
+        Me.LabelApplicationName.TabIndex = 25
+        Me.LabelApplicationName.Text = "Math Resource Studio" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Professional"
+        Me.LabelApplicationName.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        '
+        'LabelCopyright
+        '
+        Me.LabelCopyright.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.LabelCopyright.ForeColor = System.Drawing.SystemColors.ControlDarkDark
+        Me.LabelCopyright.ImeMode = System.Windows.Forms.ImeMode.NoControl
+        Me.LabelCopyright.Location = New System.Drawing.Point(10, 243)
+        Me.LabelCopyright.Name = "LabelCopyright"
+        Me.LabelCopyright.Size = New System.Drawing.Size(484, 73)
+        Me.LabelCopyright.TabIndex = 24
+        Me.LabelCopyright.Text = "Copyright"
+        '
+        'FormAbout
+        '
+        Me.AcceptButton = Me.ButtonOk
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
+        Me.ClientSize = New System.Drawing.Size(504, 321)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.PanelEx1)
+        Me.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.Name = "FormAbout"
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "About Math Resource Studio"
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelEx1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PanelEx1 As DevComponents.DotNetBar.PanelEx
+    Friend WithEvents LabelVersion As System.Windows.Forms.Label
+    Friend WithEvents LabelApplicationName As System.Windows.Forms.Label
+    Friend WithEvents LabelCopyright As System.Windows.Forms.Label
+    Friend WithEvents ButtonOk As DevComponents.DotNetBar.ButtonX
+End Class
