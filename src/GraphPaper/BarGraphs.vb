@@ -3,6 +3,7 @@ Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.Components
 Imports ZallaLor.MathResourceStudio6.Items
 Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.MakeALineGraph
 Imports VisualHint.SmartPropertyGrid
 Imports VisualHint.SmartPropertyGrid.EmbeddedEnumerators
 Imports System.Drawing

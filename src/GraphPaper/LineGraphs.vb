@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports VisualHint.SmartPropertyGrid
 Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.MakeALineGraph
 
 Namespace GraphPaper
 

@@ -1,4 +1,5 @@
 Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.MakeALineGraph
 Imports System.ComponentModel
 Imports System.Xml
 Imports System.Xml.XPath
