@@ -232,7 +232,7 @@ Public Class AdditionSubtraction
                                 minFirstvalue = low + range * offset
                         End Select
                         myNumber.GeneratedValue = Utilities.GetDistributedRandomInteger(minFirstvalue, maxFirstvalue, Distribution, digitRanges)
-                        myNumber.NumberType = NumberTypeEnumeration.Addend
+                        myNumber.NumberType = NumberTypeEnumeration.Addition
 
                         selectedValue += CInt(myNumber.GeneratedValue)
                     Else
@@ -241,7 +241,7 @@ Public Class AdditionSubtraction
                             maxFirstvalue = high
                             minFirstvalue = low
                             myNumber.GeneratedValue = Utilities.GetDistributedRandomInteger(minFirstvalue, maxFirstvalue, Distribution, digitRanges)
-                            myNumber.NumberType = NumberTypeEnumeration.Addend
+                            myNumber.NumberType = NumberTypeEnumeration.Addition
 
                             selectedValue += CInt(myNumber.GeneratedValue)
                         Else 'generates a subtrahend
@@ -271,7 +271,7 @@ Public Class AdditionSubtraction
                             myNumber.GeneratedValue = Utilities.GetDistributedRandomInteger(minFirstvalue, maxFirstvalue, Distribution, digitRanges)
 
 
-                            myNumber.NumberType = NumberTypeEnumeration.Subtrahend
+                            myNumber.NumberType = NumberTypeEnumeration.Subtraction
 
                             selectedValue -= CInt(myNumber.GeneratedValue)
                         End If

@@ -467,7 +467,7 @@ Namespace CircleDrills
             For Each drillValueSet As CircleDrillValueSet In ValueSets
                 ' The operation is set before solving because sets read from XML or created new
                 ' may not carry it.
-                drillValueSet.Operation = OperationIndexEnumeration.Addition
+                drillValueSet.Operation = OperationEnumeration.Addition
                 drillValueSet.CalculateSolution()
             Next drillValueSet
 
@@ -604,7 +604,7 @@ Namespace CircleDrills
                         valueSet.ReadXml(grandIterator)
                         ' The operation is not read from the file, so it is fixed to addition
                         ' here.
-                        valueSet.Operation = OperationIndexEnumeration.Addition
+                        valueSet.Operation = OperationEnumeration.Addition
                         ValueSets.Add(valueSet)
                     End While
 

@@ -287,7 +287,7 @@ Public Class CircleDrillDivision
 
         For Each valueSet As CircleDrillValueSet In ValueSets
             ' The operation is set before solving, so every set divides whatever it held before.
-            valueSet.Operation = MathOperationEnumeration.Division
+            valueSet.Operation = OperationEnumeration.Division
             valueSet.CalculateSolution()
         Next
 
@@ -302,7 +302,7 @@ Public Class CircleDrillDivision
 
         'create exercises for sets
         For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise = New CircleDrillExercise(ValueSets(i), MathOperationEnumeration.Division)
+            Dim exercise = New CircleDrillExercise(ValueSets(i), OperationEnumeration.Division)
             exercise.ExerciseIndex = i
             Me.Items.Add(exercise)
         Next
@@ -422,7 +422,7 @@ Public Class CircleDrillDivision
                 iterator = valueSetIterator.Current.SelectChildren(XPathNodeType.Element)
                 valueSet.ReadXml(iterator)
                 ' Set after reading, so every loaded set divides whatever ReadXml set.
-                valueSet.Operation = MathOperationEnumeration.Division
+                valueSet.Operation = OperationEnumeration.Division
                 ' Loaded sets are appended to the existing collection.
                 ValueSets.Add(valueSet)
             Loop

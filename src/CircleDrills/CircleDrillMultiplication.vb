@@ -418,7 +418,7 @@ Public Class CircleDrillMultiplication
         For Each valueSet As CircleDrillValueSet In ValueSets
             ' The operation must be set before CalculateSolution, and it is forced here whatever a
             ' set held before.
-            valueSet.Operation = EquationOperationEnumeration.Multiplication
+            valueSet.Operation = OperationEnumeration.Multiplication
             valueSet.CalculateSolution()
         Next 'valueSet
     End Sub
@@ -427,7 +427,7 @@ Public Class CircleDrillMultiplication
         Items.Clear()
 
         For e As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New CircleDrillExercise(ValueSets.Item(e), EquationOperationEnumeration.Multiplication)
+            Dim exercise As New CircleDrillExercise(ValueSets.Item(e), OperationEnumeration.Multiplication)
             exercise.ExerciseIndex = e
             Items.Add(exercise)
         Next 'e
@@ -534,7 +534,7 @@ Public Class CircleDrillMultiplication
                     valueIterator = valuesIterator.Current.SelectChildren(XPathNodeType.Element)
                     valueSet.ReadXml(valueIterator)
                     ' Loaded sets are always treated as multiplication, whatever the file holds.
-                    valueSet.Operation = EquationOperationEnumeration.Multiplication
+                    valueSet.Operation = OperationEnumeration.Multiplication
                     ValueSets.Add(valueSet)
                 Loop 'valueIterator
             End If

@@ -817,10 +817,10 @@ Namespace Coordinates
                 stringFormat.LineAlignment = StringAlignment.Near
 
                 'draw the text
-                If Me.m_task = UIGo.DisplayType.GotoAsk Then
-                    ' In GotoAsk mode an answer cell shows only its line, plus the answer in the
-                    ' key colour when drawKey is set. Label cells, and every cell in the other
-                    ' modes, draw in the normal colour without a line.
+                If Me.m_task = PlotLinesTaskEnumeration.IdentifyPoints Then
+                    ' In the Identify Points task an answer cell shows only its line, plus the
+                    ' answer in the key colour when drawKey is set. Label cells, and every cell in
+                    ' the other task, draw in the normal colour without a line.
                     If Me.IsAnswer = True Then
                         'draw the answer line
                         If (Me.AnswerLine.MyAnswerLineVisibility = True) Then

@@ -1,39 +1,50 @@
+''' <summary>
+''' The value sets of the program's options, activities and document parts.
+''' </summary>
 Namespace Enumerations
 
+    ''' <summary>
+    ''' Saved as the number of each member; "1" is read back as a decimal. The numbers match
+    ''' AlgebraComponentTypeEnumeration and ComponentTypeEnumeration, so a component keeps its kind
+    ''' when passed between them.
+    ''' </summary>
     Public Enum AdvancedOpsComponentTypeEnumeration
-        NumberInteger
-        NumberDecimal
-        Exponent
-        ExpSymbol
-        LeftParenthesis
-        RightParenthesis
-        LeftBracket
-        RightBracket
-        LeftCurlyBrace
-        RightCurlyBrace
-        SymbolMultiply
-        SymbolDivision
-        SymbolAddition
-        SymbolSubtraction
-        SymbolEquivalent
-        Solution
+        NumberInteger = 0
+        NumberDecimal = 1
+        Exponent = 3
+        ExpSymbol = 4
+        LeftParenthesis = 5
+        RightParenthesis = 6
+        LeftBracket = 7
+        RightBracket = 8
+        LeftCurlyBrace = 9
+        RightCurlyBrace = 10
+        SymbolMultiply = 11
+        SymbolDivision = 12
+        SymbolAddition = 13
+        SymbolSubtraction = 14
+        SymbolEquivalent = 15
+        Solution = 16
     End Enum
 
+    ''' <summary>
+    ''' Same numbers as AdvancedOpsComponentTypeEnumeration for the kinds both have.
+    ''' </summary>
     Public Enum AlgebraComponentTypeEnumeration
-        NumberInteger
-        NumberDecimal
-        Variable
-        Exponent
-        LeftParenthesis
-        RightParenthesis
-        LeftBracket
-        RightBracket
-        LeftCurlyBrace
-        RightCurlyBrace
-        SymbolMultiply
-        SymbolDivision
-        SymbolAddition
-        SymbolSubtraction
+        NumberInteger = 0
+        NumberDecimal = 1
+        Variable = 2
+        Exponent = 3
+        LeftParenthesis = 5
+        RightParenthesis = 6
+        LeftBracket = 7
+        RightBracket = 8
+        LeftCurlyBrace = 9
+        RightCurlyBrace = 10
+        SymbolMultiply = 11
+        SymbolDivision = 12
+        SymbolAddition = 13
+        SymbolSubtraction = 14
     End Enum
 
     Public Enum AlignmentEnumeration
@@ -61,6 +72,21 @@ Namespace Enumerations
         ClassifyAndMeasure
     End Enum
 
+    Public Enum AnswerBankColumnsEnumeration
+        One
+        Two
+        Three
+        Four
+    End Enum
+
+    Public Enum AnswerBankNumberingEnumeration
+        Lowercase
+        Uppercase
+    End Enum
+
+    ''' <summary>
+    ''' Bit flags: several activity types can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum BeforeAfterBetweenActivityTypeEnumerations
         Before = 1
@@ -94,24 +120,50 @@ Namespace Enumerations
         CircumferenceAndArea
     End Enum
 
+    ''' <summary>
+    ''' One member per row of the global color dialog, in its order.
+    ''' </summary>
     Public Enum ColorChangeEnumeration
+        Exercises
+        AnswerBanks
         Numbering
-        Epigraphs
-        NumberLines
-        NumberLineLabels
-        TextBlocks
+        Instructions
         Titles
+        TextBlocks
+        Epigraphs
         TitleGroupFields
         TitleGroupTitle
         TitleGroupEpigraph
         TitleGroupInstructions
-        GraphLines
         GridLabels
         GridLines
+        GraphLines
+        NumberLines
+        NumberLineLabels
     End Enum
 
+    ''' <summary>
+    ''' The kinds of a General.Component, numbered as in AlgebraComponentTypeEnumeration and
+    ''' AdvancedOpsComponentTypeEnumeration.
+    ''' </summary>
     Public Enum ComponentTypeEnumeration
-        None
+        NumberInteger = 0
+        NumberDecimal = 1
+        Variable = 2
+        Exponent = 3
+        ExpSymbol = 4
+        LeftParenthesis = 5
+        RightParenthesis = 6
+        LeftBracket = 7
+        RightBracket = 8
+        LeftCurlyBrace = 9
+        RightCurlyBrace = 10
+        SymbolMultiply = 11
+        SymbolDivision = 12
+        SymbolAddition = 13
+        SymbolSubtraction = 14
+        SymbolEquivalent = 15
+        Solution = 16
     End Enum
 
     Public Enum ConversionType
@@ -120,16 +172,15 @@ Namespace Enumerations
         Mixed
     End Enum
 
-    Public Enum CountingHintsEnumeration
-        None
-    End Enum
-
     Public Enum CubesTaskDifficultyEnumeration
         Level1
         Level2
         Level3
     End Enum
 
+    ''' <summary>
+    ''' RoundTo1 is 0, so the value plus 1 is the number of decimal places.
+    ''' </summary>
     Public Enum DecimalRoundingEnumeration
         RoundTo1
         RoundTo2
@@ -139,6 +190,9 @@ Namespace Enumerations
         RoundTo6
     End Enum
 
+    ''' <summary>
+    ''' RoundTo2 is 0, so the value plus 2 is the number of decimal places.
+    ''' </summary>
     Public Enum DecimalRoundingPercentEnumeration
         RoundTo2
         RoundTo3
@@ -170,28 +224,40 @@ Namespace Enumerations
     End Enum
 
     Public Enum ExerciseFormatStyleEnumeration
-        None
+        Standard
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several operations can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum FactFamiliesOperationEnumerations
         AdditionSubtraction = 1
         MultiplicationDivision = 2
     End Enum
 
+    ''' <summary>
+    ''' One member per row of the global font dialog, in its order.
+    ''' </summary>
     Public Enum FontChangeEnumeration
+        Exercises
+        AnswerBanks
         Numbering
-        Epigraphs
-        NumberLineLabels
-        TextBlocks
+        Instructions
         Titles
+        TextBlocks
+        Epigraphs
         TitleGroupFields
         TitleGroupTitle
         TitleGroupEpigraph
         TitleGroupInstructions
         GridLabels
+        NumberLineLabels
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 proper, 2 improper, 4 improper with no remainder.
+    ''' </summary>
     <Flags()> _
     Public Enum FractionFormatEnumerations
         Proper = 1
@@ -199,9 +265,13 @@ Namespace Enumerations
         ImproperNoRemainder = 4
     End Enum
 
+    ''' <summary>
+    ''' FractionGrids shades the grid and asks for the fraction (shown as "Identify Fraction");
+    ''' IdentifyFraction gives the fraction and the key shades it (shown as "Shade Fraction").
+    ''' </summary>
     Public Enum FractionGridsTaskEnumeration
-        IdentifyFraction
         FractionGrids
+        IdentifyFraction
     End Enum
 
     Public Enum FractionRectanglesTaskEnumeration
@@ -209,6 +279,15 @@ Namespace Enumerations
         ShadeFraction
     End Enum
 
+    Public Enum FractionStyleEnumerationExpanded
+        MixedNumber
+        ImproperFraction
+        StandAlone
+    End Enum
+
+    ''' <summary>
+    ''' Shown as Easy, Medium, Hard and Expert.
+    ''' </summary>
     Public Enum GameLevelEnum
         VeryEasy
         Easy
@@ -228,6 +307,9 @@ Namespace Enumerations
         Mixed
     End Enum
 
+    ''' <summary>
+    ''' The share of table cells given as hints: none, 10%, 20%, 25%, 33%, 50% or all of them.
+    ''' </summary>
     Public Enum HintsEnumeration
         None
         Percent10
@@ -238,6 +320,9 @@ Namespace Enumerations
         Percent100
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 proper, 2 improper, 4 equivalent, 8 whole numbers.
+    ''' </summary>
     <Flags()> _
     Public Enum IncludeEnumerations
         Proper = 1
@@ -246,6 +331,9 @@ Namespace Enumerations
         WholeNumbers = 8
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several operations can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum InequalitiesOperationsEnumeration
         Addition = 1
@@ -267,6 +355,9 @@ Namespace Enumerations
         Division
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 Addition, 2 Subtraction, 4 Multiplication, 8 Division.
+    ''' </summary>
     <Flags()> _
     Public Enum InputOutputOperationEnumerations
         Addition = 1
@@ -298,6 +389,9 @@ Namespace Enumerations
         LettersAndLines
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several tasks can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum MeanMedianModeEnumerations
         Mean = 1
@@ -325,6 +419,9 @@ Namespace Enumerations
         Uppercase
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several operations can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum MixedBasicOpsEnumerations
         Addition = 1
@@ -339,22 +436,34 @@ Namespace Enumerations
         Mixed
     End Enum
 
-    Public Enum NumberOfFractionsEnumeration
-        One
-        Two
-        Three
-    End Enum
-
     Public Enum NumberingDirectionEnumeration
         ByRow
         ByColumn
     End Enum
 
+    ''' <summary>
+    ''' Period is 0, the default of a new exercise and of the document.
+    ''' </summary>
+    Public Enum NumberingStyle
+        Period
+        Parenthesis
+        Circle
+        None
+        Lower_Case_Letter
+        Upper_Case_Letter
+    End Enum
+
     Public Enum NumberingSystemEnumeration
+        None
         Document
         ExerciseSet
         ExerciseSetLetterOnly
-        None
+    End Enum
+
+    Public Enum NumberOfFractionsEnumeration
+        One
+        Two
+        Three
     End Enum
 
     Public Enum ObjectTypeEnumeration
@@ -362,6 +471,10 @@ Namespace Enumerations
         Element
     End Enum
 
+    ''' <summary>
+    ''' Addition is 0, Subtraction 1, Multiplication 2 and Division 3, the codes the circle drills
+    ''' and matching exercises store.
+    ''' </summary>
     Public Enum OperationEnumeration
         Addition
         Subtraction
@@ -369,6 +482,9 @@ Namespace Enumerations
         Division
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several operations can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum OperationEnumerations
         Addition = 1
@@ -419,6 +535,9 @@ Namespace Enumerations
         Random
     End Enum
 
+    ''' <summary>
+    ''' Shown as Percent to Decimal, Decimal to Percent and Mixed.
+    ''' </summary>
     Public Enum PercentDecimalConversionType
         FractionToDecimal
         DecimalToFraction
@@ -431,6 +550,9 @@ Namespace Enumerations
         Common
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several kinds of polygon can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum PerimeterAreaPolygonEnumerations
         Rectangles = 1
@@ -465,6 +587,10 @@ Namespace Enumerations
         Stretch
     End Enum
 
+    ''' <summary>
+    ''' In IdentifyPoints the table asks for the coordinates of the drawn points; in PlotPoints it
+    ''' gives them.
+    ''' </summary>
     Public Enum PlotLinesTaskEnumeration
         IdentifyPoints
         PlotPoints
@@ -481,15 +607,55 @@ Namespace Enumerations
         Mixed
     End Enum
 
+    ''' <summary>
+    ''' Grid property ids of the edit buttons. The grid passes the id of the clicked row, so each
+    ''' value must match the id given to AppendProperty.
+    ''' </summary>
     Public Enum PropertyIdEnumeration
-        ButtonEditElement1
-        ButtonEditElement2
-        ButtonEditElement3
-        ButtonEditFont
-        ButtonEditTitleGroupTitleFont
-        ButtonEditTitleGroupFieldsFont
-        ButtonEditTitleGroupEpigraphFont
-        ButtonEditInstructionsFont
+        ButtonEditInstructionsFont = 7
+        ButtonEditElement1 = 12
+        ButtonEditElement2 = 13
+        ButtonEditElement3 = 14
+        ButtonEditFont = 15
+        ButtonEditTitleGroupFieldsFont = 16
+        ButtonEditTitleGroupTitleFont = 17
+        ButtonEditTitleGroupEpigraphFont = 18
+    End Enum
+
+    ''' <summary>
+    ''' Grid property ids as the other exercise sets give them: 1 a plain or list row, 2 a checkbox,
+    ''' 3 radio buttons, 4 an up/down that steps by 1, 12 an edit button.
+    ''' </summary>
+    Public Enum PropertyItemType
+        List = 1
+        SubCategory = 1
+        CheckBox = 2
+        RadioButtonList = 3
+        Updown = 4
+        Font = 12
+    End Enum
+
+    ''' <summary>
+    ''' Compared by name (ToString) when a grid value changes.
+    ''' </summary>
+    Public Enum PropertyTagEnumeration
+        ExerciseSetGenerate
+        ExerciseSetUpdate
+        ExerciseSetUpdateSecondary
+        Refresh
+        ChangePage
+        Category
+    End Enum
+
+    ''' <summary>
+    ''' Grid property ids as the other exercise sets give them: 1 a plain row, 3 radio buttons, 12
+    ''' an edit button, 8001 the decimals editor.
+    ''' </summary>
+    Public Enum PropertyType
+        Numeric = 1
+        ListItem = 3
+        [Default] = 12
+        TextEdit = 8001
     End Enum
 
     Public Enum QuickFactsOperationEnumeration
@@ -499,6 +665,9 @@ Namespace Enumerations
         Division
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 Addition, 2 Subtraction, 4 Multiplication, 8 Division.
+    ''' </summary>
     <Flags()> _
     Public Enum QuickFactsOperationEnumerations
         Addition = 1
@@ -507,9 +676,13 @@ Namespace Enumerations
         Division = 8
     End Enum
 
+    ''' <summary>
+    ''' Shown as three radio buttons.
+    ''' </summary>
     Public Enum RegroupingEnumeration
         No
         Yes
+        Random
     End Enum
 
     Public Enum RegroupingMultiplicationEnumeration
@@ -525,6 +698,9 @@ Namespace Enumerations
         Mixed
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 square, 2 cube, 4 fourth, 8 fifth and 16 sixth roots.
+    ''' </summary>
     <Flags()> _
     Public Enum RootTypeEnumerations
         Two = 1
@@ -534,6 +710,9 @@ Namespace Enumerations
         Six = 16
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: 1 tens, 2 hundreds, 4 thousands, 8 ten thousands.
+    ''' </summary>
     <Flags()> _
     Public Enum RoundingEnumerations
         Tens = 1
@@ -542,10 +721,17 @@ Namespace Enumerations
         TenThousands = 8
     End Enum
 
+    ''' <summary>
+    ''' Common rounds the midpoint away from zero; Unbiased rounds it to the nearest even digit.
+    ''' </summary>
     Public Enum RoundingMethodEnumeration
         Common
+        Unbiased
     End Enum
 
+    ''' <summary>
+    ''' The two single tasks are 0 and 1, so Mixed can draw one of them at random.
+    ''' </summary>
     Public Enum ScientificNotationTaskEnumeration
         NotationToNumber
         NumberToNotation
@@ -560,13 +746,13 @@ Namespace Enumerations
 
     Public Enum TagTypeEnumeration
         None
-        Name
         NameMale
         NameFemale
         ProblemObject
         Number
-        NumericValue
         Answer
+        Name
+        NumericValue
         Symbol
         Pi
         Exponent
@@ -582,6 +768,9 @@ Namespace Enumerations
         Mixed
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several clock faces can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum TellingTimeClockFaceEnumerations
         Standard = 1
@@ -621,6 +810,9 @@ Namespace Enumerations
         NoColon
     End Enum
 
+    ''' <summary>
+    ''' Bit flags: several clock faces can be ticked at once.
+    ''' </summary>
     <Flags()> _
     Public Enum TimePassagesClockFaceEnumerations
         Standard = 1
@@ -638,6 +830,9 @@ Namespace Enumerations
         Minutes60
     End Enum
 
+    ''' <summary>
+    ''' The two single tasks are 0 and 1, so Mixed can draw one of them at random.
+    ''' </summary>
     Public Enum TimePassagesTaskEnumeration
         TimeFuture
         TimePast
@@ -656,6 +851,14 @@ Namespace Enumerations
         DecimalRemainders
     End Enum
 
+    ''' <summary>
+    ''' The stored VerticalDivisionFormat: 0 standard, 1 the Spanish layout.
+    ''' </summary>
+    Public Enum VerticalDivisionEnum
+        Standard
+        Spanish
+    End Enum
+
     Public Enum VolumeFractionalEnumeration
         None
         Decimals
@@ -666,42 +869,6 @@ Namespace Enumerations
         Volume
         SurfaceArea
         Both
-    End Enum
-
-    Public Enum NumberingStyle
-        None
-        Period
-        Parenthesis
-        Circle
-        Upper_Case_Letter
-        Lower_Case_Letter
-    End Enum
-
-    Public Enum FractionStyleEnumerationExpanded
-        MixedNumber
-        ImproperFraction
-        StandAlone
-    End Enum
-
-    Public Enum AnswerBankColumnsEnumeration
-        One
-        Two
-        Three
-    End Enum
-
-    Public Enum AnswerBankNumberingEnumeration
-        Lowercase
-        Uppercase
-    End Enum
-
-    Public Enum PropertyTagEnumeration
-        None
-        Category
-        Refresh
-        ExerciseSetGenerate
-        ExerciseSetUpdate
-        ExerciseSetUpdateSecondary
-        ChangePage
     End Enum
 
 End Namespace

@@ -309,17 +309,17 @@ repeatvalues:
     Private Function GetNumberOfPlacementPoints(ByVal numberOfPointsEnum As NumberOfPlacementPointsEnumeration) As Integer
         Dim intNumberOfPoints As Integer
         Select Case numberOfPointsEnum
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Two
+            Case NumberOfPlacementPointsEnumeration.Two
                 intNumberOfPoints = 2
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Four
+            Case NumberOfPlacementPointsEnumeration.Four
                 intNumberOfPoints = 4
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Five
+            Case NumberOfPlacementPointsEnumeration.Five
                 intNumberOfPoints = 5
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Six
+            Case NumberOfPlacementPointsEnumeration.Six
                 intNumberOfPoints = 6
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Eight
+            Case NumberOfPlacementPointsEnumeration.Eight
                 intNumberOfPoints = 8
-            Case Enumerations.NumberOfPlacementPointsEnumeration.Ten
+            Case NumberOfPlacementPointsEnumeration.Ten
                 intNumberOfPoints = 10
             ' An enum value not listed above gives 5, not the Four default of the property.
             Case Else

@@ -942,9 +942,9 @@ Namespace Numeration
             Values.Clear()
 
             Dim newValue As Integer
-            ' A Direction that is neither CountUp nor CountDown leaves Values empty.
+            ' A Direction that is neither Ascend nor Descend leaves Values empty.
             Select Case Direction
-                Case CountingDirectionEnumeration.CountUp
+                Case CountingPatternsDirectionEnumeration.Ascend
                     For i As Integer = 0 To NumberOfCounts - 1
                         If i = 0 Then
                             newValue = CountFrom
@@ -955,7 +955,7 @@ Namespace Numeration
                         Values.Add(newValue)
                     Next
 
-                Case CountingDirectionEnumeration.CountDown
+                Case CountingPatternsDirectionEnumeration.Descend
                     For i As Integer = 0 To NumberOfCounts - 1
                         If i = 0 Then
                             newValue = CountFrom
@@ -975,7 +975,7 @@ Namespace Numeration
         ''' <summary>
         ''' The number of hints follows NumberOfCounts, so set the count before calling this.
         ''' </summary>
-        Public Sub SetHints(ByVal hints As CountingHintsEnumeration)
+        Public Sub SetHints(ByVal hints As HintsEnumeration)
             Me.Hints.GetRandomCountingHints(NumberOfCounts, hints)
         End Sub
 
