@@ -72,6 +72,9 @@ Namespace Enumerations
         ClassifyAndMeasure
     End Enum
 
+    ''' <summary>
+    ''' Read back by name from older saved answer banks.
+    ''' </summary>
     Public Enum AnswerBankColumnsEnumeration
         One
         Two
@@ -79,9 +82,13 @@ Namespace Enumerations
         Four
     End Enum
 
+    ''' <summary>
+    ''' Letters of the answer bank entries. The values are those of NumberingStyle, which the
+    ''' entries compare their numbering with.
+    ''' </summary>
     Public Enum AnswerBankNumberingEnumeration
-        Lowercase
-        Uppercase
+        Lowercase = NumberingStyle.Lower_Case_Letter
+        Uppercase = NumberingStyle.Upper_Case_Letter
     End Enum
 
     ''' <summary>
@@ -677,7 +684,7 @@ Namespace Enumerations
     End Enum
 
     ''' <summary>
-    ''' Shown as three radio buttons.
+    ''' Regrouping in one column: No, Yes or Random (the grid shows three choices per column).
     ''' </summary>
     Public Enum RegroupingEnumeration
         No
