@@ -1,0 +1,116 @@
+' Stand-in for the DevComponents DotNetBar tab control, which no package registry serves. Only the
+' members that the program calls, written from its callers.
+Imports System.ComponentModel
+
+Namespace DevComponents.DotNetBar
+
+  ''' <summary>
+  ''' A tab control whose pages are SuperTabControlPanels, shown in the order of Tabs and titled by
+  ''' their SuperTabItems.
+  ''' </summary>
+  Public Class SuperTabControl
+    Inherits TabControl
+
+    Private _selectedTabIndex As Integer
+
+    Public Sub New()
+      Me.Tabs = New SubItemsCollection(Me)
+      Me.Multiline = True
+    End Sub
+
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Content)>
+    Public ReadOnly Property ControlBox As New SuperTabControlBox
+    Public Property FixedTabSize As Size
+    Public Property ReorderTabsEnabled As Boolean
+    ''' <summary>Stored; the tabs stay above the pages.</summary>
+    Public Property TabAlignment As eTabStripAlignment
+    Public Property TabHorizontalSpacing As Integer
+    Public Property TabStyle As eSuperTabStyle
+    Public Property TabVerticalSpacing As Integer
+    Public ReadOnly Property Tabs As SubItemsCollection
+
+    Public Property SelectedTabIndex As Integer
+      Get
+        Return If(Me.IsHandleCreated, Me.SelectedIndex, _selectedTabIndex)
+      End Get
+      Set(value As Integer)
+        _selectedTabIndex = value
+        If Me.IsHandleCreated AndAlso value < Me.TabPages.Count Then Me.SelectedIndex = value
+      End Set
+    End Property
+
+    ''' <summary>Puts the pages in the order of their items in Tabs, then selects SelectedTabIndex.</summary>
+    Protected Overrides Sub OnCreateControl()
+      Dim pages As New List(Of TabPage)
+      For Each item As BaseItem In Tabs
+        Dim tab As SuperTabItem = TryCast(item, SuperTabItem)
+        If tab IsNot Nothing AndAlso TypeOf tab.AttachedControl Is TabPage Then pages.Add(DirectCast(tab.AttachedControl, TabPage))
+      Next
+      For Each page As TabPage In Me.TabPages
+        If Not pages.Contains(page) Then pages.Add(page)
+      Next
+      Me.TabPages.Clear()
+      Me.TabPages.AddRange(pages.ToArray())
+      MyBase.OnCreateControl()
+      If _selectedTabIndex < Me.TabPages.Count Then Me.SelectedIndex = _selectedTabIndex
+    End Sub
+
+  End Class
+
+  ''' <summary>The close and menu boxes of a tab strip; stored only.</summary>
+  Public Class SuperTabControlBox
+    Inherits BaseItem
+
+    Public ReadOnly Property CloseBox As New BaseItem
+    Public ReadOnly Property MenuBox As New BaseItem
+  End Class
+
+  ''' <summary>A page of a SuperTabControl.</summary>
+  Public Class SuperTabControlPanel
+    Inherits TabPage
+
+    Private _tabItem As SuperTabItem
+
+    Public Property TabItem As SuperTabItem
+      Get
+        Return _tabItem
+      End Get
+      Set(value As SuperTabItem)
+        _tabItem = value
+        If value IsNot Nothing Then Me.Text = value.Text
+      End Set
+    End Property
+
+  End Class
+
+  ''' <summary>A tab; its Text titles its attached page.</summary>
+  Public Class SuperTabItem
+    Inherits BaseItem
+
+    Private _attachedControl As Control
+
+    Public Property GlobalItem As Boolean
+
+    Public Property AttachedControl As Control
+      Get
+        Return _attachedControl
+      End Get
+      Set(value As Control)
+        _attachedControl = value
+        If value IsNot Nothing Then value.Text = Me.Text
+      End Set
+    End Property
+
+    Public Overrides Property Text As String
+      Get
+        Return MyBase.Text
+      End Get
+      Set(value As String)
+        MyBase.Text = value
+        If _attachedControl IsNot Nothing Then _attachedControl.Text = value
+      End Set
+    End Property
+
+  End Class
+
+End Namespace
