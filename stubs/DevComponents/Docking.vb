@@ -241,3 +241,27 @@ Namespace DevComponents.DotNetBar
   End Class
 
 End Namespace
+
+Namespace DevComponents.DotNetBar
+
+  ''' <summary>The base and canvas colors of the program's theme.</summary>
+  Public Class StyleColors
+    Public Property BaseColor As Color
+    Public Property CanvasColor As Color
+  End Class
+
+  ''' <summary>Holds the theme colors that the main window sets.</summary>
+  Public Class StyleManager
+    Inherits Component
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(container As IContainer)
+      container.Add(Me)
+    End Sub
+
+    Public Property MetroColorParameters As New StyleColors
+  End Class
+
+End Namespace
