@@ -190,6 +190,11 @@ Namespace DevComponents.DotNetBar
       e.Control.Dock = DockStyle.Fill
     End Sub
 
+    Protected Overrides Sub OnTextChanged(e As EventArgs)
+      MyBase.OnTextChanged(e)
+      Me.Invalidate()
+    End Sub
+
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
       MyBase.OnPaint(e)
       Dim caption As New Rectangle(0, 0, Me.Width, CaptionHeight)

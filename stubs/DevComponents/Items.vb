@@ -149,6 +149,9 @@ Namespace DevComponents.DotNetBar
     Private _image As Image
     Private _imagePosition As eImagePosition
 
+    ''' <summary>Whether the item's drop-down is open; setting False closes it.</summary>
+    Public Property Expanded As Boolean
+
     Public Property Image As Image
       Get
         Return _image

@@ -39,6 +39,14 @@ Namespace DevComponents.DotNetBar
       End Set
     End Property
 
+    ''' <summary>The tab of the selected page, or Nothing.</summary>
+    Public Shadows ReadOnly Property SelectedTab As SuperTabItem
+      Get
+        Dim page As SuperTabControlPanel = TryCast(MyBase.SelectedTab, SuperTabControlPanel)
+        Return If(page Is Nothing, Nothing, page.TabItem)
+      End Get
+    End Property
+
     ''' <summary>Puts the pages in the order of their items in Tabs, then selects SelectedTabIndex.</summary>
     Protected Overrides Sub OnCreateControl()
       Dim pages As New List(Of TabPage)
@@ -98,6 +106,8 @@ Namespace DevComponents.DotNetBar
       Set(value As Control)
         _attachedControl = value
         If value IsNot Nothing Then value.Text = Me.Text
+        Dim panel As SuperTabControlPanel = TryCast(value, SuperTabControlPanel)
+        If panel IsNot Nothing AndAlso panel.TabItem Is Nothing Then panel.TabItem = Me
       End Set
     End Property
 
