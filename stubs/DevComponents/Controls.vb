@@ -5,7 +5,7 @@ Imports System.ComponentModel
 Namespace DevComponents.DotNetBar
 
   ''' <summary>
-  ''' A panel that fills its background with Style.BackColor1.Color (when set) and draws a single-line
+  ''' A panel whose background is Style.BackColor1.Color (when set) and draws a single-line
   ''' border on the sides named by Style.BorderSide.
   ''' </summary>
   Public Class PanelEx
@@ -22,15 +22,15 @@ Namespace DevComponents.DotNetBar
       Me.ResizeRedraw = True
     End Sub
 
-    Protected Overrides Sub OnPaintBackground(e As PaintEventArgs)
-      If Style.BackColor1.Color.IsEmpty Then
-        MyBase.OnPaintBackground(e)
-      Else
-        Using brush As New SolidBrush(Style.BackColor1.Color)
-          e.Graphics.FillRectangle(brush, Me.ClientRectangle)
-        End Using
-      End If
-    End Sub
+    ''' <summary>Style.BackColor1.Color when set, so that the panel and its children show it.</summary>
+    Public Overrides Property BackColor As Color
+      Get
+        Return If(Style.BackColor1.Color.IsEmpty, MyBase.BackColor, Style.BackColor1.Color)
+      End Get
+      Set(value As Color)
+        MyBase.BackColor = value
+      End Set
+    End Property
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
       MyBase.OnPaint(e)
@@ -125,6 +125,16 @@ Namespace DevComponents.DotNetBar
       End Set
     End Property
 
+    ''' <summary>The text's size with room for the image beside or above it.</summary>
+    Public Overrides Function GetPreferredSize(proposedSize As Size) As Size
+      Dim size As Size = MyBase.GetPreferredSize(proposedSize)
+      If _image Is Nothing Then Return size
+      If _imagePosition = eImagePosition.Top Then
+        Return New Size(Math.Max(size.Width, _image.Width), size.Height + _image.Height + _imageTextSpacing)
+      End If
+      Return New Size(size.Width + _image.Width + _imageTextSpacing, Math.Max(size.Height, _image.Height))
+    End Function
+
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
       Dim r As Rectangle = Me.ClientRectangle
       r = New Rectangle(r.X + Me.Padding.Left, r.Y + Me.Padding.Top, r.Width - Me.Padding.Horizontal, r.Height - Me.Padding.Vertical)
@@ -185,7 +195,8 @@ Namespace DevComponents.DotNetBar
 
   ''' <summary>
   ''' A button that lets the user choose a color with a ColorDialog. The chosen color fills
-  ''' SelectedColorImageRectangle within the button's image, and SelectedColorChanged is raised.
+  ''' SelectedColorImageRectangle within the button's image (or the button's middle, without one),
+  ''' and SelectedColorChanged is raised.
   ''' </summary>
   Public Class ColorPickerButton
     Inherits ButtonX
@@ -222,11 +233,10 @@ Namespace DevComponents.DotNetBar
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
       MyBase.OnPaint(e)
-      If _selectedColor.IsEmpty OrElse Me.Image Is Nothing Then Return
-      Dim left As Integer = (Me.Width - Me.Image.Width) \ 2
-      Dim top As Integer = (Me.Height - Me.Image.Height) \ 2
+      If _selectedColor.IsEmpty Then Return
       Dim swatch As Rectangle = Me.SelectedColorImageRectangle
-      swatch.Offset(left, top)
+      Dim imageSize As Size = If(Me.Image Is Nothing, New Size(swatch.Right + swatch.Left, swatch.Bottom + swatch.Top), Me.Image.Size)
+      swatch.Offset((Me.Width - imageSize.Width) \ 2, (Me.Height - imageSize.Height) \ 2)
       Using brush As New SolidBrush(_selectedColor)
         e.Graphics.FillRectangle(brush, swatch)
       End Using
@@ -345,13 +355,16 @@ Namespace DevComponents.DotNetBar.Controls
     Public Property DisableInternalDrawing As Boolean
     Public Property Style As eDotNetBarStyle
 
-    ''' <summary>Replaces the items with the names of the installed font families.</summary>
+    ''' <summary>Replaces the items with the names of the installed font families, in alphabetical order.</summary>
     Public Sub LoadFonts()
       Me.BeginUpdate()
       Me.Items.Clear()
+      Dim names As New List(Of String)
       For Each family As FontFamily In FontFamily.Families
-        Me.Items.Add(family.Name)
+        names.Add(family.Name)
       Next
+      names.Sort(StringComparer.CurrentCultureIgnoreCase)
+      Me.Items.AddRange(names.ToArray())
       Me.EndUpdate()
       _fontsLoaded = True
     End Sub

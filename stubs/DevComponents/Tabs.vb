@@ -10,6 +10,7 @@ Namespace DevComponents.DotNetBar
   ''' </summary>
   Public Class SuperTabControl
     Inherits TabControl
+    Implements ISupportInitialize
 
     Private _selectedTabIndex As Integer
 
@@ -31,11 +32,11 @@ Namespace DevComponents.DotNetBar
 
     Public Property SelectedTabIndex As Integer
       Get
-        Return If(Me.IsHandleCreated, Me.SelectedIndex, _selectedTabIndex)
+        Return If(Me.TabPages.Count > 0, Me.SelectedIndex, _selectedTabIndex)
       End Get
       Set(value As Integer)
         _selectedTabIndex = value
-        If Me.IsHandleCreated AndAlso value < Me.TabPages.Count Then Me.SelectedIndex = value
+        If value < Me.TabPages.Count Then Me.SelectedIndex = value
       End Set
     End Property
 
@@ -47,20 +48,24 @@ Namespace DevComponents.DotNetBar
       End Get
     End Property
 
-    ''' <summary>Puts the pages in the order of their items in Tabs, then selects SelectedTabIndex.</summary>
-    Protected Overrides Sub OnCreateControl()
+    ''' <summary>Shows the pages of the items in Tabs, in that order (a page with no tab is not shown), then
+    ''' selects SelectedTabIndex.</summary>
+    Private Sub ArrangePages()
       Dim pages As New List(Of TabPage)
       For Each item As BaseItem In Tabs
         Dim tab As SuperTabItem = TryCast(item, SuperTabItem)
         If tab IsNot Nothing AndAlso TypeOf tab.AttachedControl Is TabPage Then pages.Add(DirectCast(tab.AttachedControl, TabPage))
       Next
-      For Each page As TabPage In Me.TabPages
-        If Not pages.Contains(page) Then pages.Add(page)
-      Next
       Me.TabPages.Clear()
       Me.TabPages.AddRange(pages.ToArray())
-      MyBase.OnCreateControl()
       If _selectedTabIndex < Me.TabPages.Count Then Me.SelectedIndex = _selectedTabIndex
+    End Sub
+
+    Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+    End Sub
+
+    Public Sub EndInit() Implements ISupportInitialize.EndInit
+      ArrangePages()
     End Sub
 
   End Class
