@@ -11,7 +11,6 @@ Namespace DevComponents.DotNetBar
   ''' An item of a bar, panel or container. Text, Tooltip, Enabled and Visible are passed on to the
   ''' item's View; a click on the View raises Click.
   ''' </summary>
-  <ToolboxItem(False)>
   Public Class BaseItem
     Inherits Component
 
