@@ -333,8 +333,20 @@ Namespace DevComponents.DotNetBar.Controls
       MyBase.OnCheckedChanged(e)
     End Sub
 
+    ''' <summary>
+    ''' A radio-style box is drawn as a round radio button with its text; a background image is drawn
+    ''' beside the box.
+    ''' </summary>
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
-      MyBase.OnPaint(e)
+      If _checkBoxStyle = eCheckBoxStyle.RadioButton Then
+        Using brush As New SolidBrush(Me.BackColor)
+          e.Graphics.FillRectangle(brush, Me.ClientRectangle)
+        End Using
+        ControlPaint.DrawRadioButton(e.Graphics, New Rectangle(1, (Me.Height - 13) \ 2, 13, 13), If(Me.Checked, ButtonState.Checked, ButtonState.Normal))
+        TextRenderer.DrawText(e.Graphics, Me.Text, Me.Font, New Rectangle(18, 0, Me.Width - 18, Me.Height), If(Me.Enabled, Me.ForeColor, SystemColors.GrayText), TextFormatFlags.VerticalCenter Or TextFormatFlags.Left)
+      Else
+        MyBase.OnPaint(e)
+      End If
       Dim picture As Image = Me.BackgroundStyle.BackgroundImage
       If picture IsNot Nothing Then
         e.Graphics.DrawImage(picture, If(_checkBoxPosition = eCheckBoxPosition.Right, 0, 18), 0, picture.Width, picture.Height)
