@@ -1,0 +1,318 @@
+' Stand-in for the VisualHint SmartPropertyGrid library: feels (how a row is edited), looks (how
+' its value is drawn) and the in-place controls that edit a row's value.
+Namespace VisualHint.SmartPropertyGrid
+
+    ''' <summary>A way of editing a value, registered in the grid under a name.</summary>
+    Public Class PropertyFeel
+        Friend ReadOnly Name As String
+
+        Friend Sub New(ByVal name As String)
+            Me.Name = name
+        End Sub
+    End Class
+
+    ''' <summary>How a value is drawn; the grid draws it with the in-place control of its feel.</summary>
+    Public MustInherit Class PropertyLook
+    End Class
+
+    Public Class PropertyCheckboxLook
+        Inherits PropertyLook
+    End Class
+
+    Public Class PropertyRadioButtonLook
+        Inherits PropertyLook
+    End Class
+
+    Public Class PropertyMultilineEditLook
+        Inherits PropertyLook
+    End Class
+
+    ''' <summary>What the grid asks of each in-place control.</summary>
+    Friend Interface IInPlaceCtrl
+        ''' <summary>Shows the row's current value.</summary>
+        Sub ShowValue()
+    End Interface
+
+    ''' <summary>
+    ''' A text box; the text is converted and written when the row loses focus or Enter is pressed.
+    ''' </summary>
+    Public Class PropInPlaceTextbox
+        Inherits Panel
+        Implements IInPlaceCtrl
+
+        Protected ReadOnly Grid As PropertyGrid
+        Protected ReadOnly Row As [Property]
+        Private ReadOnly _textBox As New TextBox
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal multiline As Boolean)
+            Me.Grid = grid
+            Me.Row = row
+            _textBox.BorderStyle = BorderStyle.None
+            _textBox.Multiline = multiline
+            _textBox.Dock = DockStyle.Fill
+            Controls.Add(_textBox)
+            AddHandler _textBox.Validating, Sub(sender, e) e.Cancel = Not grid.CommitText(row, _textBox.Text)
+            AddHandler _textBox.KeyDown, AddressOf TextBoxKeyDown
+            ShowValue()
+        End Sub
+
+        Public ReadOnly Property TextBox As TextBox
+            Get
+                Return _textBox
+            End Get
+        End Property
+
+        Private Sub TextBoxKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+            If e.KeyCode = Keys.Enter AndAlso Not _textBox.Multiline Then
+                Grid.CommitText(Row, _textBox.Text)
+                e.SuppressKeyPress = True
+            End If
+        End Sub
+
+        Friend Overridable Sub ShowValue() Implements IInPlaceCtrl.ShowValue
+            _textBox.Text = Row.Value.GetDisplayString()
+            If Row.Value.ForeColor <> Color.Empty Then _textBox.ForeColor = Row.Value.ForeColor
+        End Sub
+
+        ''' <summary>Adds a button at the right of the text box.</summary>
+        Protected Function AddButton(ByVal text As String) As Button
+            Dim button As New Button
+            button.Text = text
+            button.Dock = DockStyle.Right
+            button.Width = 22
+            button.FlatStyle = FlatStyle.Flat
+            button.FlatAppearance.BorderSize = 0
+            Controls.Add(button)
+            Return button
+        End Function
+    End Class
+
+    ''' <summary>A text box with up and down buttons, which the grid's OnPropertyUpDown steps.</summary>
+    Public Class PropInPlaceUpDown
+        Inherits PropInPlaceTextbox
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            MyBase.New(grid, row, False)
+            Dim down As Button = AddButton("▼")
+            Dim up As Button = AddButton("▲")
+            AddHandler up.Click, Sub() grid.StepUpDown(row, PropertyUpDownEventArgs.UpDownButtons.Up, TextBox.Text)
+            AddHandler down.Click, Sub() grid.StepUpDown(row, PropertyUpDownEventArgs.UpDownButtons.Down, TextBox.Text)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A text box showing the value with a button; the button raises OnPropertyButtonClicked.
+    ''' </summary>
+    Public Class PropInPlaceButton
+        Inherits PropInPlaceTextbox
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            MyBase.New(grid, row, False)
+            TextBox.ReadOnly = True
+            Dim button As Button = AddButton("...")
+            If grid.ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < grid.ImageList.Images.Count Then
+                button.Text = String.Empty
+                button.Image = grid.ImageList.Images(row.ImageIndex)
+            End If
+            AddHandler button.Click, Sub() grid.ClickButton(row)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A text box with a button that opens the UITypeEditor of the property's Editor attribute.
+    ''' </summary>
+    Public Class PropInPlaceUITypeEditor
+        Inherits PropInPlaceTextbox
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal editor As Drawing.Design.UITypeEditor)
+            MyBase.New(grid, row, False)
+            TextBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
+            Dim button As Button = AddButton(If(editor.GetEditStyle(row.Value) = Drawing.Design.UITypeEditorEditStyle.DropDown, "▼", "..."))
+            AddHandler button.Click, Sub() grid.RunEditor(row, editor)
+        End Sub
+    End Class
+
+    ''' <summary>A drop-down list of the displayed values.</summary>
+    Public Class PropInPlaceList
+        Inherits Panel
+        Implements IInPlaceCtrl
+
+        Private ReadOnly _row As [Property]
+        Private ReadOnly _comboBox As New ComboBox
+        Private _showing As Boolean
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            _row = row
+            _comboBox.DropDownStyle = ComboBoxStyle.DropDownList
+            _comboBox.FlatStyle = FlatStyle.Flat
+            _comboBox.Dock = DockStyle.Fill
+            _comboBox.Items.AddRange(row.Value.GetDisplayedValues())
+            Controls.Add(_comboBox)
+            AddHandler _comboBox.SelectedIndexChanged, Sub()
+                                                           If Not _showing AndAlso _comboBox.SelectedIndex >= 0 Then grid.CommitValue(row, row.Value.ChoiceValue(_comboBox.SelectedIndex))
+                                                       End Sub
+            ShowValue()
+        End Sub
+
+        ''' <summary>The list has no text box to edit, so this is Nothing.</summary>
+        Public ReadOnly Property TextBox As TextBox
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        Friend Sub ShowValue() Implements IInPlaceCtrl.ShowValue
+            _showing = True
+            _comboBox.SelectedItem = _row.Value.GetDisplayString()
+            _showing = False
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Choices shown as check boxes or radio buttons, one per line: a Boolean gets one box, an
+    ''' enumeration one per displayed value. With check boxes each box sets one bit of the
+    ''' enumeration. A choice is written at once when RealtimeChange is True, else when the row
+    ''' loses focus.
+    ''' </summary>
+    Public MustInherit Class PropInPlaceChoices
+        Inherits Panel
+        Implements IInPlaceCtrl
+
+        Private ReadOnly _grid As PropertyGrid
+        Private ReadOnly _row As [Property]
+        Private ReadOnly _buttons As New List(Of ButtonBase)
+        Private ReadOnly _values As New List(Of Object)
+        Private _showing As Boolean
+        Private _pending As Boolean
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            _grid = grid
+            _row = row
+            Dim displayed As String() = row.Value.GetDisplayedValues()
+            If row.Value.IsEnum Then
+                For i As Integer = 0 To displayed.Length - 1
+                    Dim choice As Object = row.Value.ChoiceValue(i)
+                    ' A member without bits (None) has no check box of its own.
+                    If IsCheckbox AndAlso Convert.ToInt64(choice) = 0 Then Continue For
+                    AddChoice(displayed(i), choice)
+                Next
+            Else
+                AddChoice(If(IsCheckbox, String.Empty, displayed(0)), True)
+                If Not IsCheckbox Then AddChoice(displayed(1), False)
+            End If
+            AddHandler Leave, Sub() Commit()
+            ShowValue()
+        End Sub
+
+        Public Property RealtimeChange As Boolean
+
+        Protected MustOverride ReadOnly Property IsCheckbox As Boolean
+
+        Private Sub AddChoice(ByVal text As String, ByVal value As Object)
+            Dim button As ButtonBase
+            If IsCheckbox Then
+                Dim box As New CheckBox
+                AddHandler box.CheckedChanged, AddressOf ChoiceChanged
+                button = box
+            Else
+                Dim radio As New RadioButton
+                AddHandler radio.CheckedChanged, AddressOf ChoiceChanged
+                button = radio
+            End If
+            button.Text = text
+            button.AutoSize = False
+            button.Left = 2
+            button.Top = _buttons.Count * _grid.RowHeight
+            button.Height = _grid.RowHeight
+            button.Width = 400
+            _buttons.Add(button)
+            _values.Add(value)
+            Controls.Add(button)
+        End Sub
+
+        Private Function IsChecked(ByVal index As Integer) As Boolean
+            If IsCheckbox Then Return DirectCast(_buttons(index), CheckBox).Checked
+            Return DirectCast(_buttons(index), RadioButton).Checked
+        End Function
+
+        Private Sub ChoiceChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+            If _showing Then Return
+            If Not IsCheckbox AndAlso Not DirectCast(sender, RadioButton).Checked Then Return
+            _pending = True
+            If RealtimeChange Then Commit()
+        End Sub
+
+        ''' <summary>The value the boxes stand for: the checked bits, or the checked choice.</summary>
+        Private Function CheckedValue() As Object
+            If Not _row.Value.IsEnum Then Return IsChecked(0)
+            If IsCheckbox Then
+                Dim bits As Long = 0
+                For i As Integer = 0 To _buttons.Count - 1
+                    If IsChecked(i) Then bits = bits Or Convert.ToInt64(_values(i))
+                Next
+                Return [Enum].ToObject(_row.Value.Descriptor.PropertyType, bits)
+            End If
+            For i As Integer = 0 To _buttons.Count - 1
+                If IsChecked(i) Then Return _values(i)
+            Next
+            Return _row.Value.GetValue()
+        End Function
+
+        Private Sub Commit()
+            If Not _pending Then Return
+            _pending = False
+            _grid.CommitValue(_row, CheckedValue())
+        End Sub
+
+        Friend Sub ShowValue() Implements IInPlaceCtrl.ShowValue
+            _showing = True
+            Dim current As Object = _row.Value.GetValue()
+            For i As Integer = 0 To _buttons.Count - 1
+                Dim isOn As Boolean
+                If Not _row.Value.IsEnum Then
+                    isOn = CBool(current) = CBool(_values(i))
+                ElseIf IsCheckbox Then
+                    Dim bits As Long = Convert.ToInt64(_values(i))
+                    isOn = (Convert.ToInt64(current) And bits) = bits
+                Else
+                    isOn = Object.Equals(current, _values(i))
+                End If
+                If IsCheckbox Then
+                    DirectCast(_buttons(i), CheckBox).Checked = isOn
+                Else
+                    DirectCast(_buttons(i), RadioButton).Checked = isOn
+                End If
+            Next
+            _showing = False
+        End Sub
+    End Class
+
+    Public Class PropInPlaceCheckbox
+        Inherits PropInPlaceChoices
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            MyBase.New(grid, row)
+        End Sub
+
+        Protected Overrides ReadOnly Property IsCheckbox As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
+    Public Class PropInPlaceRadioButton
+        Inherits PropInPlaceChoices
+
+        Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
+            MyBase.New(grid, row)
+        End Sub
+
+        Protected Overrides ReadOnly Property IsCheckbox As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+    End Class
+
+End Namespace
