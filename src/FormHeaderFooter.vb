@@ -1,7 +1,7 @@
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6.DesignElements
 Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports EventArgs = ZallaLor.MathResourceStudio6.EventArgs
+Imports EventArgs = ZallaLor.MathResourceStudio6.EventArguments
 Imports System.Drawing.Text
 Imports System.Drawing.Printing
 Imports System.Drawing.Drawing2D

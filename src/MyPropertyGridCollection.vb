@@ -1,5 +1,5 @@
 Imports VisualHint.SmartPropertyGrid
-Imports ZallaLor.MathResourceStudio6.EventArgs
+Imports ZallaLor.MathResourceStudio6.EventArguments
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports System.ComponentModel
 

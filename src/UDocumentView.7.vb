@@ -4,7 +4,7 @@ Imports System.Security.Policy
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6.BCParser
 Imports ZallaLor.MathResourceStudio6.DocData
-Imports ZallaLor.MathResourceStudio6.EventArgs
+Imports ZallaLor.MathResourceStudio6.EventArguments
 Imports System.Windows.Forms
 Imports System.Drawing.Printing
 Imports System.Xml.Serialization

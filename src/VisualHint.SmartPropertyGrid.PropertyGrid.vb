@@ -6,11 +6,11 @@ Public Class HeaderFooterPropertyGridCollection
     Inherits VisualHint.SmartPropertyGrid.PropertyGrid
 
 #Region "EventArgs"
-    Public Event OnEdit As EventHandler(Of EventArgs.EditEventArgsExtended)
-    Public Event OnRefresh As EventHandler(Of EventArgs.MyEventArgs)
+    Public Event OnEdit As EventHandler(Of EventArguments.EditEventArgsExtended)
+    Public Event OnRefresh As EventHandler(Of EventArguments.MyEventArgs)
 
     Public Sub DoRefresh()
-        RaiseEvent OnRefresh(Me, New EventArgs.MyEventArgs)
+        RaiseEvent OnRefresh(Me, New EventArguments.MyEventArgs)
     End Sub
 
 #End Region
@@ -47,7 +47,7 @@ Public Class HeaderFooterPropertyGridCollection
         Dim id As Integer = e.PropertyEnum.Property.Id
 
         ' Grid property ids are cast to PropertyIdEnumeration, so the ids must match its values.
-        RaiseEvent OnEdit(Me, New EventArgs.EditEventArgsExtended(CType(id, Enumerations.PropertyIdEnumeration), e.PropertyEnum.Property.Name))
+        RaiseEvent OnEdit(Me, New EventArguments.EditEventArgsExtended(CType(id, Enumerations.PropertyIdEnumeration), e.PropertyEnum.Property.Name))
         MyBase.OnPropertyButtonClicked(e)
     End Sub
 
