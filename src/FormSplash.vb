@@ -26,7 +26,7 @@ Public Class FormSplash
         ' Select Case True takes the first flag that is True, so this case order decides the
         ' edition name when several flags are set; with none set, the label shows Basic Facts.
         Select Case True
-            Case MyGlobalVariables.Basic
+            Case MyGlobalVariables.BasicFacts
                 Me.LabelApplicationName.Text = My.Application.Info.ProductName & vbNewLine & " Basic Facts"
             Case MyGlobalVariables.Professional
                 Me.LabelApplicationName.Text = My.Application.Info.ProductName & vbNewLine & " Professional"
