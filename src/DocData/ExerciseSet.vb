@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.Xml
+Imports ZallaLor.MathResourceStudio6.MyMath
 Imports VisualHint.SmartPropertyGrid
 
 Namespace DocData
@@ -175,7 +176,7 @@ Public MustInherit Class ExerciseSet
             Dim exercise As Items.Exercise = TryCast(item, Items.Exercise)
             If exercise Is Nothing Then Continue For
             Dim text As String = CStr(number)
-            If letters Then text = MyMath.Utilities.GetLetterForNumber(number)
+            If letters Then text = GetLetterForNumber(number)
             Select Case style
                 Case Enumerations.NumberingStyle.None
                     text = String.Empty
@@ -184,9 +185,9 @@ Public MustInherit Class ExerciseSet
                 Case Enumerations.NumberingStyle.Parenthesis
                     text &= ")"
                 Case Enumerations.NumberingStyle.Lower_Case_Letter
-                    text = MyMath.Utilities.GetLetterForNumber(number).ToLower(Globalization.CultureInfo.CurrentCulture) & "."
+                    text = GetLetterForNumber(number).ToLower(Globalization.CultureInfo.CurrentCulture) & "."
                 Case Enumerations.NumberingStyle.Upper_Case_Letter
-                    text = MyMath.Utilities.GetLetterForNumber(number).ToUpper(Globalization.CultureInfo.CurrentCulture) & "."
+                    text = GetLetterForNumber(number).ToUpper(Globalization.CultureInfo.CurrentCulture) & "."
             End Select
             exercise.NumberingStyle = style
             exercise.SetExerciseNumber(text, style = Enumerations.NumberingStyle.Circle)
