@@ -318,7 +318,7 @@ Public MustInherit Class ExerciseSet
         Next
         Dim widest As Integer
         For Each item As Items.Item In exercises
-            If item.Width > widest Then widest = item.Width
+            If AcquireItemWidth(item) > widest Then widest = AcquireItemWidth(item)
         Next
         Dim perRow As Integer = AcquireExercisesPerRow(itemWidth, widest)
         AdjustQuestionsToFitColumnWidth(itemWidth \ perRow, perRow)
@@ -332,7 +332,8 @@ Public MustInherit Class ExerciseSet
                 If position >= ordered.Count Then Exit For
                 Dim item As Items.Item = ordered(position)
                 If item Is Nothing Then Continue For
-                AddRowItem(row, item, column.SectionIndex, itemLeft + c * cellWidth, cellWidth, item.Height)
+                AddRowItem(row, item, column.SectionIndex, itemLeft + c * cellWidth, cellWidth, AcquireItemHeight(item))
+                item.Width = AcquireItemWidth(item)
                 item.ColumnNumber = c
             Next
             row.AcquireActualRowHeight()
@@ -380,6 +381,19 @@ Public MustInherit Class ExerciseSet
         item.Height = height
         row.MyItems.Add(item)
     End Sub
+
+    ''' <summary>Exercises report their size through OuterWidth and InnerHeight; other items through Width and Height.</summary>
+    Private Shared Function AcquireItemWidth(ByVal item As Items.Item) As Integer
+        Dim exercise As Items.Exercise = TryCast(item, Items.Exercise)
+        If exercise IsNot Nothing AndAlso exercise.OuterWidth > 0 Then Return exercise.OuterWidth
+        Return item.Width
+    End Function
+
+    Private Shared Function AcquireItemHeight(ByVal item As Items.Item) As Integer
+        Dim exercise As Items.Exercise = TryCast(item, Items.Exercise)
+        If exercise IsNot Nothing AndAlso exercise.InnerHeight > 0 Then Return exercise.InnerHeight
+        Return item.Height
+    End Function
 
     ''' <summary>
     ''' "Auto" (or any text that is not a positive number) fits as many exercises as the width allows,
