@@ -145,7 +145,7 @@ Public Class AnswerBank
             prop.Property.Comment = "Lists the answers by value instead of in exercise order."
         End If
 
-        prop = propGrid.AppendProperty(catRoot, 9, "Font", Me, "EditMyFont", "")
+        prop = propGrid.AppendProperty(catRoot, 11, "Font", Me, "EditMyFont", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
         prop.Property.Comment = "The font used to display the answer bank."

@@ -38,7 +38,7 @@ Public MustInherit Class ExerciseSet
 
     Public Property AnswerBank As New AnswerBank
 
-    <Browsable(True), PropertyValueDisplayedAs("Vertical", "Horizontal")>
+    <Browsable(True), PropertyValueDisplayedAs("Horizontal", "Vertical")>
     Public Property Orientation As Enumerations.OrientationEnumeration = Enumerations.OrientationEnumeration.Vertical
 
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 200)>
@@ -226,7 +226,7 @@ Public MustInherit Class ExerciseSet
 #End Region
 
 #Region "Edit"
-    ''' <summary>Handles the font buttons of the Appearance (id 9) and Numbering (id 8) rows.</summary>
+    ''' <summary>Handles the font buttons of the Appearance (id 9), Numbering (id 8) and answer bank (id 11) rows.</summary>
     Public Overrides Function EditItem(ByVal propertyId As Enumerations.PropertyIdEnumeration) As Boolean
         Select Case CInt(propertyId)
             Case 9
@@ -238,6 +238,11 @@ Public MustInherit Class ExerciseSet
                 Dim newFont As Font = EditFont(Numbering.MyFont)
                 If newFont Is Nothing Then Return False
                 Numbering.MyFont = newFont
+                Return True
+            Case 11
+                Dim newFont As Font = EditFont(AnswerBank.MyFont)
+                If newFont Is Nothing Then Return False
+                AnswerBank.MyFont = newFont
                 Return True
         End Select
         Return False
