@@ -380,7 +380,9 @@ Public Class MyApplicationSettings
         End Set
     End Property
 
-    Private _numbering As New NumberingProperties
+    ' NumberingProperties takes its defaults from FormWorkspace.AppSettings, so FormWorkspace creates
+    ' this one once AppSettings is set.
+    Private _numbering As NumberingProperties
     Public Property Numbering As NumberingProperties
         Get
             Return _numbering

@@ -369,9 +369,9 @@ Public Class NumberingProperties
     Public Sub New()
         MyFont = GetFontClone(FormWorkspace.AppSettings.MyDocumentFonts.FontNumbering)
         MyColor = FormWorkspace.AppSettings.MyDocumentColors.ColorNumbering
-        ' Direction comes from the application defaults. Without this line the field keeps its
-        ' initializer, ByRow.
-        Me.Direction = FormWorkspace.AppSettings.Numbering.Direction
+        ' Direction comes from the application defaults. The defaults' own numbering, made while
+        ' AppSettings.Numbering is still Nothing, keeps the field initializer, ByRow.
+        If FormWorkspace.AppSettings.Numbering IsNot Nothing Then Me.Direction = FormWorkspace.AppSettings.Numbering.Direction
     End Sub
 
     Public Function WriteProperties(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
