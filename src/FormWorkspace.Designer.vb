@@ -24,8 +24,8 @@ Partial Class FormWorkspace
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.MenuStripRibbon = New System.Windows.Forms.MenuStrip()
-        Me.ToolStripQat = New System.Windows.Forms.ToolStrip()
-        Me.ItemPanelGallery = New DevComponents.DotNetBar.ItemPanel()
+        Me.ItemPanelQat = New DevComponents.DotNetBar.ItemPanel()
+        Me.ContextMenuStripDesignGallery = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ButtonItemDesignGallery = New DevComponents.DotNetBar.ButtonItem()
         Me.TabControlDocuments = New DevComponents.DotNetBar.SuperTabControl()
         Me.PanelZoom = New System.Windows.Forms.Panel()
@@ -33,6 +33,8 @@ Partial Class FormWorkspace
         Me.LabelZoom = New System.Windows.Forms.Label()
         Me.StyleManager1 = New DevComponents.DotNetBar.StyleManager(Me.components)
         Me.TimerSaveReminder = New System.Windows.Forms.Timer(Me.components)
+        Me.StyleManager1.MetroColorParameters.BaseColor = System.Drawing.Color.FromArgb(43, 87, 154)
+        Me.StyleManager1.MetroColorParameters.CanvasColor = System.Drawing.Color.White
         Me.MenuItemFile = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemNew = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemOpen = New System.Windows.Forms.ToolStripMenuItem()
@@ -91,12 +93,12 @@ Partial Class FormWorkspace
         Me.MenuItemTools = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemOptions = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemAbout = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ButtonQatSave = New System.Windows.Forms.ToolStripButton()
-        Me.ButtonQatUndo = New System.Windows.Forms.ToolStripButton()
-        Me.ButtonQatRedo = New System.Windows.Forms.ToolStripButton()
-        Me.ButtonQatQuickPrint = New System.Windows.Forms.ToolStripButton()
+        Me.ButtonItemQatSave = New DevComponents.DotNetBar.ButtonItem()
+        Me.ButtonItemQatUndo = New DevComponents.DotNetBar.ButtonItem()
+        Me.ButtonItemQatRedo = New DevComponents.DotNetBar.ButtonItem()
+        Me.ButtonItemQatQuickPrint = New DevComponents.DotNetBar.ButtonItem()
         Me.MenuStripRibbon.SuspendLayout()
-        Me.ToolStripQat.SuspendLayout()
+        Me.ContextMenuStripDesignGallery.SuspendLayout()
         Me.PanelZoom.SuspendLayout()
         CType(Me.SliderItemZoom, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -253,22 +255,22 @@ Partial Class FormWorkspace
         'MenuItemInsert
         '
         Me.MenuItemInsert.Name = "MenuItemInsert"
-        Me.MenuItemInsert.Text = "&Insert"
+        Me.MenuItemInsert.Text = "&Insert Section"
         '
         'MenuItemAddSectionOneColumn
         '
         Me.MenuItemAddSectionOneColumn.Name = "MenuItemAddSectionOneColumn"
-        Me.MenuItemAddSectionOneColumn.Text = "One-Column Section"
+        Me.MenuItemAddSectionOneColumn.Text = "&One Column"
         '
         'MenuItemAddSectionTwoColumn
         '
         Me.MenuItemAddSectionTwoColumn.Name = "MenuItemAddSectionTwoColumn"
-        Me.MenuItemAddSectionTwoColumn.Text = "Two-Column Section"
+        Me.MenuItemAddSectionTwoColumn.Text = "&Two Columns"
         '
         'MenuItemAddSectionAutoColumn
         '
         Me.MenuItemAddSectionAutoColumn.Name = "MenuItemAddSectionAutoColumn"
-        Me.MenuItemAddSectionAutoColumn.Text = "Auto-Column Section"
+        Me.MenuItemAddSectionAutoColumn.Text = "&Auto Columns"
         '
         'MenuItemInsertPicture
         '
@@ -284,7 +286,7 @@ Partial Class FormWorkspace
         '
         Me.MenuItemSaveDesignGroup.Name = "MenuItemSaveDesignGroup"
         Me.MenuItemSaveDesignGroup.Text = "&Save Design Group..."
-        Me.MenuItemInsert.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItemAddSectionOneColumn, Me.MenuItemAddSectionTwoColumn, Me.MenuItemAddSectionAutoColumn, Me.ToolStripSeparator6, Me.MenuItemInsertPicture, Me.MenuItemInsertDesignGroup, Me.MenuItemSaveDesignGroup})
+        Me.MenuItemInsert.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItemAddSectionOneColumn, Me.MenuItemAddSectionTwoColumn, Me.MenuItemAddSectionAutoColumn})
         '
         'MenuItemActivities
         '
@@ -379,57 +381,51 @@ Partial Class FormWorkspace
         Me.MenuItemAbout.Text = "&About..."
         Me.MenuItemTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItemOptions, Me.MenuItemAbout})
         '
-        'ButtonQatSave
+        'ButtonItemQatSave
         '
-        Me.ButtonQatSave.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.ButtonQatSave.Name = "ButtonQatSave"
-        Me.ButtonQatSave.Text = "Save"
+        Me.ButtonItemQatSave.Name = "ButtonItemQatSave"
+        Me.ButtonItemQatSave.Text = "Save"
         '
-        'ButtonQatUndo
+        'ButtonItemQatUndo
         '
-        Me.ButtonQatUndo.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.ButtonQatUndo.Name = "ButtonQatUndo"
-        Me.ButtonQatUndo.Text = "Undo"
+        Me.ButtonItemQatUndo.Name = "ButtonItemQatUndo"
+        Me.ButtonItemQatUndo.Text = "Undo"
         '
-        'ButtonQatRedo
+        'ButtonItemQatRedo
         '
-        Me.ButtonQatRedo.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.ButtonQatRedo.Name = "ButtonQatRedo"
-        Me.ButtonQatRedo.Text = "Redo"
+        Me.ButtonItemQatRedo.Name = "ButtonItemQatRedo"
+        Me.ButtonItemQatRedo.Text = "Redo"
         '
-        'ButtonQatQuickPrint
+        'ButtonItemQatQuickPrint
         '
-        Me.ButtonQatQuickPrint.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.ButtonQatQuickPrint.Name = "ButtonQatQuickPrint"
-        Me.ButtonQatQuickPrint.Text = "Quick Print"
-        '
-        'ToolStripQat
-        '
-        Me.ToolStripQat.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
-        Me.ToolStripQat.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ButtonQatSave, Me.ButtonQatUndo, Me.ButtonQatRedo, Me.ButtonQatQuickPrint})
-        Me.ToolStripQat.Location = New System.Drawing.Point(0, 24)
-        Me.ToolStripQat.Name = "ToolStripQat"
-        Me.ToolStripQat.Size = New System.Drawing.Size(1200, 25)
-        Me.ToolStripQat.TabIndex = 1
-        '
-        'ItemPanelGallery
-        '
-        Me.ItemPanelGallery.Dock = System.Windows.Forms.DockStyle.Top
-        Me.ItemPanelGallery.Items.AddRange(New DevComponents.DotNetBar.BaseItem() {Me.ButtonItemDesignGallery})
-        Me.ItemPanelGallery.Location = New System.Drawing.Point(0, 49)
-        Me.ItemPanelGallery.Name = "ItemPanelGallery"
-        Me.ItemPanelGallery.Size = New System.Drawing.Size(1200, 30)
-        Me.ItemPanelGallery.TabIndex = 2
+        Me.ButtonItemQatQuickPrint.Name = "ButtonItemQatQuickPrint"
+        Me.ButtonItemQatQuickPrint.Text = "Quick Print"
         '
         'ButtonItemDesignGallery
         '
+        Me.ButtonItemDesignGallery.BeginGroup = True
         Me.ButtonItemDesignGallery.Name = "ButtonItemDesignGallery"
-        Me.ButtonItemDesignGallery.Text = "Design Elements"
+        Me.ButtonItemDesignGallery.Text = "Design Gallery"
+        Me.ButtonItemDesignGallery.Tooltip = "Add a design element to the document"
+        '
+        'ItemPanelQat
+        '
+        Me.ItemPanelQat.Dock = System.Windows.Forms.DockStyle.Top
+        Me.ItemPanelQat.Items.AddRange(New DevComponents.DotNetBar.BaseItem() {Me.ButtonItemQatSave, Me.ButtonItemQatUndo, Me.ButtonItemQatRedo, Me.ButtonItemQatQuickPrint, Me.ButtonItemDesignGallery})
+        Me.ItemPanelQat.Location = New System.Drawing.Point(0, 24)
+        Me.ItemPanelQat.Name = "ItemPanelQat"
+        Me.ItemPanelQat.Size = New System.Drawing.Size(1200, 32)
+        Me.ItemPanelQat.TabIndex = 1
+        '
+        'ContextMenuStripDesignGallery
+        '
+        Me.ContextMenuStripDesignGallery.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSeparator6, Me.MenuItemInsertPicture, Me.MenuItemInsertDesignGroup, Me.MenuItemSaveDesignGroup})
+        Me.ContextMenuStripDesignGallery.Name = "ContextMenuStripDesignGallery"
         '
         'TabControlDocuments
         '
         Me.TabControlDocuments.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TabControlDocuments.Location = New System.Drawing.Point(0, 79)
+        Me.TabControlDocuments.Location = New System.Drawing.Point(0, 56)
         Me.TabControlDocuments.Name = "TabControlDocuments"
         Me.TabControlDocuments.Size = New System.Drawing.Size(1200, 711)
         Me.TabControlDocuments.TabIndex = 3
@@ -475,8 +471,7 @@ Partial Class FormWorkspace
         Me.ClientSize = New System.Drawing.Size(1200, 820)
         Me.Controls.Add(Me.TabControlDocuments)
         Me.Controls.Add(Me.PanelZoom)
-        Me.Controls.Add(Me.ItemPanelGallery)
-        Me.Controls.Add(Me.ToolStripQat)
+        Me.Controls.Add(Me.ItemPanelQat)
         Me.Controls.Add(Me.MenuStripRibbon)
         Me.KeyPreview = True
         Me.MainMenuStrip = Me.MenuStripRibbon
@@ -485,8 +480,7 @@ Partial Class FormWorkspace
         Me.Text = "Math Resource Studio"
         Me.MenuStripRibbon.ResumeLayout(False)
         Me.MenuStripRibbon.PerformLayout()
-        Me.ToolStripQat.ResumeLayout(False)
-        Me.ToolStripQat.PerformLayout()
+        Me.ContextMenuStripDesignGallery.ResumeLayout(False)
         Me.PanelZoom.ResumeLayout(False)
         CType(Me.SliderItemZoom, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
@@ -495,8 +489,8 @@ Partial Class FormWorkspace
     End Sub
 
     Friend WithEvents MenuStripRibbon As System.Windows.Forms.MenuStrip
-    Friend WithEvents ToolStripQat As System.Windows.Forms.ToolStrip
-    Friend WithEvents ItemPanelGallery As DevComponents.DotNetBar.ItemPanel
+    Friend WithEvents ItemPanelQat As DevComponents.DotNetBar.ItemPanel
+    Friend WithEvents ContextMenuStripDesignGallery As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents ButtonItemDesignGallery As DevComponents.DotNetBar.ButtonItem
     Friend WithEvents TabControlDocuments As DevComponents.DotNetBar.SuperTabControl
     Friend WithEvents PanelZoom As System.Windows.Forms.Panel
@@ -562,9 +556,9 @@ Partial Class FormWorkspace
     Friend WithEvents MenuItemTools As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemOptions As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemAbout As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ButtonQatSave As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ButtonQatUndo As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ButtonQatRedo As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ButtonQatQuickPrint As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ButtonItemQatSave As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents ButtonItemQatUndo As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents ButtonItemQatRedo As DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents ButtonItemQatQuickPrint As DevComponents.DotNetBar.ButtonItem
 
 End Class

@@ -21,7 +21,7 @@ Public Class FormWorkspace
     Private _clipboardItem As DocObject
     Private _ctrlIsDown As Boolean
     Private _zoomIsOn As Boolean
-    Private ReadOnly _metroColors As New Metro.ColorTables.MetroColorTable
+    Private _metroColors As MetroColorTable
 
     Private m_splash As FormSplash
     Private m_documentCount As Integer
@@ -119,11 +119,34 @@ Public Class FormWorkspace
     End Property
 
     ''' <summary>The colors of the window's theme, used by dialogs for their backgrounds.</summary>
-    Public ReadOnly Property MetroColors() As Metro.ColorTables.MetroColorTable
+    Public ReadOnly Property MetroColors() As MetroColorTable
         Get
             Return _metroColors
         End Get
     End Property
+
+    ''' <summary>The theme colors of StyleManager1 as the dialogs read them.</summary>
+    Public Class MetroColorTable
+        Private ReadOnly _styleManager As StyleManager
+
+        Public Sub New(ByVal styleManager As StyleManager)
+            _styleManager = styleManager
+        End Sub
+
+        ''' <summary>The base (caption) and canvas (background) colors.</summary>
+        Public ReadOnly Property MetroPartColors() As StyleColors
+            Get
+                Return _styleManager.MetroColorParameters
+            End Get
+        End Property
+
+        ''' <summary>A lighter shade of the canvas color.</summary>
+        Public ReadOnly Property CanvasColorShadeLighter() As Color
+            Get
+                Return ControlPaint.Light(MetroPartColors.CanvasColor)
+            End Get
+        End Property
+    End Class
 
 #End Region
 
@@ -136,6 +159,7 @@ Public Class FormWorkspace
         m_splash.Refresh()
 
         InitializeComponent()
+        _metroColors = New MetroColorTable(StyleManager1)
         Dim messageBoxFont As Font = SystemFonts.MessageBoxFont
         Me.Font = New Font(messageBoxFont.Name, 9.0F, messageBoxFont.Style)
 
@@ -148,6 +172,7 @@ Public Class FormWorkspace
         _setReferences.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetReferences.xml"))
         LoadActivityList()
         LoadDesignGallery()
+        FillRecentDocuments()
         SetSaveReminderInterval(AppSettings.BackupInterval)
         SliderItemZoom.Value = Math.Max(SliderItemZoom.Minimum, Math.Min(SliderItemZoom.Maximum, AppSettings.DocumentZoom))
     End Sub
@@ -206,28 +231,31 @@ Public Class FormWorkspace
         Return ViewOfTab(TabControlDocuments.SelectedTab)
     End Function
 
-    Private Shared Function ViewOfTab(ByVal tab As SuperTabItem) As UDocumentView
-        Return CType(tab.AttachedControl.Controls(0), UDocumentView)
+    Private Shared Function ViewOfTab(ByVal tab As BaseItem) As UDocumentView
+        Return CType(CType(tab, SuperTabItem).AttachedControl.Controls(0), UDocumentView)
     End Function
 
     Private Function DocumentViews() As List(Of UDocumentView)
         Dim views As New List(Of UDocumentView)
-        For Each tab As SuperTabItem In TabControlDocuments.Tabs
+        For Each tab As BaseItem In TabControlDocuments.Tabs
             views.Add(ViewOfTab(tab))
         Next
         Return views
     End Function
+
+    Private Sub SelectTab(ByVal tab As SuperTabItem)
+        TabControlDocuments.SelectedIndex = TabControlDocuments.TabPages.IndexOf(CType(tab.AttachedControl, TabPage))
+    End Sub
 
     ''' <summary>Adds a tab holding a new document view and selects it.</summary>
     Private Function AddDocumentTab(ByVal tabText As String) As UDocumentView
         Dim view As New UDocumentView With {.Dock = DockStyle.Fill}
         Dim panel As New SuperTabControlPanel With {.Dock = DockStyle.Fill}
         Dim tab As New SuperTabItem With {.Text = tabText, .AttachedControl = panel}
-        panel.TabItem = tab
         panel.Controls.Add(view)
-        TabControlDocuments.Controls.Add(panel)
         TabControlDocuments.Tabs.Add(tab)
-        TabControlDocuments.SelectedTab = tab
+        TabControlDocuments.TabPages.Add(panel)
+        SelectTab(tab)
         view.FormSetup()
         Return view
     End Function
@@ -235,7 +263,7 @@ Public Class FormWorkspace
     Private Sub RemoveDocumentTab(ByVal tab As SuperTabItem)
         Dim view As UDocumentView = ViewOfTab(tab)
         TabControlDocuments.Tabs.Remove(tab)
-        TabControlDocuments.Controls.Remove(tab.AttachedControl)
+        TabControlDocuments.TabPages.Remove(CType(tab.AttachedControl, TabPage))
         view.Dispose()
         UpdateAllButtons()
     End Sub
@@ -254,7 +282,7 @@ Public Class FormWorkspace
     Public Sub OpenDocument(ByVal filePath As String)
         For Each tab As SuperTabItem In TabControlDocuments.Tabs
             If ViewOfTab(tab).FilePath = filePath Then
-                TabControlDocuments.SelectedTab = tab
+                SelectTab(tab)
                 Exit Sub
             End If
         Next
@@ -308,7 +336,7 @@ Public Class FormWorkspace
         If view IsNot Nothing Then view.RefreshPropertyGrid()
     End Sub
 
-    Private Sub TabControlDocuments_SelectedTabChanged(sender As Object, e As System.EventArgs) Handles TabControlDocuments.SelectedTabChanged
+    Private Sub TabControlDocuments_SelectedTabChanged(sender As Object, e As System.EventArgs) Handles TabControlDocuments.SelectedIndexChanged
         Dim view As UDocumentView = ActiveView()
         If view IsNot Nothing Then
             m_blockZoom = True
@@ -364,20 +392,34 @@ Public Class FormWorkspace
         Return False
     End Function
 
-    ''' <summary>The design elements, named as UDocumentView.AddDesignElement takes them.</summary>
+    ''' <summary>
+    ''' The design elements, named as UDocumentView.AddDesignElement takes them, ahead of the
+    ''' picture and design group commands.
+    ''' </summary>
     Private Sub LoadDesignGallery()
+        Dim position As Integer = 0
         For Each listName As String In New String() {"Horizontal Line", "Text Block", "Title", "Vertical Space", "Epigraph", "Title Group", "Number Line", "Fraction Line"}
-            Dim item As New ButtonItem("ButtonItemDesign" & listName.Replace(" ", ""), listName)
+            Dim item As New ToolStripMenuItem(listName)
             AddHandler item.Click, AddressOf DesignItem_Click
-            ButtonItemDesignGallery.SubItems.Add(item)
+            ContextMenuStripDesignGallery.Items.Insert(position, item)
+            position += 1
         Next
+    End Sub
+
+    ''' <summary>The gallery drops down under its button; Expanded is True while it is open.</summary>
+    Private Sub ButtonItemDesignGallery_Click(sender As Object, e As System.EventArgs) Handles ButtonItemDesignGallery.Click
+        ButtonItemDesignGallery.Expanded = True
+        ContextMenuStripDesignGallery.Show(ButtonItemDesignGallery.View, New Point(0, ButtonItemDesignGallery.View.Height))
+    End Sub
+
+    Private Sub ContextMenuStripDesignGallery_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles ContextMenuStripDesignGallery.Closed
+        ButtonItemDesignGallery.Expanded = False
     End Sub
 
     Private Sub DesignItem_Click(sender As Object, e As System.EventArgs)
         Dim view As UDocumentView = ActiveView()
-        ButtonItemDesignGallery.Expanded = False
         If view Is Nothing Then Exit Sub
-        view.AddDesignElement(CType(sender, ButtonItem).Text)
+        view.AddDesignElement(CType(sender, ToolStripMenuItem).Text)
         UpdateAllButtons()
     End Sub
 
@@ -418,7 +460,7 @@ Public Class FormWorkspace
         End Using
     End Sub
 
-    Private Sub MenuItemSave_Click(sender As Object, e As System.EventArgs) Handles MenuItemSave.Click, ButtonQatSave.Click
+    Private Sub MenuItemSave_Click(sender As Object, e As System.EventArgs) Handles MenuItemSave.Click, ButtonItemQatSave.Click
         Dim view As UDocumentView = ActiveView()
         If view IsNot Nothing Then view.Save()
     End Sub
@@ -435,6 +477,10 @@ Public Class FormWorkspace
 
     ''' <summary>The recent documents, newest first; files that are gone are dropped first.</summary>
     Private Sub MenuItemRecent_DropDownOpening(sender As Object, e As System.EventArgs) Handles MenuItemRecent.DropDownOpening
+        FillRecentDocuments()
+    End Sub
+
+    Private Sub FillRecentDocuments()
         RecentDocumentUtilities.CheckRecentDocuments()
         MenuItemRecent.DropDownItems.Clear()
         For i As Integer = 0 To AppSettings.RecentDocuments.Count - 1
@@ -455,7 +501,7 @@ Public Class FormWorkspace
         If view IsNot Nothing Then view.Print()
     End Sub
 
-    Private Sub MenuItemQuickPrint_Click(sender As Object, e As System.EventArgs) Handles MenuItemQuickPrint.Click, ButtonQatQuickPrint.Click
+    Private Sub MenuItemQuickPrint_Click(sender As Object, e As System.EventArgs) Handles MenuItemQuickPrint.Click, ButtonItemQatQuickPrint.Click
         PrintQuickDocument()
     End Sub
 
@@ -484,7 +530,7 @@ Public Class FormWorkspace
 
 #Region " Edit commands "
 
-    Private Sub MenuItemUndo_Click(sender As Object, e As System.EventArgs) Handles MenuItemUndo.Click, ButtonQatUndo.Click
+    Private Sub MenuItemUndo_Click(sender As Object, e As System.EventArgs) Handles MenuItemUndo.Click, ButtonItemQatUndo.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing OrElse view.UndoRedo.UndoStack.Count = 0 Then Exit Sub
         view.Undo()
@@ -493,7 +539,7 @@ Public Class FormWorkspace
         UpdateMoveButtons()
     End Sub
 
-    Private Sub MenuItemRedo_Click(sender As Object, e As System.EventArgs) Handles MenuItemRedo.Click, ButtonQatRedo.Click
+    Private Sub MenuItemRedo_Click(sender As Object, e As System.EventArgs) Handles MenuItemRedo.Click, ButtonItemQatRedo.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing OrElse view.UndoRedo.RedoStack.Count = 0 Then Exit Sub
         view.Redo()
@@ -609,17 +655,17 @@ Public Class FormWorkspace
     Public Sub UpdateQatUndoButtons()
         Dim view As UDocumentView = ActiveView()
         If view IsNot Nothing AndAlso view.UndoRedo.UndoStack.Count > 0 Then view.DocumentIsChanged = True
-        ButtonQatUndo.Enabled = view IsNot Nothing AndAlso view.UndoRedo.UndoStack.Count > 0
-        ButtonQatRedo.Enabled = view IsNot Nothing AndAlso view.UndoRedo.RedoStack.Count > 0
-        MenuItemUndo.Enabled = ButtonQatUndo.Enabled
-        MenuItemRedo.Enabled = ButtonQatRedo.Enabled
+        ButtonItemQatUndo.Enabled = view IsNot Nothing AndAlso view.UndoRedo.UndoStack.Count > 0
+        ButtonItemQatRedo.Enabled = view IsNot Nothing AndAlso view.UndoRedo.RedoStack.Count > 0
+        MenuItemUndo.Enabled = ButtonItemQatUndo.Enabled
+        MenuItemRedo.Enabled = ButtonItemQatRedo.Enabled
         UpdateQatSaveButtons()
     End Sub
 
     ''' <summary>Save is enabled while the active document has unsaved changes.</summary>
     Public Sub UpdateQatSaveButtons()
         Dim view As UDocumentView = ActiveView()
-        ButtonQatSave.Enabled = view IsNot Nothing AndAlso view.DocumentIsChanged
+        ButtonItemQatSave.Enabled = view IsNot Nothing AndAlso view.DocumentIsChanged
     End Sub
 
 #End Region
