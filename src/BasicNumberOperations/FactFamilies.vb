@@ -4,7 +4,6 @@ Imports ZallaLor.MathResourceStudio6.MyCollections.Shuffle
 Imports ZallaLor.MathResourceStudio6.MyMath
 Imports System.ComponentModel
 Imports System.Drawing
-Imports System.Windows.Forms
 Imports System.Xml
 Imports System.Xml.XPath
 Imports VisualHint.SmartPropertyGrid

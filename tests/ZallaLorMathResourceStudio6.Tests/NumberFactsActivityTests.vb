@@ -1,0 +1,85 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' Number facts and operations activities, as a user takes them: chosen from the Activities menu,
+''' saved and opened again.
+''' </summary>
+Public Class NumberFactsActivityTests
+
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    ''' <summary>The Sections part of a saved document: everything the exercises are.</summary>
+    Private Shared Function SavedSections(view As UDocumentView, filePath As String) As String
+        view.FilePath = filePath
+        Assert.True(CBool(GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)))
+        Dim text As String = File.ReadAllText(filePath)
+        Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
+    End Function
+
+    ''' <summary>
+    ''' The activity's menu entry puts its exercises on the page; the saved document opens with the
+    ''' same exercises and settings.
+    ''' </summary>
+    <Theory>
+    <InlineData("Quick Facts", "QuickFacts")>
+    <InlineData("Basic Multiplication", "BasicMultiplication")>
+    <InlineData("Basic Division", "BasicDivision")>
+    <InlineData("Mixed Basic Operations", "MixedBasicOps")>
+    <InlineData("Multiple Operations: Addition Subtraction", "AdditionSubtraction")>
+    <InlineData("Advanced Addition", "AdvancedAddition")>
+    <InlineData("Advanced Subtraction", "AdvancedSubtraction")>
+    <InlineData("Advanced Multiplication", "AdvancedMultiplication")>
+    <InlineData("Advanced Division", "AdvancedDivision")>
+    <InlineData("Advanced Division - Remainders", "AdvancedDivisionRemainders")>
+    <InlineData("Multiple Addends", "MultipleAddends")>
+    <InlineData("Multiple Operations", "AdvancedOps.MultipleOperations")>
+    <InlineData("Circle Drills Addition", "CircleDrills.CircleDrillAddition")>
+    <InlineData("Circle Drills Subtraction", "CircleDrills.CircleDrillSubtraction")>
+    <InlineData("Circle Drills Multiplication", "CircleDrills.CircleDrillMultiplication")>
+    <InlineData("Circle Drills Division", "CircleDrills.CircleDrillDivision")>
+    <InlineData("Fact Families", "BasicNumberOperations.FactFamilies")>
+    <InlineData("Input Output", "InputOutput")>
+    <InlineData("Magic Squares", "MagicSquares")>
+    Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act8-" & elementName & ".mrd")
+        Try
+            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+            Application.DoEvents()
+
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim added As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+            Dim saved As String = SavedSections(view, filePath)
+
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Dim opened As UDocumentView = SelectedView(workspace)
+            Assert.NotSame(view, opened)
+            Assert.Equal(added.Items.Count, opened.DocumentData.Sections(0).DataElements(0).Items.Count)
+            Assert.Equal(saved, SavedSections(opened, filePath))
+        Finally
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
+End Class
