@@ -1,6 +1,7 @@
 Imports System.IO
 
-Module Utilities
+Namespace MyMath
+Partial Module Utilities
     ''' <summary>
     ''' Shared by Pause and PauseForEvents, so only one of them may be waiting at a time.
     ''' </summary>
@@ -978,3 +979,4 @@ Module Utilities
     End Sub 'DrawHatchBackgroundRounded
 
 End Module
+End Namespace

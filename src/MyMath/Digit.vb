@@ -1,3 +1,4 @@
+Namespace MyMath
 ''' <summary>
 ''' One character of a formatted number. StringValue holds the character and PlaceValue holds
 ''' wording such as "3 tens". NumericValue is False for separators and the decimal point.
@@ -61,3 +62,4 @@ Public Class Digit
 
 #End Region
 End Class
+End Namespace
