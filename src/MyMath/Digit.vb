@@ -10,6 +10,7 @@ Public Class Digit
     Private _placeValue As String
     Private _numericValue As Boolean
     Private _selected As Boolean
+    Private _roundingDecimals As Integer
 
 #Region "Properties"
 
@@ -46,6 +47,18 @@ Public Class Digit
         End Get
         Set(ByVal value As Boolean)
             _selected = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' The decimals argument that rounds a number to this digit's place: 2 for hundredths, 0 for
+    ''' ones, -1 for tens.
+    ''' </summary>
+    Public Property RoundingDecimals() As Integer
+        Get
+            Return _roundingDecimals
+        End Get
+        Set(ByVal value As Integer)
+            _roundingDecimals = value
         End Set
     End Property
 #End Region

@@ -13,10 +13,6 @@ Partial Module Utilities
     ''' </summary>
     Private m_myTextBox As New TextBox
     Private m_myGraphics As Graphics = m_myTextBox.CreateGraphics
-    ''' <summary>
-    ''' One generator serves every caller, so results come from a single sequence.
-    ''' </summary>
-    Private m_myRandom As New Random
 
     ''' <summary>
     ''' Returns 0 to maxValue - 1.
