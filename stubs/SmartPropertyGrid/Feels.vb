@@ -50,6 +50,7 @@ Namespace VisualHint.SmartPropertyGrid
             _textBox.BorderStyle = BorderStyle.None
             _textBox.Multiline = multiline
             _textBox.Dock = DockStyle.Fill
+            _textBox.BackColor = grid.BackColor
             Controls.Add(_textBox)
             AddHandler _textBox.Validating, Sub(sender, e) e.Cancel = Not grid.CommitText(row, _textBox.Text)
             AddHandler _textBox.KeyDown, AddressOf TextBoxKeyDown
@@ -74,15 +75,27 @@ Namespace VisualHint.SmartPropertyGrid
             If Row.Value.ForeColor <> Color.Empty Then _textBox.ForeColor = Row.Value.ForeColor
         End Sub
 
-        ''' <summary>Adds a button at the right of the text box.</summary>
-        Protected Function AddButton(ByVal text As String) As Button
+        ''' <summary>
+        ''' Adds a button at the right of the text box (or to the given panel), showing text or,
+        ''' when arrow is Up or Down, a triangle pointing that way (Left: none).
+        ''' </summary>
+        Protected Function AddButton(ByVal text As String, Optional ByVal arrow As ArrowDirection = ArrowDirection.Left, Optional ByVal container As Control = Nothing) As Button
             Dim button As New Button
             button.Text = text
-            button.Dock = DockStyle.Right
-            button.Width = 22
+            If container Is Nothing Then button.Dock = DockStyle.Right
+            button.Width = If(text.Length > 0, 24, 18)
             button.FlatStyle = FlatStyle.Flat
             button.FlatAppearance.BorderSize = 0
-            Controls.Add(button)
+            button.BackColor = SystemColors.Control
+            If arrow <> ArrowDirection.Left Then
+                AddHandler button.Paint, Sub(sender, e)
+                                             Dim middle As Integer = button.Width \ 2
+                                             Dim tip As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, -2, 2)
+                                             Dim base As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, 2, -2)
+                                             e.Graphics.FillPolygon(Brushes.Black, New Point() {New Point(middle - 4, base), New Point(middle + 4, base), New Point(middle, tip)})
+                                         End Sub
+            End If
+            If container Is Nothing Then Controls.Add(button) Else container.Controls.Add(button)
             Return button
         End Function
     End Class
@@ -93,8 +106,16 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
             MyBase.New(grid, row, False)
-            Dim down As Button = AddButton("▼")
-            Dim up As Button = AddButton("▲")
+            Dim buttons As New Panel
+            buttons.Dock = DockStyle.Right
+            buttons.Width = 18
+            Controls.Add(buttons)
+            Dim up As Button = AddButton(String.Empty, ArrowDirection.Up, buttons)
+            Dim down As Button = AddButton(String.Empty, ArrowDirection.Down, buttons)
+            AddHandler buttons.Layout, Sub()
+                                           up.SetBounds(0, 0, buttons.Width, buttons.Height \ 2)
+                                           down.SetBounds(0, buttons.Height \ 2, buttons.Width, buttons.Height - buttons.Height \ 2)
+                                       End Sub
             AddHandler up.Click, Sub() grid.StepUpDown(row, PropertyUpDownEventArgs.UpDownButtons.Up, TextBox.Text)
             AddHandler down.Click, Sub() grid.StepUpDown(row, PropertyUpDownEventArgs.UpDownButtons.Down, TextBox.Text)
         End Sub
@@ -111,8 +132,9 @@ Namespace VisualHint.SmartPropertyGrid
             TextBox.ReadOnly = True
             Dim button As Button = AddButton("...")
             If grid.ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < grid.ImageList.Images.Count Then
-                button.Text = String.Empty
                 button.Image = grid.ImageList.Images(row.ImageIndex)
+                button.TextImageRelation = TextImageRelation.ImageBeforeText
+                button.Width = 44
             End If
             AddHandler button.Click, Sub() grid.ClickButton(row)
         End Sub
@@ -127,7 +149,12 @@ Namespace VisualHint.SmartPropertyGrid
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal editor As Drawing.Design.UITypeEditor)
             MyBase.New(grid, row, False)
             TextBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
-            Dim button As Button = AddButton(If(editor.GetEditStyle(row.Value) = Drawing.Design.UITypeEditorEditStyle.DropDown, "▼", "..."))
+            Dim button As Button
+            If editor.GetEditStyle(row.Value) = Drawing.Design.UITypeEditorEditStyle.DropDown Then
+                button = AddButton(String.Empty, ArrowDirection.Down)
+            Else
+                button = AddButton("...")
+            End If
             AddHandler button.Click, Sub() grid.RunEditor(row, editor)
         End Sub
     End Class

@@ -50,6 +50,7 @@ Namespace VisualHint.SmartPropertyGrid
             _rowsPanel.AutoScroll = True
             _commentPanel.Dock = DockStyle.Bottom
             _commentPanel.Padding = New Padding(4)
+            _commentPanel.BorderStyle = BorderStyle.FixedSingle
             _commentText.Dock = DockStyle.Fill
             _commentTitle.Dock = DockStyle.Top
             _commentTitle.Font = New Font(Font, FontStyle.Bold)
