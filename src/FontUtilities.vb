@@ -78,11 +78,31 @@ Public Module FontUtilities
     ''' Returns Nothing when the text does not read as a font.
     ''' </summary>
     Public Function GetFontFromPropertyString(ByVal propertyString As String) As Font
-        If String.IsNullOrEmpty(propertyString) Then Return Nothing
-        Dim parts As String() = propertyString.Split(New String() {", "}, StringSplitOptions.None)
+        Return ParseFontString(propertyString, CultureInfo.CurrentCulture)
+    End Function
+
+    ''' <summary>
+    ''' The text a font is saved as in XML files: "Name, Size, Style" with the size in the
+    ''' invariant culture, e.g. "Arial, 10.5, Bold, Italic". String.Empty for Nothing.
+    ''' </summary>
+    Public Function GetStringFromFont(ByVal font As Font) As String
+        If font Is Nothing Then Return String.Empty
+        Return font.Name & ", " & font.Size.ToString(CultureInfo.InvariantCulture) & ", " & font.Style.ToString
+    End Function
+
+    ''' <summary>
+    ''' Reads what GetStringFromFont wrote; Nothing when the text does not read as a font.
+    ''' </summary>
+    Public Function GetFontFromString(ByVal fontString As String) As Font
+        Return ParseFontString(fontString, CultureInfo.InvariantCulture)
+    End Function
+
+    Private Function ParseFontString(ByVal fontString As String, ByVal culture As CultureInfo) As Font
+        If String.IsNullOrEmpty(fontString) Then Return Nothing
+        Dim parts As String() = fontString.Split(New String() {", "}, StringSplitOptions.None)
         If parts.Length < 3 OrElse parts(0).Trim = String.Empty Then Return Nothing
         Dim size As Single
-        If Not Single.TryParse(parts(1).Trim, NumberStyles.Float, CultureInfo.CurrentCulture, size) OrElse size <= 0 Then Return Nothing
+        If Not Single.TryParse(parts(1).Trim, NumberStyles.Float, culture, size) OrElse size <= 0 Then Return Nothing
         Dim style As FontStyle
         If Not [Enum].TryParse(String.Join(", ", parts, 2, parts.Length - 2), True, style) Then Return Nothing
         Return New Font(parts(0).Trim, size, style)

@@ -36,11 +36,32 @@ Namespace MySystem
             For i As Integer = 0 To count - 1
                 Me.Items.Add(New Hint)
             Next
+            Me.ActivateRandomHints(Me.Items, count, hints)
+        End Sub
+
+        ''' <summary>
+        ''' As GetRandomHints for a counting table, whose first cell is always shown: it is the
+        ''' number the count starts from. The share of hints is drawn from the other cells.
+        ''' </summary>
+        Public Sub GetRandomCountingHints(ByVal count As Integer, ByVal hints As Enumerations.HintsEnumeration)
+            Me.Items.Clear()
+            For i As Integer = 0 To count - 1
+                Me.Items.Add(New Hint)
+            Next
+            If count = 0 Then Exit Sub
+            Me.Items(0).Active = True
+            Me.ActivateRandomHints(Me.Items.GetRange(1, count - 1), count - 1, hints)
+        End Sub
+
+        ''' <summary>
+        ''' Turns on count times the percentage (rounded) of the given hints, picked at random
+        ''' without repeats from the program's shared random generator.
+        ''' </summary>
+        Private Sub ActivateRandomHints(ByVal candidates As List(Of Hint), ByVal count As Integer, ByVal hints As Enumerations.HintsEnumeration)
             Dim level As Integer = CInt(hints)
             If level < 0 OrElse level >= HintPercentages.Length Then level = 0
             Dim activeCount As Integer = CInt(Math.Round(count * HintPercentages(level) / 100.0))
-            ' Picks cells without repeats: each pick is drawn from the cells still off.
-            Dim inactive As New List(Of Hint)(Me.Items)
+            Dim inactive As New List(Of Hint)(candidates)
             For i As Integer = 1 To activeCount
                 Dim pick As Integer = Utilities.GetNewRandom(inactive.Count)
                 inactive(pick).Active = True
