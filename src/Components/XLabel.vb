@@ -97,15 +97,17 @@ Namespace Components
         End Sub
 
         ''' <summary>
-        ''' The height of the text wrapped at the current Width, so set Width first.
+        ''' The height of the text wrapped at the current Width, so set Width first. Height gets it
+        ''' too.
         ''' </summary>
-        Public Sub CalculateHeight()
+        Public Function CalculateHeight() As Integer
             If Me.Font Is Nothing Then
                 Me.Height = 0
             Else
                 Me.Height = StringUtilities.GetStringHeight(Me.Text, Me.Font, Me.Width)
             End If
-        End Sub
+            Return Me.Height
+        End Function
 
         ''' <summary>
         ''' Width and ExactWidth both get the unpadded width of the text.
@@ -113,6 +115,14 @@ Namespace Components
         Public Sub CalculateExactWidth()
             Me.ExactWidth = CInt(StringUtilities.GetNonBufferedStringWidthAsSingle(Me.Text, Me.Font))
             Me.Width = Me.ExactWidth
+        End Sub
+
+        ''' <summary>
+        ''' Sets the font and colour; measure again afterwards.
+        ''' </summary>
+        Public Sub RefreshFormat(ByVal font As Font, ByVal color As Color)
+            Me.Font = font
+            Me.Color = color
         End Sub
 
         Public Sub ChangeFontToUnderlineStyle()
