@@ -1,5 +1,4 @@
 Imports ZallaLor.MathResourceStudio6.DocData
-Imports EventArgs = ZallaLor.MathResourceStudio6.EventArguments
 
 Partial Public Class UDocumentView
     Inherits System.Windows.Forms.UserControl
