@@ -83,3 +83,15 @@ Public Class EditorTests
     End Sub
 
 End Class
+
+Public Class ConverterTests
+
+    <Fact>
+    Public Sub ExercisesPerRowLimitedToAutoOneOrTwo()
+        Dim converter As New ZallaLor.MathResourceStudio6.Properties.TypeConverters.ConverterQuestionsPerRowLimited2()
+        Assert.Equal("Auto", converter.ConvertFromString(" auto"))
+        Assert.Equal("2", converter.ConvertFromString("2"))
+        Assert.Throws(Of ArgumentException)(Function() converter.ConvertFromString("3"))
+    End Sub
+
+End Class
