@@ -1,4 +1,5 @@
 Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.EventArguments
 
 Partial Public Class UDocumentView
     Inherits System.Windows.Forms.UserControl
@@ -158,28 +159,28 @@ Partial Public Class UDocumentView
 
 #Region " Property Grid Events "
 
-    Private Sub OnDocumentRefresh(ByVal sender As Object, ByVal e As EventArgs.MyEventArgs)
+    Private Sub OnDocumentRefresh(ByVal sender As Object, ByVal e As MyEventArgs)
         RefreshActiveElementAndBuild()
     End Sub
 
-    Private Sub OnChangePage(ByVal sender As Object, ByVal e As EventArgs.ChangePageEventArgs)
+    Private Sub OnChangePage(ByVal sender As Object, ByVal e As ChangePageEventArgs)
         If e.NextPage Then NavigateNext() Else NavigatePrevious()
     End Sub
 
-    Private Sub OnExerciseSetGenerate(ByVal sender As Object, ByVal e As EventArgs.MyEventArgs)
+    Private Sub OnExerciseSetGenerate(ByVal sender As Object, ByVal e As MyEventArgs)
         GenerateSet()
     End Sub
 
-    Private Sub OnExerciseSetUpdate(ByVal sender As Object, ByVal e As EventArgs.MyEventArgs)
+    Private Sub OnExerciseSetUpdate(ByVal sender As Object, ByVal e As MyEventArgs)
         UpdateSet()
     End Sub
 
-    Private Sub OnExerciseSetUpdateSecondary(ByVal sender As Object, ByVal e As EventArgs.MyEventArgs)
+    Private Sub OnExerciseSetUpdateSecondary(ByVal sender As Object, ByVal e As MyEventArgs)
         UpdateSetSecondary()
     End Sub
 
     ''' <summary>A grid button (font, editor...) was pressed: the selected element handles it.</summary>
-    Private Sub OnEdit(ByVal sender As Object, ByVal e As EventArgs.EditEventArgs)
+    Private Sub OnEdit(ByVal sender As Object, ByVal e As EditEventArgs)
         Dim activeSection As Section = AcquireActiveDataSection()
         If activeSection Is Nothing OrElse DocumentData.SelectedObject Is Nothing Then Return
         If DocumentData.SelectedObject.ObjectType = Enumerations.ObjectTypeEnumeration.Section Then Return
