@@ -22,7 +22,7 @@ Partial Public Class UDocumentView
     ''' <remarks></remarks>
     Public Function SaveDesignGroup() As Boolean
         Dim path As String
-        path = FileUtilities.AcquireZallaLornologiesDocumentsFolder() + "\Design Objects"
+        path = FileUtilities.AcquireValriTecDocumentsFolder() + "\Design Objects"
         ' Each failure to create the folder is reported and ends the save, so no file is written.
         If Not Directory.Exists(path) Then
             Try
@@ -112,7 +112,7 @@ Partial Public Class UDocumentView
 
     Private Sub DeleteDesignGroup(path As String)
         Dim designGroupsFolder As String
-        designGroupsFolder = FileUtilities.AcquireZallaLornologiesDocumentsFolder() + "\Design Objects"
+        designGroupsFolder = FileUtilities.AcquireValriTecDocumentsFolder() + "\Design Objects"
 
     End Sub
 
