@@ -1,5 +1,9 @@
 Imports ZallaLor.MathResourceStudio6.DocData
+<<<<<<< HEAD
 Imports ZallaLor.MathResourceStudio6.EventArguments
+=======
+Imports EventArgs = ZallaLor.MathResourceStudio6.EventArguments
+>>>>>>> components
 
 Partial Public Class UDocumentView
     Inherits System.Windows.Forms.UserControl
