@@ -440,7 +440,7 @@ Public Class FormWorkspace
     Private Sub MenuItemInsertDesignGroup_Click(sender As Object, e As System.EventArgs) Handles MenuItemInsertDesignGroup.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
-        Using dialog As New OpenFileDialog With {.Filter = "Design Groups (*.dsg)|*.dsg", .InitialDirectory = FileUtilities.AcquireZallaLornologiesDocumentsFolder() & "\Design Objects"}
+        Using dialog As New OpenFileDialog With {.Filter = "Design Groups (*.dsg)|*.dsg", .InitialDirectory = FileUtilities.AcquireValriTecDocumentsFolder() & "\Design Objects"}
             If dialog.ShowDialog(Me) = DialogResult.OK Then view.LoadDesignGroup(dialog.FileName)
         End Using
         UpdateAllButtons()
