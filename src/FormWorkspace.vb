@@ -168,6 +168,11 @@ Public Class FormWorkspace
         AppSettings = New MyApplicationSettings
         AppSettings.Numbering = New NumberingProperties
         AppSettings.ReadProperties()
+        With AppSettings.MyLocationSize.AppWindowLocationSize
+            StartPosition = FormStartPosition.Manual
+            Bounds = New Rectangle(.Left, .Top, .Width, .Height)
+            If .WindowState = FormWindowState.Maximized Then WindowState = FormWindowState.Maximized
+        End With
 
         _setReferences.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetReferences.xml"))
         LoadActivityList()
@@ -206,7 +211,7 @@ Public Class FormWorkspace
 
     ''' <summary>
     ''' Each document may cancel the close (unsaved changes); otherwise its item options are saved
-    ''' and the settings are written.
+    ''' and the settings are written, with the window's place and size.
     ''' </summary>
     Private Sub FormWorkspace_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         For Each view As UDocumentView In DocumentViews()
@@ -218,6 +223,12 @@ Public Class FormWorkspace
         For Each view As UDocumentView In DocumentViews()
             view.Close()
         Next
+        With AppSettings.MyLocationSize.AppWindowLocationSize
+            .WindowState = WindowState
+            If WindowState = FormWindowState.Normal Then
+                .Left = Left : .Top = Top : .Width = Width : .Height = Height
+            End If
+        End With
         If Not BlockSaveAppSettings Then AppSettings.WriteProperties()
     End Sub
 
