@@ -1,9 +1,5 @@
 Imports ZallaLor.MathResourceStudio6.DocData
-<<<<<<< HEAD
 Imports ZallaLor.MathResourceStudio6.EventArguments
-=======
-Imports EventArgs = ZallaLor.MathResourceStudio6.EventArguments
->>>>>>> components
 
 Partial Public Class UDocumentView
     Inherits System.Windows.Forms.UserControl
