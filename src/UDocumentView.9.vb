@@ -7,8 +7,7 @@ Partial Public Class UDocumentView
 #Region " Refresh and Build "
 
     ''' <summary>
-    ''' Refreshes every element and rebuilds the pages. A user change: it goes on the undo stack
-    ''' and marks the document as changed.
+    ''' Refreshes every element and rebuilds the pages. A user change: it goes on the undo stack.
     ''' </summary>
     Friend Sub RefreshAllElementsAndBuild()
         NumberExercises()
@@ -36,10 +35,17 @@ Partial Public Class UDocumentView
         BuildAfterChange()
     End Sub
 
+    ''' <summary>
+    ''' The builds made while a saved document is being opened are not changes: the opened document
+    ''' becomes the state that undo returns to.
+    ''' </summary>
     Private Sub BuildAfterChange()
         BuildDocument()
-        DocumentIsChanged = True
-        AddUndo()
+        If OpeningSavedDocument Then
+            UndoRedo.SetCurrent(DocumentData)
+        Else
+            AddUndo()
+        End If
     End Sub
 
     ''' <summary>

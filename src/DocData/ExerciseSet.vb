@@ -24,7 +24,6 @@ Public MustInherit Class ExerciseSet
 #Region "Constructors"
     Protected Sub New()
         ElementType = Enumerations.ElementTypeEnumeration.ExerciseSet
-        IsActiveActivity = True
     End Sub
 #End Region
 
