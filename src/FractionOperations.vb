@@ -225,7 +225,7 @@ Public MustInherit Class FractionOperations
   ''' target is returned in place of a new instance. A Nothing target throws
   ''' ArgumentNullException.
   ''' </summary>
-  Public Function Clone(ByVal clonedExerciseSet As FractionOperations) As FractionOperations
+  Public Overloads Function Clone(ByVal clonedExerciseSet As FractionOperations) As FractionOperations
 
     If clonedExerciseSet Is Nothing Then
       Throw New ArgumentNullException("clonedExerciseSet")
