@@ -1,6 +1,7 @@
 Imports System.IO
 
-Module Utilities
+Namespace MyMath
+Partial Module Utilities
     ''' <summary>
     ''' Shared by Pause and PauseForEvents, so only one of them may be waiting at a time.
     ''' </summary>
@@ -12,10 +13,6 @@ Module Utilities
     ''' </summary>
     Private m_myTextBox As New TextBox
     Private m_myGraphics As Graphics = m_myTextBox.CreateGraphics
-    ''' <summary>
-    ''' One generator serves every caller, so results come from a single sequence.
-    ''' </summary>
-    Private m_myRandom As New Random
 
     ''' <summary>
     ''' Returns 0 to maxValue - 1.
@@ -978,3 +975,4 @@ Module Utilities
     End Sub 'DrawHatchBackgroundRounded
 
 End Module
+End Namespace
