@@ -171,7 +171,7 @@ Public MustInherit Class AdvancedOperationsExercise
     ''' one. The target receives clones of the labels, lines, number group and exercise number, then
     ''' is returned.
     ''' </summary>
-    Public Function Clone(ByVal clonedExercise As AdvancedOperationsExercise) As AdvancedOperationsExercise
+    Public Overloads Function Clone(ByVal clonedExercise As AdvancedOperationsExercise) As AdvancedOperationsExercise
         If clonedExercise Is Nothing Then Throw New ArgumentNullException("clonedExercise")
         clonedExercise._labels = CType(Me._labels.Clone, XLabelCollection)
         clonedExercise._lines = CType(Me._lines.Clone, XLineCollection)
