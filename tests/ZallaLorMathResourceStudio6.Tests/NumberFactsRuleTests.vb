@@ -1,0 +1,194 @@
+Imports System.Text
+Imports System.Xml
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.AdvancedOps
+Imports ZallaLor.MathResourceStudio6.BasicNumberOperations
+Imports ZallaLor.MathResourceStudio6.Enumerations
+
+''' <summary>
+''' The rules the number facts and operations activities keep when they make exercises.
+''' </summary>
+Public Class NumberFactsRuleTests
+
+    Private Shared Function Values(group As MyMath.NumberGroup) As Long()
+        Return group.Numbers.Cast(Of MyMath.Number)().Select(Function(n) n.GeneratedValue).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub BasicDivisionDividesEvenlyWithinTheDivisorAndQuotientRanges()
+        Dim division As New BasicDivision With {.NumberOfExercises = 30}
+        division.Divisor.RangeLow = 2 : division.Divisor.RangeHigh = 5
+        division.Quotient.RangeLow = 6 : division.Quotient.RangeHigh = 9
+        division.GenerateNewData()
+        division.CreateExercises()
+        Assert.Equal(30, division.NumberSet.Groups.Count)
+        For Each exercise As BasicDivisionExercise In division.Items
+            Dim pair As Long() = Values(exercise.NumberGroup)
+            Assert.InRange(pair(0), 2, 5)
+            Assert.Equal(0, pair(1) Mod pair(0))
+            Assert.InRange(pair(1) \ pair(0), 6, 9)
+            Assert.Equal(CDec(pair(1) \ pair(0)), exercise.NumberGroup.Solution.DecimalValue)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub BasicMultiplicationKeepsItsRangesAndALowAboveTheHighGivesTheHigh()
+        Dim multiplication As New BasicMultiplication With {.NumberOfExercises = 20}
+        multiplication.Multiplicand.RangeLow = 3 : multiplication.Multiplicand.RangeHigh = 7
+        multiplication.Multiplier.RangeLow = 9 : multiplication.Multiplier.RangeHigh = 4
+        multiplication.GenerateNewData()
+        multiplication.CreateExercises()
+        For Each exercise As BasicMultiplicationExercise In multiplication.Items
+            Dim pair As Long() = Values(exercise.NumberGroup)
+            Assert.InRange(pair(0), 3, 7)
+            Assert.Equal(4L, pair(1))
+            Assert.Equal(CDec(pair(0) * pair(1)), exercise.NumberGroup.Solution.DecimalValue)
+        Next
+        ' Only five different pairs exist for twenty exercises: the rest are counted as repeats.
+        Assert.True(multiplication.ShowDuplicates)
+    End Sub
+
+    <Fact>
+    Public Sub MixedBasicOpsKeepsSubtractionDifferencesWithinTheLimits()
+        Dim mixed As New MixedBasicOps With {.NumberOfExercises = 25, .Operation = MixedBasicOpsEnumerations.Subtraction}
+        mixed.Minuend.RangeLow = 10 : mixed.Minuend.RangeHigh = 40
+        mixed.Subtrahend.RangeLow = 1 : mixed.Subtrahend.RangeHigh = 40
+        mixed.LimitDifferences.Limit = True
+        mixed.LimitDifferences.MinimumDifference = 3
+        mixed.LimitDifferences.MaximumDifference = 8
+        mixed.GenerateNewData()
+        For Each group As MyMath.NumberGroup In mixed.NumberSet.Groups
+            Assert.Equal(1, group.Operation)
+            Dim pair As Long() = Values(group)
+            Assert.InRange(pair(0) - pair(1), 3, 8)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub QuickFactsTakeTheirValuesFromTheListsAndDivideEvenly()
+        Dim facts As New QuickFacts With {.NumberOfExercises = 20, .FirstValue = "2|3|4", .SecondValue = "5|6",
+                                          .Operation = QuickFactsOperationEnumerations.Subtraction Or QuickFactsOperationEnumerations.Division}
+        facts.GenerateNewData()
+        Assert.Equal(20, facts.ValueSets.Count)
+        For Each valueSet As QuickFactsValueSet In facts.ValueSets
+            valueSet.CalculateSolution()
+            If valueSet.Operation = QuickFactsOperationEnumeration.Division Then
+                Assert.Contains(valueSet.SecondValue, {5, 6})
+                Assert.Equal(valueSet.FirstValue, valueSet.Solution * valueSet.SecondValue)
+                Assert.Contains(valueSet.Solution, {2, 3, 4})
+            Else
+                ' No first value reaches the second values: the last pair tried is kept.
+                Assert.Equal(QuickFactsOperationEnumeration.Subtraction, valueSet.Operation)
+                Assert.Equal(valueSet.FirstValue - valueSet.SecondValue, valueSet.Solution)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The value sets of a fact-family set, read from what it saves.</summary>
+    Private Shared Function SavedFamilies(families As FactFamilies) As List(Of Integer())
+        Dim text As New StringBuilder
+        Using stringWriter As New IO.StringWriter(text), writer As New XmlTextWriter(stringWriter)
+            families.WriteElement(writer)
+        End Using
+        Dim document As New XmlDocument
+        document.LoadXml(text.ToString())
+        Return document.GetElementsByTagName("valueSet").Cast(Of XmlElement)().Select(
+            Function(e) New Integer() {CInt(e("factFamilyType").InnerText), CInt(e("value1").InnerText), CInt(e("value2").InnerText), CInt(e("valueResult").InnerText)}).ToList()
+    End Function
+
+    <Fact>
+    Public Sub FactFamiliesJoinTheirTwoValuesByTheChosenOperation()
+        Dim families As New FactFamilies With {.NumberOfExercises = 6, .Operation = FactFamiliesOperationEnumerations.MultiplicationDivision,
+                                               .FirstValueRangeLow = 2, .FirstValueRangeHigh = 9, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
+        families.GenerateNewData()
+        Dim saved As List(Of Integer()) = SavedFamilies(families)
+        Assert.Equal(6, saved.Count)
+        For Each family As Integer() In saved
+            Assert.Equal(1, family(0))
+            Assert.InRange(family(1), 2, 9)
+            Assert.InRange(family(2), 2, 9)
+            Assert.Equal(family(1) * family(2), family(3))
+        Next
+
+        ' With no operation chosen the families are of addition and subtraction.
+        families.Operation = CType(0, FactFamiliesOperationEnumerations)
+        families.GenerateNewData()
+        Assert.All(SavedFamilies(families), Sub(family) Assert.Equal(New Integer() {0, family(1), family(2), family(1) + family(2)}, family))
+    End Sub
+
+    <Fact>
+    Public Sub InputOutputTablesFollowOneRuleWithWholeQuotients()
+        Dim tables As New InputOutput With {.NumberOfExercises = 8, .Operation = InputOutputOperationEnumerations.Division,
+                                            .FirstValueRangeLow = 1, .FirstValueRangeHigh = 12, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
+        tables.GenerateNewData()
+        Dim text As New StringBuilder
+        Using stringWriter As New IO.StringWriter(text), writer As New XmlTextWriter(stringWriter)
+            tables.WriteElement(writer)
+        End Using
+        Dim document As New XmlDocument
+        document.LoadXml(text.ToString())
+        Dim tablesSaved As IEnumerable(Of XmlElement) = document.GetElementsByTagName("inputOutputValues").Cast(Of XmlElement)()
+        Assert.Equal(8, tablesSaved.Count())
+        For Each table As XmlElement In tablesSaved
+            Dim rows As List(Of Integer()) = table.ChildNodes.Cast(Of XmlElement)().Select(
+                Function(e) New Integer() {CInt(e("input1").InnerText), CInt(e("input2").InnerText), CInt(e("output").InnerText)}).ToList()
+            Assert.Equal(4, rows.Count)
+            ' One divisor for the whole table; every input is a multiple of it.
+            Assert.Single(rows.Select(Function(r) r(1)).Distinct())
+            For Each row As Integer() In rows
+                Assert.InRange(row(1), 2, 9)
+                Assert.Equal(row(0), row(2) * row(1))
+                Assert.InRange(row(2), 1, 12)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MagicSquaresHaveEveryLineAddUpToTheMagicNumber()
+        For Each size As MagicSquaresSizeEnumeration In {MagicSquaresSizeEnumeration.ThreeXThree, MagicSquaresSizeEnumeration.FourXFour}
+            Dim squares As New MagicSquares With {.NumberOfExercises = 5, .SquareSize = size, .BaseRangeLow = -5, .BaseRangeHigh = 20, .IncrementRangeLow = 1, .IncrementRangeHigh = 4}
+            squares.GenerateNewData()
+            Dim side As Integer = If(size = MagicSquaresSizeEnumeration.ThreeXThree, 3, 4)
+            For Each square As MagicSquaresValueSet In squares.ValueSets
+                square.CalculateSolution()
+                Dim cell As Func(Of Integer, Integer, Integer) = Function(row, column) square.Numbers(row * side + column).Value
+                For i As Integer = 0 To side - 1
+                    Dim line As Integer = i
+                    Assert.Equal(square.MagicNumber, Enumerable.Range(0, side).Sum(Function(c) cell(line, c)))
+                    Assert.Equal(square.MagicNumber, Enumerable.Range(0, side).Sum(Function(r) cell(r, line)))
+                Next
+                Assert.Equal(square.MagicNumber, Enumerable.Range(0, side).Sum(Function(d) cell(d, d)))
+                Assert.Equal(square.MagicNumber, Enumerable.Range(0, side).Sum(Function(d) cell(d, side - 1 - d)))
+                Assert.Equal(side * side, square.Numbers.Cast(Of MagicSquaresNumber)().Select(Function(n) n.Value).Distinct().Count())
+            Next
+        Next
+    End Sub
+
+    ''' <summary>A question typed as the exercise editor takes it, solved.</summary>
+    Private Shared Function Solve(text As String, maxDecimalPlaces As Integer) As String
+        Dim expression As New MultipleOperationsExpression With {.MaxDecimalPlaces = maxDecimalPlaces}
+        expression.AddParseComponents(MultipleOperationsEditor.ParseText(text))
+        expression.Process()
+        Return expression.Solution
+    End Function
+
+    <Fact>
+    Public Sub MultipleOperationsFollowTheOrderOfOperations()
+        Assert.Equal("98", Solve("2*(3+4)^2", 3))
+        Assert.Equal("14", Solve("2+3*4", 3))
+        Assert.Equal("-7", Solve("-3-[8/2]", 3))
+        Assert.Equal((3.33D).ToString("0.00", Globalization.CultureInfo.CurrentCulture), Solve("10/3", 2))
+        Assert.Equal("Invalid Expression", Solve("5/(2-2)", 3))
+        Assert.Null(MultipleOperationsEditor.ParseText("2+x"))
+    End Sub
+
+    <Fact>
+    Public Sub CircleDrillDivisionRingsHoldWholeMultiplesOfTheTarget()
+        Dim drill As New CircleDrills.CircleDrillValueSet With {.Target = 4, .Operation = 3}
+        drill.AddValues(New List(Of Decimal) From {3D, 7D})
+        drill.CalculateSolution()
+        Assert.Equal({"12", "28"}, {drill.AcquireValue(0), drill.AcquireValue(1)})
+        Assert.Equal({"3", "7"}, {drill.AcquireSolution(0), drill.AcquireSolution(1)})
+    End Sub
+
+End Class
