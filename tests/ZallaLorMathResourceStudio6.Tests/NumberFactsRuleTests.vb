@@ -65,6 +65,24 @@ Public Class NumberFactsRuleTests
     End Sub
 
     <Fact>
+    Public Sub AdditionSubtractionKeepsOneAddendFirstAndNeverGoesBelowZero()
+        Dim sums As New AdditionSubtraction With {.NumberOfExercises = 15, .NumberOfValues = "4", .NumberOfSubtrahends = "4", .RangeLow = 1, .RangeHigh = 9}
+        sums.GenerateNewData()
+        For Each group As MyMath.NumberGroup In sums.NumberSet.Groups
+            Dim numbers As List(Of MyMath.Number) = group.Numbers.Cast(Of MyMath.Number)().ToList()
+            Assert.Equal(4, numbers.Count)
+            Assert.Equal(MyMath.NumberTypeEnumeration.Addition, numbers(0).NumberType)
+            ' Four subtrahends of four values leave three.
+            Assert.Equal(3, numbers.Where(Function(n) n.NumberType = MyMath.NumberTypeEnumeration.Subtraction).Count())
+            Dim total As Long
+            For Each number As MyMath.Number In numbers
+                total += If(number.NumberType = MyMath.NumberTypeEnumeration.Subtraction, -number.GeneratedValue, number.GeneratedValue)
+                Assert.True(total >= 0)
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub QuickFactsTakeTheirValuesFromTheListsAndDivideEvenly()
         Dim facts As New QuickFacts With {.NumberOfExercises = 20, .FirstValue = "2|3|4", .SecondValue = "5|6",
                                           .Operation = QuickFactsOperationEnumerations.Subtraction Or QuickFactsOperationEnumerations.Division}
