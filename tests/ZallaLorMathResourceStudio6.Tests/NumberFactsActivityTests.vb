@@ -10,7 +10,8 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' </summary>
 Public Class NumberFactsActivityTests
 
-    Private Shared Function StartWorkspace() As FormWorkspace
+    ''' <summary>Shows My.Forms.FormWorkspace, which loads the settings every activity reads.</summary>
+    Friend Shared Function StartWorkspace() As FormWorkspace
         Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
         Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)

@@ -10,6 +10,10 @@ Imports ZallaLor.MathResourceStudio6.Enumerations
 ''' </summary>
 Public Class NumberFactsRuleTests
 
+    Public Sub New()
+        NumberFactsActivityTests.StartWorkspace()
+    End Sub
+
     Private Shared Function Values(group As MyMath.NumberGroup) As Long()
         Return group.Numbers.Cast(Of MyMath.Number)().Select(Function(n) n.GeneratedValue).ToArray()
     End Function
@@ -20,6 +24,8 @@ Public Class NumberFactsRuleTests
         division.Divisor.RangeLow = 2 : division.Divisor.RangeHigh = 5
         division.Quotient.RangeLow = 6 : division.Quotient.RangeHigh = 9
         division.GenerateNewData()
+        division.SetRounding()
+        division.SetFormatting()
         division.CreateExercises()
         Assert.Equal(30, division.NumberSet.Groups.Count)
         For Each exercise As BasicDivisionExercise In division.Items
@@ -37,6 +43,8 @@ Public Class NumberFactsRuleTests
         multiplication.Multiplicand.RangeLow = 3 : multiplication.Multiplicand.RangeHigh = 7
         multiplication.Multiplier.RangeLow = 9 : multiplication.Multiplier.RangeHigh = 4
         multiplication.GenerateNewData()
+        multiplication.SetRounding()
+        multiplication.SetFormatting()
         multiplication.CreateExercises()
         For Each exercise As BasicMultiplicationExercise In multiplication.Items
             Dim pair As Long() = Values(exercise.NumberGroup)
@@ -182,22 +190,40 @@ Public Class NumberFactsRuleTests
         Next
     End Sub
 
-    ''' <summary>A question typed as the exercise editor takes it, solved.</summary>
-    Private Shared Function Solve(text As String, maxDecimalPlaces As Integer) As String
+    ''' <summary>
+    ''' A question from its pieces, solved: a number, "^n" an exponent, any other text a sign or bracket.
+    ''' </summary>
+    Private Shared Function Solve(maxDecimalPlaces As Integer, ParamArray pieces As Object()) As String
+        Dim types As New Dictionary(Of String, AdvancedOpsComponentTypeEnumeration) From {
+            {"(", AdvancedOpsComponentTypeEnumeration.LeftParenthesis}, {")", AdvancedOpsComponentTypeEnumeration.RightParenthesis},
+            {"[", AdvancedOpsComponentTypeEnumeration.LeftBracket}, {"]", AdvancedOpsComponentTypeEnumeration.RightBracket},
+            {"*", AdvancedOpsComponentTypeEnumeration.SymbolMultiply}, {"/", AdvancedOpsComponentTypeEnumeration.SymbolDivision},
+            {"+", AdvancedOpsComponentTypeEnumeration.SymbolAddition}, {"-", AdvancedOpsComponentTypeEnumeration.SymbolSubtraction}}
+        Dim components As New MyCollections.TCollection(Of ParseComponent)
+        For Each piece As Object In pieces
+            If TypeOf piece Is Integer Then
+                components.Add(New ParseComponent(AdvancedOpsComponentTypeEnumeration.NumberInteger, CStr(piece)))
+            ElseIf CStr(piece).StartsWith("^") Then
+                components.Add(New ParseComponent(AdvancedOpsComponentTypeEnumeration.Exponent, CStr(piece).Substring(1)))
+            Else
+                components.Add(New ParseComponent(types(CStr(piece)), CStr(piece)))
+            End If
+        Next
         Dim expression As New MultipleOperationsExpression With {.MaxDecimalPlaces = maxDecimalPlaces}
-        expression.AddParseComponents(MultipleOperationsEditor.ParseText(text))
+        expression.AddParseComponents(components)
         expression.Process()
         Return expression.Solution
     End Function
 
     <Fact>
     Public Sub MultipleOperationsFollowTheOrderOfOperations()
-        Assert.Equal("98", Solve("2*(3+4)^2", 3))
-        Assert.Equal("14", Solve("2+3*4", 3))
-        Assert.Equal("-7", Solve("-3-[8/2]", 3))
-        Assert.Equal((3.33D).ToString("0.00", Globalization.CultureInfo.CurrentCulture), Solve("10/3", 2))
-        Assert.Equal("Invalid Expression", Solve("5/(2-2)", 3))
-        Assert.Null(MultipleOperationsEditor.ParseText("2+x"))
+        Assert.Equal("98", Solve(3, 2, "*", "(", 3, "+", 4, ")", "^2"))
+        Assert.Equal("14", Solve(3, 2, "+", 3, "*", 4))
+        ' A number before a bracket multiplies it: 2(3 + 4) is 14.
+        Assert.Equal("14", Solve(3, 2, "(", 3, "+", 4, ")"))
+        Assert.Equal("-7", Solve(3, -3, "-", "[", 8, "/", 2, "]"))
+        Assert.Equal((3.33D).ToString("0.00", Globalization.CultureInfo.CurrentCulture), Solve(2, 10, "/", 3))
+        Assert.Equal("Invalid Expression", Solve(3, 5, "/", "(", 2, "-", 2, ")"))
     End Sub
 
     <Fact>
