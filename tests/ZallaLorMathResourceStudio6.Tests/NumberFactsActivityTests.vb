@@ -25,10 +25,11 @@ Public Class NumberFactsActivityTests
         Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
     End Function
 
-    ''' <summary>The Sections part of a saved document: everything the exercises are.</summary>
+    ''' <summary>The Sections part of the document as the view saves it: everything the exercises are.</summary>
     Private Shared Function SavedSections(view As UDocumentView, filePath As String) As String
-        view.FilePath = filePath
-        Assert.True(CBool(GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)))
+        Using stream As FileStream = File.Create(filePath)
+            Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+        End Using
         Dim text As String = File.ReadAllText(filePath)
         Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
     End Function
