@@ -503,6 +503,7 @@ Namespace AdvancedOps
     Private Sub LoadExpressionsDisplay()
       For Each expr As MultipleOperationsExpression In Me.Expressions
         expr.MaxDecimalPlaces = CInt(Me.MaxDecimalPlaces.Substring(0, 1))
+        expr.MultiplicationFormat = Utilities.BooleanToInteger(Me.UseDotForMultiplication)
         expr.SetDisplayValue()
       Next
 

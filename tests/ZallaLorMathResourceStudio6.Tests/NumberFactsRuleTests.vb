@@ -227,6 +227,21 @@ Public Class NumberFactsRuleTests
     End Sub
 
     <Fact>
+    Public Sub MultipleOperationsUpdateShowsTheChosenMultiplicationSign()
+        Dim operations As New MultipleOperations With {.NumberOfExercises = 6}
+        Dim signs As Func(Of List(Of String)) = Function() operations.Expressions.Cast(Of MultipleOperationsExpression)().SelectMany(
+            Function(e) e.DisplayComponents.Cast(Of DisplayComponent)()).Where(
+            Function(c) c.DisplayType = AdvancedOpsComponentTypeEnumeration.SymbolMultiply).Select(Function(c) c.Value).ToList()
+        operations.ExerciseSetGenerate()
+        Dim cross As String = signs().First()
+        ' The option's row updates the set: same numbers, the dot for every product.
+        operations.UseDotForMultiplication = True
+        operations.ExerciseSetUpdate()
+        Assert.Single(signs().Distinct())
+        Assert.NotEqual(cross, signs().First())
+    End Sub
+
+    <Fact>
     Public Sub CircleDrillDivisionRingsHoldWholeMultiplesOfTheTarget()
         Dim drill As New CircleDrills.CircleDrillValueSet With {.Target = 4, .Operation = 3}
         drill.AddValues(New List(Of Decimal) From {3D, 7D})
