@@ -1,4 +1,6 @@
 Imports System.Collections.ObjectModel
+Imports System.Xml
+Imports System.Xml.XPath
 
 Namespace MyCollections
     ''' <summary>
@@ -37,6 +39,42 @@ Namespace MyCollections
                 If disposable IsNot Nothing Then disposable.Dispose()
             Next
             Clear()
+        End Sub
+
+        ''' <summary>
+        ''' Writes the elements (each an IWriteRead) inside one element named elementName.
+        ''' </summary>
+        Public Function WriteXml(ByVal writer As XmlTextWriter, ByVal elementName As String) As XmlTextWriter
+            writer.WriteStartElement(elementName)
+            For Each element As T In Me
+                DirectCast(element, IWriteRead).WriteXml(writer)
+            Next
+            writer.WriteEndElement()
+            Return writer
+        End Function
+
+        ''' <summary>
+        ''' Adds one element per child of the element named elementName, which is the current node
+        ''' or a child of it. Each is created from typeName, the class name under the root
+        ''' namespace ("Money.CurrencyUnit"), and reads itself.
+        ''' </summary>
+        Public Sub ReadXml(ByVal iterator As XPathNodeIterator, ByVal elementName As String, ByVal typeName As String)
+            Dim collectionNode As XPathNavigator = iterator.Current.Clone()
+            If collectionNode.Name <> elementName Then
+                Dim found As XPathNodeIterator = collectionNode.SelectChildren(elementName, String.Empty)
+                If Not found.MoveNext() Then Exit Sub
+                collectionNode = found.Current.Clone()
+            End If
+            Dim elementType As Type = GetType(TCollection(Of T)).Assembly.GetType("ZallaLor.MathResourceStudio6." & typeName, True)
+            Dim children As XPathNodeIterator = collectionNode.SelectChildren(XPathNodeType.Element)
+            While children.MoveNext()
+                Dim element As Object = Activator.CreateInstance(elementType)
+                ' The element reads from its own iterator, so it cannot move this loop on.
+                Dim elementIterator As XPathNodeIterator = children.Current.Select(".")
+                elementIterator.MoveNext()
+                DirectCast(element, IWriteRead).ReadXml(elementIterator)
+                Add(DirectCast(element, T))
+            End While
         End Sub
 
 #End Region

@@ -15,13 +15,13 @@ Namespace MyMath
 
 #Region "Properties"
 
-        Public ReadOnly Property Low() As Long
+        Public ReadOnly Property Min() As Long
             Get
                 Return _low
             End Get
         End Property
 
-        Public ReadOnly Property High() As Long
+        Public ReadOnly Property Max() As Long
             Get
                 Return _high
             End Get

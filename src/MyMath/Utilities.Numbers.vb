@@ -54,8 +54,8 @@ Namespace MyMath
         Public Function GetRandomLong(ByVal minValue As Long, ByVal maxValue As Long, ByVal distribution As DistributionEnumeration, ByVal ranges As TCollection(Of DigitRange)) As Long
             If distribution = DistributionEnumeration.Balanced AndAlso ranges IsNot Nothing AndAlso ranges.Count > 0 Then
                 Dim range As DigitRange = ranges(m_myRandom.Next(ranges.Count))
-                minValue = range.Low
-                maxValue = range.High
+                minValue = range.Min
+                maxValue = range.Max
             End If
             Return minValue + CLng(Math.Floor(m_myRandom.NextDouble() * (maxValue - minValue + 1)))
         End Function
