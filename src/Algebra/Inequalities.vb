@@ -532,7 +532,7 @@ Namespace Algebra
             ' Write order is properties, then base data, then ValueSets. ReadElement finds
             ' ValueSets by name among descendants.
             myWriter.WriteStartElement(ElementName, "http://www.zallalor.com")
-            myWriter = Utilities.XmlUtilities.WriteProperties(myWriter, Me, "General")
+            myWriter = XmlUtilities.WriteProperties(myWriter, Me, "General")
             myWriter = MyBase.WriteElement(myWriter)
             myWriter.WriteStartElement("ValueSets", "http://www.zallalor.com")
             For Each valueSet As InequalitiesValueSet In m_valueSets
@@ -548,14 +548,14 @@ Namespace Algebra
                 Throw New ArgumentNullException("writer")
             End If
 
-            myWriter = Utilities.XmlUtilities.WriteProperties(myWriter, Me, "General")
+            myWriter = XmlUtilities.WriteProperties(myWriter, Me, "General")
             myWriter = MyBase.WriteOptions(myWriter)
             Return myWriter
         End Function
 
         Public Overrides Sub ReadElement(ByVal myIterator As System.Xml.XPath.XPathNodeIterator)
             If Not myIterator Is Nothing Then
-                Utilities.XmlUtilities.ReadProperties(myIterator, Me, "General")
+                XmlUtilities.ReadProperties(myIterator, Me, "General")
                 MyBase.ReadElement(myIterator)
 
                 ' Each child element of ValueSets becomes one value set, read from its own child
@@ -579,7 +579,7 @@ Namespace Algebra
 
         Public Overrides Sub ReadOptions(ByVal myIterator As System.Xml.XPath.XPathNodeIterator)
             If Not myIterator Is Nothing Then
-                Utilities.XmlUtilities.ReadProperties(myIterator, Me, "General")
+                XmlUtilities.ReadProperties(myIterator, Me, "General")
                 MyBase.ReadOptions(myIterator)
             End If
         End Sub

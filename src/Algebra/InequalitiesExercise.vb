@@ -259,12 +259,12 @@ Namespace Algebra
             Dim borderPixels As Integer = 1
             Dim borderColor As Color = Color.Black
 
-            Components.Utilities.DrawBorderRounded(myGraphics, drawLeft, drawRight, drawTop, drawBottom, drawHeight, zoom, offsetLeft, offsetTop, drawTopBorder, drawBottomBorder, drawLeftBorder, drawRightBorder, borderPixels, borderColor)
+            MyMath.Utilities.DrawBorderRounded(myGraphics, drawLeft, drawRight, drawTop, drawBottom, drawHeight, zoom, offsetLeft, offsetTop, drawTopBorder, drawBottomBorder, drawLeftBorder, drawRightBorder, borderPixels, borderColor)
 
             ' The separating line sits where the answer row begins, below the question and the
             ' workspace.
             drawTop += m_borderPaddingVertical + m_inequalityHeight + m_workspaceHeight
-            Components.Utilities.DrawHorizontalLine(myGraphics, drawLeft, drawRight, drawTop, zoom, offsetLeft, offsetTop, borderPixels, borderColor)
+            MyMath.Utilities.DrawHorizontalLine(myGraphics, drawLeft, drawRight, drawTop, zoom, offsetLeft, offsetTop, borderPixels, borderColor)
 
             For Each x As XLabel In m_inequalityLabels
                 x.Draw(myGraphics, offsetLeft, offsetTop, zoom, myStringFormat, drawKey, toPrinter)

@@ -195,7 +195,7 @@ Namespace Coordinates
                 ' A blank cell keeps its earlier height, which is 0 for a new cell, so it adds
                 ' nothing to the row's maximum.
                 If Me.Text.Trim <> String.Empty Then
-                    Me.Height = ZallaLor.MathResourceStudio6.Utilities.GetSingleLineStringHeight(Me.Text, Me.Font)
+                    Me.Height = ZallaLor.MathResourceStudio6.MyMath.Utilities.GetSingleLineStringHeight(Me.Text, Me.Font)
                 End If
             End Sub
             Public Sub SetLocationLeft(ByVal left As Integer)

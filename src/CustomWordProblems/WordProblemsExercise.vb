@@ -136,7 +136,7 @@ Public Class WordProblemsExercise
     ''' There is no editor for this exercise type; this always shows the message and returns False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        ZallaLor.MathResourceStudio6.Utilities.ShowNoEditorMessage()
+        ZallaLor.MathResourceStudio6.MyMath.Utilities.ShowNoEditorMessage()
         Return False
     End Function
 
