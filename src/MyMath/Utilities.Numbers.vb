@@ -326,8 +326,9 @@ Namespace MyMath
 
         ''' <summary>
         ''' Saved files hold numbers in the invariant culture, so they read back the same under
-        ''' every locale.
+        ''' every locale. Also called as text.IntegerStringToInvariantInteger().
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function IntegerStringToInvariantInteger(ByVal value As String) As Integer
             Return Integer.Parse(value, CultureInfo.InvariantCulture)
         End Function

@@ -815,6 +815,7 @@ Partial Module Utilities
     ''' unparsable returns 1, so "-2.5" gives 1. value must not be Nothing, since the fallback calls
     ''' Contains on it.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Function DecimalStringToInvariantDecimal(ByVal value As String) As Decimal
         Dim result As Decimal
         If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then
