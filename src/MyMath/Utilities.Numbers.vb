@@ -8,7 +8,7 @@ Namespace MyMath
     ''' ranges, decimal places, culture-aware formatting and parsing, rounding, primes, factors,
     ''' multiples and Roman numerals.
     ''' </summary>
-    Partial Module Utilities
+    Public Partial Module Utilities
 
 #Region "Random values"
 
