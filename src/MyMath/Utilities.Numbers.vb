@@ -382,6 +382,13 @@ Namespace MyMath
             Return value Mod 2 = 0
         End Function
 
+        ''' <summary>
+        ''' True when the value has a part after the decimal point: 2.5 but not 2.0.
+        ''' </summary>
+        Public Function IsFractional(ByVal value As Decimal) As Boolean
+            Return value <> Decimal.Truncate(value)
+        End Function
+
         Public Function IsNegative(ByVal value As Decimal) As Boolean
             Return value < 0
         End Function
