@@ -96,6 +96,16 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub MagicSquareHintsFallOnDistinctCells()
+        Dim valueSet As New MagicSquaresValueSet With {.SquareSize = MagicSquaresSizeEnumeration.FourXFour}
+        For i As Integer = 1 To 16
+            valueSet.Numbers.Add(New MagicSquaresNumber With {.Value = i})
+        Next
+        valueSet.SetHints(12)
+        Assert.Equal(12, valueSet.Numbers.Where(Function(n) n.IsHint).Count())
+    End Sub
+
+    <Fact>
     Public Sub LowAboveHighIsTakenDownToHigh()
         Assert.Equal(7, MathUtilities.CheckMinValue(9, 7))
         Assert.Equal(3L, NumberSet.CheckMinValue(3L, 7L))
