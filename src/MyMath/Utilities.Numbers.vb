@@ -378,7 +378,7 @@ Namespace MyMath
 
 #Region "Whole numbers"
 
-        Public Function IsEven(ByVal value As Long) As Boolean
+        Public Function IsEven(ByVal value As Decimal) As Boolean
             Return value Mod 2 = 0
         End Function
 
