@@ -266,11 +266,7 @@ Namespace MyMath
         ''' gives ".05" (in the current culture), 125 with 2 gives "1.25".
         ''' </summary>
         Public Function GetDecimalValue(ByVal value As Integer, ByVal decimalCount As Integer) As String
-            Dim text As String = New Decimal(Math.Abs(value), 0, 0, value < 0, CByte(decimalCount)).ToString(CultureInfo.CurrentCulture)
-            If text.StartsWith("0" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, StringComparison.Ordinal) Then
-                text = text.Substring(1)
-            End If
-            Return text
+            Return FormatNumber(value * New Decimal(1, 0, 0, False, CByte(decimalCount)), decimalCount, False)
         End Function
 
 #End Region
@@ -301,12 +297,21 @@ Namespace MyMath
         End Function
 
         ''' <summary>
-        ''' The value with decimalPlaces places in the current culture, with grouping when
-        ''' useGrouping is True.
+        ''' The value with decimalPlaces places and digit grouping in the current culture. Without
+        ''' includeLeadingZero a zero before the decimal separator is left out: 0.37 gives ".37".
         ''' </summary>
-        Public Function FormatNumber(ByVal value As Decimal, ByVal decimalPlaces As Integer, ByVal useGrouping As Boolean) As String
-            Dim format As String = If(useGrouping, "N", "F") & decimalPlaces.ToString(CultureInfo.InvariantCulture)
-            Return value.ToString(format, CultureInfo.CurrentCulture)
+        Public Function FormatNumber(ByVal value As Decimal, ByVal decimalPlaces As Integer, ByVal includeLeadingZero As Boolean) As String
+            Dim text As String = value.ToString("N" & decimalPlaces.ToString(CultureInfo.InvariantCulture), CultureInfo.CurrentCulture)
+            Dim zeroPoint As String = "0" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            If Not includeLeadingZero Then
+                Dim sign As String = CultureInfo.CurrentCulture.NumberFormat.NegativeSign
+                If text.StartsWith(zeroPoint, StringComparison.Ordinal) Then
+                    text = text.Substring(1)
+                ElseIf text.StartsWith(sign & zeroPoint, StringComparison.Ordinal) Then
+                    text = sign & text.Substring(sign.Length + 1)
+                End If
+            End If
+            Return text
         End Function
 
         Public Function GetCurrentDecimalSeparator() As Char

@@ -124,6 +124,8 @@ Public Class MyMathTests
                 number.SetFormatting()
                 Assert.Equal("1.234,5", number.FormattedValue)
                 Assert.True(MathUtilities.IsDecimalSeparator(","c))
+                Assert.Equal(",37", MathUtilities.GetDecimalValue(37, 2))
+                Assert.Equal("0,50", MathUtilities.FormatNumber(0.5D, 2, True))
             End Sub)
         WithCulture("en-US",
             Sub()
