@@ -34,7 +34,8 @@ Namespace VisualHint.SmartPropertyGrid
     End Interface
 
     ''' <summary>
-    ''' A text box; the text is converted and written when the row loses focus or Enter is pressed.
+    ''' A text box; the text is converted and written when the row loses focus or Enter is pressed
+    ''' (a multiline box takes Enter as a new line).
     ''' </summary>
     Public Class PropInPlaceTextbox
         Inherits Panel
@@ -49,6 +50,9 @@ Namespace VisualHint.SmartPropertyGrid
             Me.Row = row
             _textBox.BorderStyle = BorderStyle.None
             _textBox.Multiline = multiline
+            _textBox.AcceptsReturn = multiline
+            ' Text is typed only where the property's TypeConverter turns text into a value.
+            _textBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
             _textBox.Dock = DockStyle.Fill
             _textBox.BackColor = grid.BackColor
             Controls.Add(_textBox)
@@ -76,25 +80,29 @@ Namespace VisualHint.SmartPropertyGrid
         End Sub
 
         ''' <summary>
-        ''' Adds a button at the right of the text box (or to the given panel), showing text or,
-        ''' when arrow is Up or Down, a triangle pointing that way (Left: none).
+        ''' Adds a button at the right of the text box (or to the given panel) showing a triangle
+        ''' for Up or Down, or three dots for Left.
         ''' </summary>
-        Protected Function AddButton(ByVal text As String, Optional ByVal arrow As ArrowDirection = ArrowDirection.Left, Optional ByVal container As Control = Nothing) As Button
+        Protected Function AddButton(ByVal arrow As ArrowDirection, Optional ByVal container As Control = Nothing) As Button
             Dim button As New Button
-            button.Text = text
             If container Is Nothing Then button.Dock = DockStyle.Right
-            button.Width = If(text.Length > 0, 24, 18)
+            button.Width = 18
             button.FlatStyle = FlatStyle.Flat
             button.FlatAppearance.BorderSize = 0
             button.BackColor = SystemColors.Control
-            If arrow <> ArrowDirection.Left Then
-                AddHandler button.Paint, Sub(sender, e)
-                                             Dim middle As Integer = button.Width \ 2
-                                             Dim tip As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, -2, 2)
-                                             Dim base As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, 2, -2)
-                                             e.Graphics.FillPolygon(Brushes.Black, New Point() {New Point(middle - 4, base), New Point(middle + 4, base), New Point(middle, tip)})
-                                         End Sub
-            End If
+            AddHandler button.Paint, Sub(sender, e)
+                                         Dim middleX As Integer = button.Width \ 2
+                                         Dim middleY As Integer = button.Height \ 2
+                                         If arrow = ArrowDirection.Left Then
+                                             For dot As Integer = -1 To 1
+                                                 e.Graphics.FillRectangle(Brushes.Black, middleX + dot * 4 - 1, middleY + 2, 2, 2)
+                                             Next
+                                         Else
+                                             Dim tip As Integer = middleY + If(arrow = ArrowDirection.Up, -2, 2)
+                                             Dim base As Integer = middleY + If(arrow = ArrowDirection.Up, 2, -2)
+                                             e.Graphics.FillPolygon(Brushes.Black, New Point() {New Point(middleX - 4, base), New Point(middleX + 4, base), New Point(middleX, tip)})
+                                         End If
+                                     End Sub
             If container Is Nothing Then Controls.Add(button) Else container.Controls.Add(button)
             Return button
         End Function
@@ -110,8 +118,8 @@ Namespace VisualHint.SmartPropertyGrid
             buttons.Dock = DockStyle.Right
             buttons.Width = 18
             Controls.Add(buttons)
-            Dim up As Button = AddButton(String.Empty, ArrowDirection.Up, buttons)
-            Dim down As Button = AddButton(String.Empty, ArrowDirection.Down, buttons)
+            Dim up As Button = AddButton(ArrowDirection.Up, buttons)
+            Dim down As Button = AddButton(ArrowDirection.Down, buttons)
             AddHandler buttons.Layout, Sub()
                                            up.SetBounds(0, 0, buttons.Width, buttons.Height \ 2)
                                            down.SetBounds(0, buttons.Height \ 2, buttons.Width, buttons.Height - buttons.Height \ 2)
@@ -129,13 +137,7 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
             MyBase.New(grid, row, False)
-            TextBox.ReadOnly = True
-            Dim button As Button = AddButton("...")
-            If grid.ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < grid.ImageList.Images.Count Then
-                button.Image = grid.ImageList.Images(row.ImageIndex)
-                button.TextImageRelation = TextImageRelation.ImageBeforeText
-                button.Width = 44
-            End If
+            Dim button As Button = AddButton(ArrowDirection.Left)
             AddHandler button.Click, Sub() grid.ClickButton(row)
         End Sub
     End Class
@@ -148,12 +150,11 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal editor As Drawing.Design.UITypeEditor)
             MyBase.New(grid, row, False)
-            TextBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
             Dim button As Button
             If editor.GetEditStyle(row.Value) = Drawing.Design.UITypeEditorEditStyle.DropDown Then
-                button = AddButton(String.Empty, ArrowDirection.Down)
+                button = AddButton(ArrowDirection.Down)
             Else
-                button = AddButton("...")
+                button = AddButton(ArrowDirection.Left)
             End If
             AddHandler button.Click, Sub() grid.RunEditor(row, editor)
         End Sub

@@ -285,15 +285,29 @@ Namespace VisualHint.SmartPropertyGrid
             label.AutoSize = False
             label.Height = rowPanel.Height - 1
             label.TextAlign = ContentAlignment.TopLeft
-            label.Padding = New Padding(depth * 14, PropertyVerticalMargin, 0, 0)
-            label.Text = If(row.Children.Count > 0, If(row.Expanded, "− ", "+ "), "   ") & row.DisplayName
+            Dim image As Image = Nothing
+            If ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < ImageList.Images.Count Then image = ImageList.Images(row.ImageIndex)
+            ' The expand sign, then the row's image from ImageList, then the label text.
+            Dim indent As Integer = depth * 14
+            label.Padding = New Padding(indent + 14 + If(image Is Nothing, 0, 18), PropertyVerticalMargin, 0, 0)
+            label.Text = row.DisplayName
             label.ForeColor = GridForeColor
             label.BackColor = If(row.IsCategory, GridColor, GridBackColor)
             If row.IsCategory Then label.Font = New Font(Font, FontStyle.Bold)
             If ToolTipMode = ToolTipModes.TooltipForLabel OrElse ToolTipMode = ToolTipModes.TooltipForBoth Then _toolTip.SetToolTip(label, row.DisplayName)
+            AddHandler label.Paint, Sub(sender, e)
+                                        Dim middle As Integer = PropertyVerticalMargin + Font.Height \ 2
+                                        If row.Children.Count > 0 Then
+                                            Dim box As New Rectangle(indent + 2, middle - 4, 8, 8)
+                                            e.Graphics.DrawRectangle(Pens.Gray, box)
+                                            e.Graphics.DrawLine(Pens.Black, box.Left + 2, middle, box.Right - 2, middle)
+                                            If Not row.Expanded Then e.Graphics.DrawLine(Pens.Black, box.Left + 4, box.Top + 2, box.Left + 4, box.Bottom - 2)
+                                        End If
+                                        If image IsNot Nothing Then e.Graphics.DrawImage(image, indent + 14, middle - 8, 16, 16)
+                                    End Sub
             AddHandler label.MouseDown, Sub(sender, e)
                                             SelectRow(row)
-                                            If row.Children.Count > 0 AndAlso (e.Clicks > 1 OrElse e.X < depth * 14 + 14) Then ExpandProperty(EnumeratorFor(row), Not row.Expanded)
+                                            If row.Children.Count > 0 AndAlso (e.Clicks > 1 OrElse e.X < indent + 14) Then ExpandProperty(EnumeratorFor(row), Not row.Expanded)
                                         End Sub
             rowPanel.Controls.Add(label)
             rowPanel.Tag = label
@@ -377,7 +391,7 @@ Namespace VisualHint.SmartPropertyGrid
             Dim label As Control = DirectCast(rowControl.Tag, Control)
             If row Is _selected Then
                 label.BackColor = If(ContainsFocus, SelectedBackColor, SelectedNotFocusedBackColor)
-                label.ForeColor = HighlightedTextColor
+                label.ForeColor = If(ContainsFocus, HighlightedTextColor, GridForeColor)
             Else
                 label.BackColor = If(row.IsCategory, GridColor, GridBackColor)
                 label.ForeColor = GridForeColor
