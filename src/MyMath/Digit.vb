@@ -1,3 +1,4 @@
+Namespace MyMath
 ''' <summary>
 ''' One character of a formatted number. StringValue holds the character and PlaceValue holds
 ''' wording such as "3 tens". NumericValue is False for separators and the decimal point.
@@ -9,6 +10,7 @@ Public Class Digit
     Private _placeValue As String
     Private _numericValue As Boolean
     Private _selected As Boolean
+    Private _roundingDecimals As Integer
 
 #Region "Properties"
 
@@ -47,6 +49,18 @@ Public Class Digit
             _selected = value
         End Set
     End Property
+    ''' <summary>
+    ''' The decimals argument that rounds a number to this digit's place: 2 for hundredths, 0 for
+    ''' ones, -1 for tens.
+    ''' </summary>
+    Public Property RoundingDecimals() As Integer
+        Get
+            Return _roundingDecimals
+        End Get
+        Set(ByVal value As Integer)
+            _roundingDecimals = value
+        End Set
+    End Property
 #End Region
 
 #Region "Methods"
@@ -61,3 +75,4 @@ Public Class Digit
 
 #End Region
 End Class
+End Namespace
