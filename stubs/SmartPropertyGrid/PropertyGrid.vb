@@ -261,10 +261,14 @@ Namespace VisualHint.SmartPropertyGrid
                 Array.ForEach(oldRows, Sub(c) c.Dispose())
             End If
             _rowControls.Clear()
+            ' Rows are placed from the top of the scrolled area, then the scroll position comes back.
+            Dim scrolled As Point = _rowsPanel.AutoScrollPosition
+            _rowsPanel.AutoScrollPosition = Point.Empty
             Dim top As Integer = 0
             AddRows(_roots, If(ShowAdditionalIndentation, 1, 0), top)
             _rowsPanel.ResumeLayout()
             FitRowWidths()
+            _rowsPanel.AutoScrollPosition = New Point(-scrolled.X, -scrolled.Y)
         End Sub
 
         Private Sub AddRows(ByVal siblings As List(Of [Property]), ByVal depth As Integer, ByRef top As Integer)
