@@ -41,8 +41,8 @@ Namespace VisualHint.SmartPropertyGrid
         Inherits Panel
         Implements IInPlaceCtrl
 
-        Protected ReadOnly Grid As PropertyGrid
-        Protected ReadOnly Row As [Property]
+        Private ReadOnly Grid As PropertyGrid
+        Private ReadOnly Row As [Property]
         Private ReadOnly _textBox As New TextBox
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal multiline As Boolean)
@@ -51,8 +51,8 @@ Namespace VisualHint.SmartPropertyGrid
             _textBox.BorderStyle = BorderStyle.None
             _textBox.Multiline = multiline
             _textBox.AcceptsReturn = multiline
-            ' Text is typed only where the property's TypeConverter turns text into a value.
-            _textBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
+            ' Text is typed only where the property can be set and its TypeConverter reads text.
+            _textBox.ReadOnly = row.Value.Descriptor.IsReadOnly OrElse Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
             _textBox.Dock = DockStyle.Fill
             _textBox.BackColor = grid.BackColor
             Controls.Add(_textBox)
@@ -74,7 +74,7 @@ Namespace VisualHint.SmartPropertyGrid
             End If
         End Sub
 
-        Friend Overridable Sub ShowValue() Implements IInPlaceCtrl.ShowValue
+        Friend Sub ShowValue() Implements IInPlaceCtrl.ShowValue
             _textBox.Text = Row.Value.GetDisplayString()
             If Row.Value.ForeColor <> Color.Empty Then _textBox.ForeColor = Row.Value.ForeColor
         End Sub
