@@ -436,8 +436,7 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub CommitValue(ByVal row As [Property], ByVal value As Object)
             If Object.Equals(value, row.Value.GetValue()) Then Return
-            If row.Value.SetValue(value) Then Changed(row)
-            ShowValues()
+            If row.Value.SetValue(value) Then Changed(row) Else ShowValues()
         End Sub
 
         Private Sub Changed(ByVal row As [Property])
