@@ -22,6 +22,22 @@ Public Module FontUtilities
         Return False
     End Function
 
+    ''' <summary>
+    ''' Found once, on first use.
+    ''' </summary>
+    Private _sansSerifFamily As FontFamily
+    Private _serifFamily As FontFamily
+
+    Private Function GetSansSerifFamily() As FontFamily
+        If _sansSerifFamily Is Nothing Then _sansSerifFamily = GetFullStyleFamily(SansSerifFamilies, FontFamily.GenericSansSerif)
+        Return _sansSerifFamily
+    End Function
+
+    Private Function GetSerifFamily() As FontFamily
+        If _serifFamily Is Nothing Then _serifFamily = GetFullStyleFamily(SerifFamilies, FontFamily.GenericSerif)
+        Return _serifFamily
+    End Function
+
     Private Function GetFullStyleFamily(ByVal candidates As String(), ByVal fallback As FontFamily) As FontFamily
         For Each familyName As String In candidates
             If IsInstalled(familyName) Then
@@ -36,11 +52,11 @@ Public Module FontUtilities
     ''' A regular sans-serif font of the given size, from a family that also has bold and italic.
     ''' </summary>
     Public Function GetFullStyleSansSerifFont(ByVal size As Single) As Font
-        Return New Font(GetFullStyleFamily(SansSerifFamilies, FontFamily.GenericSansSerif), size, FontStyle.Regular)
+        Return New Font(GetSansSerifFamily(), size, FontStyle.Regular)
     End Function
 
     Public Function GetFullStyleSerifFont(ByVal size As Single, ByVal style As FontStyle) As Font
-        Return New Font(GetFullStyleFamily(SerifFamilies, FontFamily.GenericSerif), size, style)
+        Return New Font(GetSerifFamily(), size, style)
     End Function
 
     ''' <summary>
@@ -49,7 +65,7 @@ Public Module FontUtilities
     ''' </summary>
     Public Function GetSafeFont(ByVal familyName As String, ByVal size As Single, ByVal style As FontStyle) As Font
         If IsInstalled(familyName) Then Return New Font(familyName, size, style)
-        Return New Font(GetFullStyleFamily(SansSerifFamilies, FontFamily.GenericSansSerif), size, style)
+        Return New Font(GetSansSerifFamily(), size, style)
     End Function
 
     Public Function GetFontClone(ByVal font As Font) As Font
