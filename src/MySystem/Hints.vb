@@ -69,6 +69,19 @@ Namespace MySystem
             Next
         End Sub
 
+        ''' <summary>
+        ''' Writes a hints element with one hint element per cell, "True" for a shown cell, in the
+        ''' form Counting_Patterns writes its hints.
+        ''' </summary>
+        Public Function WriteDataToXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+            writer.WriteStartElement("hints")
+            For Each myHint As Hint In Me.Items
+                writer.WriteElementString("hint", myHint.Active.ToString)
+            Next
+            writer.WriteEndElement()
+            Return writer
+        End Function
+
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim myClone As Hints = CType(Me.MemberwiseClone(), Hints)
             myClone._Items = New List(Of Hint)

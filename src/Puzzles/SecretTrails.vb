@@ -539,7 +539,7 @@ Namespace Puzzles
 			' Writes properties, then base data, then ValueSets. ReadElement reads them back in
 			' that same order.
 			writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
-			writer = Components.XmlUtilities.WriteProperties(writer, Me, "General")
+			writer = XmlUtilities.WriteProperties(writer, Me, "General")
 			writer = MyBase.WriteElement(writer)
 
 			'write table
@@ -556,7 +556,7 @@ Namespace Puzzles
 		Public Overrides Function WriteOptions(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
 			If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-			writer = Components.XmlUtilities.WriteProperties(writer, Me, "General")
+			writer = XmlUtilities.WriteProperties(writer, Me, "General")
 			writer = MyBase.WriteOptions(writer)
 			Return writer
 		End Function
@@ -564,7 +564,7 @@ Namespace Puzzles
 		Public Overrides Sub ReadElement(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
 			If iterator Is Nothing Then Exit Sub
 
-			Components.XmlUtilities.ReadProperties(iterator, Me, "General")
+			XmlUtilities.ReadProperties(iterator, Me, "General")
 			MyBase.ReadElement(iterator)
 
 			'read table
@@ -585,7 +585,7 @@ Namespace Puzzles
 		Public Overrides Sub ReadOptions(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
 			If iterator Is Nothing Then Exit Sub
 
-			Components.XmlUtilities.ReadProperties(iterator, Me, "General")
+			XmlUtilities.ReadProperties(iterator, Me, "General")
 			MyBase.ReadOptions(iterator)
 		End Sub
 
