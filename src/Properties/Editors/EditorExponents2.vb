@@ -22,6 +22,9 @@ Public Class EditorExponents2
             control.EditorService = service
             control.Exponents = CStr(value)
             control.Setup()
+            ' A drop-down host may size the control by its preferred size, which the docked table
+            ' leaves near zero; the minimum keeps every box in view.
+            control.MinimumSize = control.Size
             service.DropDownControl(control)
             Return control.Exponents
         End Using

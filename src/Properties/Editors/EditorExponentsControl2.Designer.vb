@@ -105,7 +105,7 @@ Partial Class EditorExponentsControl2
         Me.TableLayoutPanel.Controls.Add(Me.chk9, 9, 0)
         Me.TableLayoutPanel.Controls.Add(Me.chk8, 8, 0)
         Me.TableLayoutPanel.Controls.Add(Me.chk7, 7, 0)
-        Me.TableLayoutPanel.Controls.Add(Me.chk2N, 1, 1)
+        Me.TableLayoutPanel.Controls.Add(Me.chk2N, 2, 1)
         Me.TableLayoutPanel.Controls.Add(Me.chk1N, 1, 1)
         Me.TableLayoutPanel.Controls.Add(Me.chk3N, 3, 1)
         Me.TableLayoutPanel.Controls.Add(Me.chk5N, 5, 1)

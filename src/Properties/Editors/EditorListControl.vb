@@ -49,6 +49,9 @@ Public Class EditorListControl
             CheckList.Items.Add(choice, tokens.Contains(choice))
         Next
         Me.Height = Math.Min(CheckList.ItemHeight * choices.Length + ButtonOk.Height + 12, 320)
+        ' A drop-down host may size the control by its preferred size, which docked children
+        ' leave near zero; the minimum keeps the whole list in view.
+        Me.MinimumSize = Me.Size
     End Sub
 
     Private Sub ButtonOk_Click(sender As Object, e As EventArgs) Handles ButtonOk.Click
