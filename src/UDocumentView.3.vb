@@ -388,7 +388,7 @@ Partial Public Class UDocumentView
         Dim myElement As Element = CType(Utilities.CreateInstance(fullClassName), Element)
 
         ' Set the menu enabled state.
-        myElement.IsActiveActivity = FormWorkspace.GetSetReferenceIsActive(className)
+        If myElement IsNot Nothing Then myElement.IsActiveActivity = FormWorkspace.GetSetReferenceIsActive(className)
 
         Return myElement
     End Function
