@@ -8,7 +8,7 @@ Namespace MyMath
     ''' ranges, decimal places, culture-aware formatting and parsing, rounding, primes, factors,
     ''' multiples and Roman numerals.
     ''' </summary>
-    Partial Module Utilities
+    Public Partial Module Utilities
 
 #Region "Random values"
 
@@ -54,8 +54,8 @@ Namespace MyMath
         Public Function GetRandomLong(ByVal minValue As Long, ByVal maxValue As Long, ByVal distribution As DistributionEnumeration, ByVal ranges As TCollection(Of DigitRange)) As Long
             If distribution = DistributionEnumeration.Balanced AndAlso ranges IsNot Nothing AndAlso ranges.Count > 0 Then
                 Dim range As DigitRange = ranges(m_myRandom.Next(ranges.Count))
-                minValue = range.Low
-                maxValue = range.High
+                minValue = range.Min
+                maxValue = range.Max
             End If
             Return minValue + CLng(Math.Floor(m_myRandom.NextDouble() * (maxValue - minValue + 1)))
         End Function
@@ -326,8 +326,9 @@ Namespace MyMath
 
         ''' <summary>
         ''' Saved files hold numbers in the invariant culture, so they read back the same under
-        ''' every locale.
+        ''' every locale. Also called as text.IntegerStringToInvariantInteger().
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function IntegerStringToInvariantInteger(ByVal value As String) As Integer
             Return Integer.Parse(value, CultureInfo.InvariantCulture)
         End Function
@@ -379,6 +380,13 @@ Namespace MyMath
 
         Public Function IsEven(ByVal value As Long) As Boolean
             Return value Mod 2 = 0
+        End Function
+
+        ''' <summary>
+        ''' True when the value has a part after the decimal point: 2.5 but not 2.0.
+        ''' </summary>
+        Public Function IsFractional(ByVal value As Decimal) As Boolean
+            Return value <> Decimal.Truncate(value)
         End Function
 
         Public Function IsNegative(ByVal value As Decimal) As Boolean
