@@ -166,7 +166,7 @@ Public Class ComparingNumbers
         Me.ValueSets.Clear()
         Me.DuplicateCount = 0
 
-        For index = 0 To Me.NumberOfExercises - 1
+        For index As Integer = 0 To Me.NumberOfExercises - 1
             c = 0
 
             ' Up to 1001 attempts per exercise. A pair counts as a duplicate only if both values

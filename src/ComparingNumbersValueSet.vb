@@ -113,22 +113,22 @@ Public Class ComparingNumbersValueSet
             iterator.Current.MoveToFirstAttribute()
             Dim temp As String = iterator.Current.Value
             If temp <> String.Empty Then
-                Me.IValue1 = temp.IntegerStringToInvariantInteger()
+                Me.IValue1 = IntegerStringToInvariantInteger(temp)
             End If
             iterator.Current.MoveToNextAttribute()
             temp = iterator.Current.Value
             If temp <> String.Empty Then
-                Me.DValue1 = temp.DecimalStringToInvariantDecimal()
+                Me.DValue1 = DecimalStringToInvariantDecimal(temp)
             End If
             iterator.Current.MoveToNextAttribute()
             temp = iterator.Current.Value
             If temp <> String.Empty Then
-                Me.IValue2 = temp.IntegerStringToInvariantInteger()
+                Me.IValue2 = IntegerStringToInvariantInteger(temp)
             End If
             iterator.Current.MoveToNextAttribute()
             temp = iterator.Current.Value
             If temp <> String.Empty Then
-                Me.DValue2 = temp.DecimalStringToInvariantDecimal()
+                Me.DValue2 = DecimalStringToInvariantDecimal(temp)
             End If
             iterator.Current.MoveToNextAttribute()
             temp = iterator.Current.Value

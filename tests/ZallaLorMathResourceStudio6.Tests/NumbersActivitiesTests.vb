@@ -1,0 +1,150 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.NumberLines
+Imports ZallaLor.MathResourceStudio6.Numeration
+
+''' <summary>
+''' The activities about numbers, place value, number theory and number lines (issue 9).
+''' </summary>
+Public Class NumbersActivitiesTests
+
+#Region " Through the main window "
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function ActiveView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    Private Shared Function ElementXml(element As Element) As String
+        Dim sw As New StringWriter()
+        Dim writer As New XmlTextWriter(sw)
+        element.WriteElement(writer)
+        writer.Flush()
+        Return sw.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Chooses the activity in the Activities menu, saves the document the way Save does and opens
+    ''' it again in a new tab: the opened activity writes the same exercises.
+    ''' </summary>
+    <Theory>
+    <InlineData("Place Value", "PlaceValue")>
+    <InlineData("Expanded Notation", "ExpandedNotation")>
+    <InlineData("Rounding Numbers", "RoundingNumbers")>
+    <InlineData("Comparing Numbers", "ComparingNumbers")>
+    <InlineData("Ordering Numbers", "OrderingNumbers")>
+    <InlineData("Before After Between", "BeforeAfterBetween")>
+    <InlineData("Circle the Numbers", "CircleNumbers")>
+    <InlineData("Roman Numerals", "RomanNumerals")>
+    <InlineData("Factors", "Factors")>
+    <InlineData("Multiples", "Multiples")>
+    <InlineData("Prime Numbers", "PrimeNumbers")>
+    <InlineData("Exponents", "Exponents")>
+    <InlineData("Roots", "Roots")>
+    <InlineData("Scientific Notation", "ScientificNotation")>
+    <InlineData("Base Ten Blocks", "BaseTenBlocks")>
+    <InlineData("Counting Patterns", "Numeration.CountingPatterns")>
+    <InlineData("Number Lines - Integers", "NumberLines.NumberLinesIntegers")>
+    <InlineData("Number Lines - Decimals", "NumberLines.NumberLinesDecimals")>
+    <InlineData("Number Lines - Fractions", "NumberLines.NumberLinesFractions")>
+    <InlineData("Mean Median Mode Range", "MeanMedianMode")>
+    Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
+        Try
+            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+            Application.DoEvents()
+
+            Dim view As UDocumentView = ActiveView(workspace)
+            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+
+            view.FilePath = path
+            GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+            workspace.OpenDocument(path)
+            Application.DoEvents()
+
+            Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
+            Assert.NotSame(added, opened)
+            Assert.Equal(added.Items.Count, opened.Items.Count)
+            Assert.Equal(ElementXml(added), ElementXml(opened))
+        Finally
+            workspace.Dispose()
+            If File.Exists(path) Then File.Delete(path)
+        End Try
+    End Sub
+#End Region
+
+#Region " Value sets "
+    <Fact>
+    Public Sub ExpandedNotationGivesEachFormOfTheNumber()
+        Dim forms As New Dictionary(Of String, String) From {
+            {"Standard to Words", "three thousand four hundred five and twenty-one hundredths"},
+            {"Standard to Expanded", "3,000 + 400 + 5 + 0.2 + 0.01"},
+            {"Full Expanded to Standard", "(3 × 1,000) + (4 × 100) + (5 × 1) + (2 × 0.1) + (1 × 0.01)"},
+            {"Standard to Place Value", "3 thousands + 4 hundreds + 5 ones + 2 tenths + 1 hundredth"}}
+        For Each task As String In forms.Keys
+            Dim valueSet As New ExpandedNotationValueSet With {.Number = 3405.21D, .Task = task}
+            valueSet.CalculateSolution()
+            Assert.Equal(forms(task), valueSet.ExpandedSolution)
+            Assert.Equal("3,405.21", valueSet.NumberSolution)
+            Assert.Equal(task.EndsWith("to Standard"), valueSet.SolutionIsNumber)
+        Next
+        Dim large As New ExpandedNotationValueSet With {.Number = 1000000012D, .Task = "Words to Standard"}
+        large.CalculateSolution()
+        Assert.Equal("one billion twelve", large.ExpandedSolution)
+        Assert.Equal("1,000,000,012", large.Solution)
+    End Sub
+
+    <Fact>
+    Public Sub NumberLineOfIntegersHidesItsPlacementPointsAndRebuildsThemAfterOpen()
+        Dim valueSet As New NumberLinesIntegersValueSet With {.NumberOfDisplayedPoints = 5, .DisplayedPointIncrement = 10,
+            .StartPoint = -20, .NumberOfPlacementPoints = 4, .DisplayedPointValues = DisplayedValuesEnumeration.FirstLast}
+        valueSet.CreatePoints()
+
+        Assert.Equal(41, valueSet.Points.Count)
+        Assert.Equal(20D, valueSet.Points(40).Value)
+        Dim answers = valueSet.Points.Cast(Of NumberLinePoint).Where(Function(p) p.IsAnswerPoint).ToList()
+        Assert.Equal(4, answers.Count)
+        Assert.All(answers, Sub(p) Assert.False(p.IsDisplayedPointLabel))
+        ' Kept at least the giveaway step (5 points x 5% x 10 = 2.5) apart.
+        For Each a In answers
+            Assert.All(answers.Where(Function(b) b IsNot a), Sub(b) Assert.True(Math.Abs(a.Value - b.Value) >= 2.5D))
+        Next
+        Assert.Equal(answers.Select(Function(p) p.Value.ToString("n0")).OrderBy(Function(s) s), valueSet.PlacementPoints.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s))
+        Assert.Equal({-20D, -10D, 0D, 10D, 20D}, valueSet.Points.Cast(Of NumberLinePoint).Where(Function(p) p.IsDisplayedPoint).Select(Function(p) p.Value))
+
+        Dim reopened As NumberLinesIntegersValueSet = CType(valueSet.Clone(), NumberLinesIntegersValueSet)
+        reopened.Points.Clear()
+        reopened.CreatePointsAfterOpen()
+        Assert.Equal(answers.Select(Function(p) p.Position), reopened.Points.Cast(Of NumberLinePoint).Where(Function(p) p.IsAnswerPoint).Select(Function(p) p.Position))
+    End Sub
+
+    <Fact>
+    Public Sub GreatestCommonFactorAndLowestCommonMultiple()
+        Dim gcf As New GreatestCommonFactorValueSet With {.Value1 = 12, .Value2 = 18}
+        gcf.CalculateSolution()
+        Assert.Equal("6", gcf.Solution)
+        Dim lcm As New LowestCommonMultipleValueSet With {.Value1 = 4, .Value2 = 6}
+        lcm.CalculateSolution()
+        Assert.Equal("12", lcm.Solution)
+        lcm.Value2 = 0
+        lcm.CalculateSolution()
+        Assert.Equal("0", lcm.Solution)
+    End Sub
+#End Region
+
+End Class
