@@ -77,6 +77,7 @@ Namespace VisualHint.SmartPropertyGrid
         Friend Sub ShowValue() Implements IInPlaceCtrl.ShowValue
             _textBox.Text = Row.Value.GetDisplayString()
             If Row.Value.ForeColor <> Color.Empty Then _textBox.ForeColor = Row.Value.ForeColor
+            Invalidate(True)
         End Sub
 
         ''' <summary>
@@ -157,6 +158,14 @@ Namespace VisualHint.SmartPropertyGrid
                 button = AddButton(ArrowDirection.Left)
             End If
             AddHandler button.Click, Sub() grid.RunEditor(row, editor)
+            If editor.GetPaintValueSupported(row.Value) Then
+                ' The editor draws the value (a color's swatch, for one) at the left of the text.
+                Dim swatch As New Panel
+                swatch.Dock = DockStyle.Left
+                swatch.Width = 22
+                AddHandler swatch.Paint, Sub(sender, e) editor.PaintValue(row.Value.GetValue(), e.Graphics, New Rectangle(2, 3, 18, swatch.Height - 7))
+                Controls.Add(swatch)
+            End If
         End Sub
     End Class
 
