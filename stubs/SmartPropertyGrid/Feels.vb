@@ -226,11 +226,11 @@ Namespace VisualHint.SmartPropertyGrid
             _grid = grid
             _row = row
             Dim displayed As String() = row.Value.GetDisplayedValues()
-            If row.Value.IsEnum Then
+            If Not row.Value.IsBoolean Then
                 For i As Integer = 0 To displayed.Length - 1
                     Dim choice As Object = row.Value.ChoiceValue(i)
                     ' A member without bits (None) has no check box of its own.
-                    If IsCheckbox AndAlso Convert.ToInt64(choice) = 0 Then Continue For
+                    If IsCheckbox AndAlso row.Value.IsEnum AndAlso Convert.ToInt64(choice) = 0 Then Continue For
                     AddChoice(displayed(i), choice)
                 Next
             Else
@@ -281,8 +281,8 @@ Namespace VisualHint.SmartPropertyGrid
 
         ''' <summary>The value the boxes stand for: the checked bits, or the checked choice.</summary>
         Private Function CheckedValue() As Object
-            If Not _row.Value.IsEnum Then Return IsChecked(0)
-            If IsCheckbox Then
+            If _row.Value.IsBoolean Then Return IsChecked(0)
+            If IsCheckbox AndAlso _row.Value.IsEnum Then
                 Dim bits As Long = 0
                 For i As Integer = 0 To _buttons.Count - 1
                     If IsChecked(i) Then bits = bits Or Convert.ToInt64(_values(i))
@@ -306,9 +306,9 @@ Namespace VisualHint.SmartPropertyGrid
             Dim current As Object = _row.Value.GetValue()
             For i As Integer = 0 To _buttons.Count - 1
                 Dim isOn As Boolean
-                If Not _row.Value.IsEnum Then
+                If _row.Value.IsBoolean Then
                     isOn = CBool(current) = CBool(_values(i))
-                ElseIf IsCheckbox Then
+                ElseIf IsCheckbox AndAlso _row.Value.IsEnum Then
                     Dim bits As Long = Convert.ToInt64(_values(i))
                     isOn = (Convert.ToInt64(current) And bits) = bits
                 Else

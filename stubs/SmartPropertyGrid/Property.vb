@@ -89,22 +89,22 @@ Namespace VisualHint.SmartPropertyGrid
         End Function
 
         ''' <summary>
-        ''' The choices of an enumeration (PropertyValueDisplayedAs strings or member names, in
-        ''' member order) or of a Boolean; empty for other types.
+        ''' The choices of an enumeration (PropertyValueDisplayedAs strings for the first members,
+        ''' or all member names, in member order), of a Boolean, or of a String with PropertyValueDisplayedAs (the strings
+        ''' themselves); empty for other types.
         ''' </summary>
         Public Function GetDisplayedValues() As String()
             Dim displayedAs As PropertyValueDisplayedAsAttribute = Descriptor.Attributes.OfType(Of PropertyValueDisplayedAsAttribute)().FirstOrDefault()
             If IsEnum Then
                 Dim names As String() = EnumFields.Select(Function(f) f.Name).ToArray()
-                If displayedAs IsNot Nothing Then
-                    For i As Integer = 0 To Math.Min(names.Length, displayedAs.Strings.Length) - 1
-                        names(i) = displayedAs.Strings(i)
-                    Next
-                End If
+                ' With PropertyValueDisplayedAs only the members it names are offered.
+                If displayedAs IsNot Nothing Then Return displayedAs.Strings.Take(names.Length).ToArray()
                 Return names
-            ElseIf Descriptor.PropertyType Is GetType(Boolean) Then
+            ElseIf IsBoolean Then
                 If displayedAs IsNot Nothing AndAlso displayedAs.Strings.Length = 2 Then Return displayedAs.Strings
                 Return New String() {Boolean.TrueString, Boolean.FalseString}
+            ElseIf displayedAs IsNot Nothing AndAlso Descriptor.PropertyType Is GetType(String) Then
+                Return displayedAs.Strings
             End If
             Return New String() {}
         End Function
@@ -112,6 +112,12 @@ Namespace VisualHint.SmartPropertyGrid
         Friend ReadOnly Property IsEnum As Boolean
             Get
                 Return Descriptor.PropertyType.IsEnum
+            End Get
+        End Property
+
+        Friend ReadOnly Property IsBoolean As Boolean
+            Get
+                Return Descriptor.PropertyType Is GetType(Boolean)
             End Get
         End Property
 
@@ -125,7 +131,8 @@ Namespace VisualHint.SmartPropertyGrid
         ''' <summary>The value that the index-th displayed value stands for.</summary>
         Friend Function ChoiceValue(ByVal index As Integer) As Object
             If IsEnum Then Return EnumFields(index).GetValue(Nothing)
-            Return index = 0
+            If IsBoolean Then Return index = 0
+            Return GetDisplayedValues()(index)
         End Function
 
         ''' <summary>The text shown for the current value.</summary>
