@@ -70,9 +70,7 @@ Public Class PropertyExpansion
     ''' <summary>A deep copy, so the copy's rows can change without touching these.</summary>
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim cloned As New PropertyExpansion
-        For Each item As PropertyExpansionItem In Me.Children
-            cloned.Children.Add(DirectCast(item.Clone(), PropertyExpansionItem))
-        Next
+        cloned.Children.AddRange(Me.Children.Select(Function(item) DirectCast(item.Clone(), PropertyExpansionItem)))
         Return cloned
     End Function
 
@@ -80,52 +78,5 @@ Public Class PropertyExpansion
         Me.Children.Clear()
     End Sub
 #End Region
-
-End Class
-
-''' <summary>
-''' One grid row's state: its display name, whether it is expanded, and its child rows.
-''' </summary>
-Public Class PropertyExpansionItem
-    Implements ICloneable
-
-#Region "Properties"
-    Private _displayName As String = String.Empty
-    Public Property DisplayName As String
-        Get
-            Return _displayName
-        End Get
-        Set(ByVal value As String)
-            _displayName = value
-        End Set
-    End Property
-
-    Private _expanded As Boolean
-    Public Property Expanded As Boolean
-        Get
-            Return _expanded
-        End Get
-        Set(ByVal value As Boolean)
-            _expanded = value
-        End Set
-    End Property
-
-    Private _children As New List(Of PropertyExpansionItem)
-    Public ReadOnly Property Children As List(Of PropertyExpansionItem)
-        Get
-            Return _children
-        End Get
-    End Property
-#End Region
-
-    Public Function Clone() As Object Implements ICloneable.Clone
-        Dim cloned As New PropertyExpansionItem
-        cloned.DisplayName = Me.DisplayName
-        cloned.Expanded = Me.Expanded
-        For Each child As PropertyExpansionItem In Me.Children
-            cloned.Children.Add(DirectCast(child.Clone(), PropertyExpansionItem))
-        Next
-        Return cloned
-    End Function
 
 End Class
