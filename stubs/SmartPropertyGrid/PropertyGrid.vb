@@ -53,9 +53,8 @@ Namespace VisualHint.SmartPropertyGrid
             _commentPanel.BorderStyle = BorderStyle.FixedSingle
             _commentText.Dock = DockStyle.Fill
             _commentTitle.Dock = DockStyle.Top
-            _commentTitle.Font = New Font(Font, FontStyle.Bold)
             _commentTitle.AutoSize = False
-            _commentTitle.Height = Font.Height + 4
+            OnFontChanged(System.EventArgs.Empty)
             _commentPanel.Controls.Add(_commentText)
             _commentPanel.Controls.Add(_commentTitle)
             Controls.Add(_rowsPanel)
@@ -65,6 +64,14 @@ Namespace VisualHint.SmartPropertyGrid
 #End Region
 
 #Region "Appearance"
+        ''' <summary>The comment's title is the grid's font in bold; rows take the font when rebuilt.</summary>
+        Protected Overrides Sub OnFontChanged(ByVal e As System.EventArgs)
+            MyBase.OnFontChanged(e)
+            _commentTitle.Font = New Font(Font, FontStyle.Bold)
+            _commentTitle.Height = Font.Height + 4
+            ScheduleRebuild()
+        End Sub
+
         Private _propertyVerticalMargin As Integer = 2
         ''' <summary>Space above and below the text of a row.</summary>
         Public Property PropertyVerticalMargin As Integer
