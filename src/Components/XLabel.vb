@@ -63,6 +63,19 @@ Namespace Components
 
 #End Region
 
+#Region "Constructors"
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal text As String, ByVal font As Font, ByVal color As Color)
+            Me.Text = text
+            Me.Font = font
+            Me.Color = color
+        End Sub
+
+#End Region
+
 #Region "Measuring"
 
         ''' <summary>
@@ -92,9 +105,13 @@ Namespace Components
             End Using
         End Sub
 
-        Public Sub CalculateWidth()
+        ''' <summary>
+        ''' Width gets the padded single-line width, which is also returned.
+        ''' </summary>
+        Public Function CalculateWidth() As Integer
             Me.Width = CInt(StringUtilities.GetBufferedStringWidth(Me.Text, Me.Font))
-        End Sub
+            Return Me.Width
+        End Function
 
         ''' <summary>
         ''' The height of the text wrapped at the current Width, so set Width first. Height gets it

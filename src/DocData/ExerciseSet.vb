@@ -28,6 +28,13 @@ Public MustInherit Class ExerciseSet
 #End Region
 
 #Region "Properties"
+    ''' <summary>The program's one random source (FormWorkspace.MyRandom), as the activities call it.</summary>
+    Protected Shared ReadOnly Property MyRandom As Random
+        Get
+            Return FormWorkspace.MyRandom
+        End Get
+    End Property
+
     ''' <summary>Gets or sets the instructions shown above the exercises.</summary>
     Public Property Instructions As New ExerciseSetInstructions
 
