@@ -25,7 +25,8 @@ Public Class FormWorkspace
 
     Private m_splash As FormSplash
     Private m_documentCount As Integer
-    Private m_blockZoom As Boolean
+    ' Blocks the zoom handler until the settings it writes to exist (the designer sets the slider).
+    Private m_blockZoom As Boolean = True
 #End Region
 
 #Region " Properties "
@@ -179,6 +180,7 @@ Public Class FormWorkspace
         LoadDesignGallery()
         FillRecentDocuments()
         SetSaveReminderInterval(AppSettings.BackupInterval)
+        m_blockZoom = False
         SliderItemZoom.Value = Math.Max(SliderItemZoom.Minimum, Math.Min(SliderItemZoom.Maximum, AppSettings.DocumentZoom))
     End Sub
 
