@@ -37,18 +37,21 @@ Public Class PropertyGridTests
         Return Descendants(grid).OfType(Of Label)().Where(Function(l) l.Text = label).SelectMany(Function(l) l.Parent.Controls.OfType(Of T)()).First()
     End Function
 
-    Private Shared Sub WithGrid(use As Action(Of MyPropertyGridCollection, TitleGroupElement))
+    Private Shared Sub WithGrid(Of T As DocObject)(element As T, use As Action(Of MyPropertyGridCollection, T))
         Using form As New Form With {.Width = 500, .Height = 700}
             Dim grid As New MyPropertyGridCollection
             form.Controls.Add(grid)
             grid.Setup()
             form.Show()
-            Dim element As New TitleGroupElement
             grid.LoadProperties(element)
             grid.ExpandAllProperties(True)
             grid.Refresh()
             use(grid, element)
         End Using
+    End Sub
+
+    Private Shared Sub WithGrid(use As Action(Of MyPropertyGridCollection, TitleGroupElement))
+        WithGrid(New TitleGroupElement, use)
     End Sub
 
     <Fact>
@@ -69,6 +72,21 @@ Public Class PropertyGridTests
                      Assert.Equal(element.Lines.LineWidth.ToString(), width.TextBox.Text)
                      Assert.Equal(3, refreshes)
                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub QuickFactsOperationBoxesSetTheirBitsAndRegenerate()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        WithGrid(New QuickFacts, Sub(grid, quickFacts)
+                                     Dim generated As Integer = 0
+                                     AddHandler grid.OnExerciseSetGenerate, Sub() generated += 1
+                                     Dim boxes = Editor(Of VisualHint.SmartPropertyGrid.PropInPlaceCheckbox)(grid, "Operation").Controls.OfType(Of CheckBox)().ToList()
+                                     Assert.Equal({"Addition", "Subtraction", "Multiplication", "Division"}, boxes.Select(Function(b) b.Text))
+                                     boxes(3).Checked = True
+                                     boxes(0).Checked = False
+                                     Assert.Equal(QuickFactsOperationEnumerations.Division, quickFacts.Operation)
+                                     Assert.Equal(2, generated)
+                                 End Sub)
     End Sub
 
     <Fact>
