@@ -296,6 +296,7 @@ Namespace VisualHint.SmartPropertyGrid
             label.AutoSize = False
             label.Height = rowPanel.Height - 1
             label.TextAlign = ContentAlignment.TopLeft
+            label.AutoEllipsis = True
             Dim image As Image = Nothing
             If ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < ImageList.Images.Count Then image = ImageList.Images(row.ImageIndex)
             ' The expand sign, then the row's image from ImageList, then the label text.
@@ -364,13 +365,13 @@ Namespace VisualHint.SmartPropertyGrid
             End Select
         End Function
 
-        ''' <summary>The label column takes two fifths of the width, the editor the rest.</summary>
+        ''' <summary>The label column takes half the width, the editor the rest.</summary>
         Private Sub FitRowWidths()
             Dim width As Integer = _rowsPanel.ClientSize.Width
             For Each rowPanel As Control In _rowsPanel.Controls
                 rowPanel.Width = width
                 Dim label As Control = DirectCast(rowPanel.Tag, Control)
-                label.Width = If(rowPanel.Controls.Count > 1, width * 2 \ 5, width)
+                label.Width = If(rowPanel.Controls.Count > 1, width \ 2, width)
                 If rowPanel.Controls.Count > 1 Then
                     rowPanel.Controls(1).Left = label.Width + 1
                     rowPanel.Controls(1).Width = Math.Max(0, width - label.Width - 1)
@@ -481,7 +482,7 @@ Namespace VisualHint.SmartPropertyGrid
             _dropDown.Items.Add(New ToolStripControlHost(control))
             Dim rowControl As Control = Nothing
             Dim where As Point = Point.Empty
-            If _selected IsNot Nothing AndAlso _rowControls.TryGetValue(_selected, rowControl) Then where = rowControl.PointToScreen(New Point(rowControl.Width * 2 \ 5, rowControl.Height))
+            If _selected IsNot Nothing AndAlso _rowControls.TryGetValue(_selected, rowControl) Then where = rowControl.PointToScreen(New Point(rowControl.Width \ 2, rowControl.Height))
             _dropDown.Show(where)
             Do While _dropDown.Visible
                 Application.DoEvents()
