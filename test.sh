@@ -7,7 +7,7 @@ dotnet build tests/ZallaLorMathResourceStudio6.Tests -nologo -v q
 out=$(mktemp)
 rc=0
 xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe \
-  tests/ZallaLorMathResourceStudio6.Tests/bin/Debug/net48/ZallaLorMathResourceStudio6.Tests.dll | tee "$out" || rc=$?
+  tests/ZallaLorMathResourceStudio6.Tests/bin/Debug/net48/ZallaLorMathResourceStudio6.Tests.dll -parallel none | tee "$out" || rc=$?
 # The closing line in the plain form: "N passed, N failed".
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$out" |
   awk '{ print "tests: " ($1 - $2 - $3 - $4) " passed, " ($2 + $3) " failed, " $4 " skipped" }'
