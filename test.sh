@@ -1,5 +1,6 @@
 #!/bin/bash
 # Builds the program and its tests, then runs the tests under Mono and Xvfb.
+# Windows Forms under Mono is not safe across threads, so the test collections run one at a time.
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
