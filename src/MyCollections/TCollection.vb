@@ -59,11 +59,19 @@ Namespace MyCollections
         ''' namespace ("Money.CurrencyUnit"), and reads itself.
         ''' </summary>
         Public Sub ReadXml(ByVal iterator As XPathNodeIterator, ByVal elementName As String, ByVal typeName As String)
-            Dim collectionNode As XPathNavigator = iterator.Current.Clone()
-            If collectionNode.Name <> elementName Then
-                Dim found As XPathNodeIterator = collectionNode.SelectChildren(elementName, String.Empty)
-                If Not found.MoveNext() Then Exit Sub
-                collectionNode = found.Current.Clone()
+            ' Names are compared without namespace: the collection element inherits the document's.
+            Dim collectionNode As XPathNavigator = Nothing
+            If iterator.Current.LocalName = elementName Then
+                collectionNode = iterator.Current.Clone()
+            Else
+                Dim found As XPathNodeIterator = iterator.Current.SelectChildren(XPathNodeType.Element)
+                While found.MoveNext()
+                    If found.Current.LocalName = elementName Then
+                        collectionNode = found.Current.Clone()
+                        Exit While
+                    End If
+                End While
+                If collectionNode Is Nothing Then Exit Sub
             End If
             Dim elementType As Type = GetType(TCollection(Of T)).Assembly.GetType("ZallaLor.MathResourceStudio6." & typeName, True)
             Dim children As XPathNodeIterator = collectionNode.SelectChildren(XPathNodeType.Element)
