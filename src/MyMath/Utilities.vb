@@ -811,33 +811,6 @@ Partial Module Utilities
     End Function
 
     ''' <summary>
-    ''' Accepts digits with a decimal point only; signs, group separators and spaces fail. Anything
-    ''' unparsable returns 1, so "-2.5" gives 1. value must not be Nothing, since the fallback calls
-    ''' Contains on it.
-    ''' </summary>
-    <Runtime.CompilerServices.Extension()>
-    Public Function DecimalStringToInvariantDecimal(ByVal value As String) As Decimal
-        Dim result As Decimal
-        If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then
-            ' The second try treats a single comma as the decimal point, so "2,5" gives 2.5.
-            Dim invariantValue As String = EnsureInvariantDecimalString(value)
-            If Not Decimal.TryParse(invariantValue, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then result = Decimal.One
-        End If
-        Return result
-    End Function
-
-    Public Function EnsureInvariantDecimalString(ByVal value As String) As String
-        ' Only a string with exactly one comma is changed: "1,5" becomes "1.5", while "1,000,5" is
-        ' returned as is.
-        If value.Contains(",") Then
-            If Not (value.LastIndexOf(",", StringComparison.OrdinalIgnoreCase) > value.IndexOf(",", StringComparison.OrdinalIgnoreCase)) Then
-                value = value.Replace(",", ".")
-            End If
-        End If
-        Return value
-    End Function
-
-    ''' <summary>
     ''' Creates a deep clone of the object, meaning that the returned object will not share any references with the original object.
     ''' The object must be serializable.
     ''' </summary>
