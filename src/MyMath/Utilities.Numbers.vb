@@ -274,14 +274,6 @@ Namespace MyMath
 #Region "Culture formatting and parsing"
 
         ''' <summary>
-        ''' The number in the current culture with digit grouping and its own decimal places:
-        ''' 1234.5 gives "1,234.5" in en-US and "1.234,5" in de-DE.
-        ''' </summary>
-        Public Function NumberToCurrentCultureFormat(ByVal value As Decimal) As String
-            Return value.ToString("N" & GetNumberOfDecimalPlaces(value).ToString(CultureInfo.InvariantCulture), CultureInfo.CurrentCulture)
-        End Function
-
-        ''' <summary>
         ''' Two decimal places with grouping, without a currency symbol (the caller adds the one the
         ''' user chose).
         ''' </summary>
@@ -546,34 +538,11 @@ Namespace MyMath
 #Region "Symbols and geometry"
 
         ''' <summary>
-        ''' The division sign written between two numbers on one line.
-        ''' </summary>
-        Public Function GetHorizontalDivisionFormat() As String
-            Return ChrW(&HF7)
-        End Function
-
-        ''' <summary>
         ''' 0 gives the times sign, 1 (UseDotForMultiplication) the raised dot.
         ''' </summary>
         Public Function GetMultiplicationFormat(ByVal multiplicationFormat As Integer) As String
             If multiplicationFormat = 1 Then Return ChrW(&HB7)
             Return My.Resources.SymbolMultiplication
-        End Function
-
-        ''' <summary>
-        ''' The sign of a quick facts operation.
-        ''' </summary>
-        Public Function GetOperand(ByVal operation As QuickFactsOperationEnumeration) As String
-            Select Case operation
-                Case QuickFactsOperationEnumeration.Addition
-                    Return My.Resources.SymbolAddition
-                Case QuickFactsOperationEnumeration.Subtraction
-                    Return My.Resources.SymbolSubtraction
-                Case QuickFactsOperationEnumeration.Multiplication
-                    Return My.Resources.SymbolMultiplication
-                Case Else
-                    Return GetHorizontalDivisionFormat()
-            End Select
         End Function
 
         ''' <summary>

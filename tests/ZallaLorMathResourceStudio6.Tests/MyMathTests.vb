@@ -115,7 +115,6 @@ Public Class MyMathTests
     Public Sub NumbersFormatInTheCurrentCulture()
         WithCulture("de-DE",
             Sub()
-                Assert.Equal("1.234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
                 Dim number As New Number With {.ModifiedValue = 123450, .DecimalPlaces = 2, .DecimalPadding = True}
                 number.SetDecimalFormatting()
                 Assert.Equal(1234.5D, number.DecimalValue)
