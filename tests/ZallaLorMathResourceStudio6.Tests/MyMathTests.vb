@@ -135,6 +135,28 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub NumbersAndTheDivisionSignFollowTheOptions()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        Dim settings As MyApplicationSettings = FormWorkspace.AppSettings
+        Dim grouping As Boolean = settings.DigitGrouping
+        Dim division As Integer = settings.HorizontalDivisionFormat
+        Try
+            WithCulture("de-DE",
+                Sub()
+                    settings.DigitGrouping = True
+                    Assert.Equal("1.234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
+                    settings.DigitGrouping = False
+                    Assert.Equal("1234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
+                End Sub)
+            settings.HorizontalDivisionFormat = 2
+            Assert.Equal("/", MathUtilities.GetOperand(QuickFactsOperationEnumeration.Division))
+        Finally
+            settings.DigitGrouping = grouping
+            settings.HorizontalDivisionFormat = division
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SavedNumbersReadTheSameInEveryCulture()
         WithCulture("de-DE",
             Sub()
