@@ -32,6 +32,26 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub AdvancedAdditionDrawsEachAddendInItsRangeAndAddsThem()
+        WithCulture("en-US",
+            Sub()
+                Dim activity As New AdvancedAddition With {.NumberOfExercises = 12, .Decimals = "2"}
+                activity.Addend1.RangeLow = 10
+                activity.Addend1.RangeHigh = 99
+                activity.Addend2.RangeLow = 100
+                activity.Addend2.RangeHigh = 999
+                activity.ExerciseSetGenerate()
+                Assert.Equal(12, activity.NumberSet.Groups.Count)
+                For Each group As NumberGroup In activity.NumberSet.Groups
+                    Assert.InRange(group.Numbers(0).GeneratedValue, 10L, 99L)
+                    Assert.InRange(group.Numbers(1).GeneratedValue, 100L, 999L)
+                    Assert.Equal(CDec(group.Numbers(0).GeneratedValue + group.Numbers(1).GeneratedValue), group.Solution.DecimalValue * 100)
+                    Assert.Equal(group.Solution.DecimalValue.ToString("N2", CultureInfo.CurrentCulture), group.Solution.FormattedValue)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PrimesStartAtTwo()
         Assert.False(MathUtilities.IsNumberPrime(1))
         Assert.True(MathUtilities.IsNumberPrime(2))
