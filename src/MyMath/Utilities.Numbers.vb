@@ -13,9 +13,14 @@ Namespace MyMath
 #Region "Random values"
 
         ''' <summary>
-        ''' One generator serves every caller, so results come from a single sequence.
+        ''' One generator serves every caller, so results come from a single sequence: the
+        ''' program's own, FormWorkspace.MyRandom.
         ''' </summary>
-        Private m_myRandom As New Random
+        Private ReadOnly Property m_myRandom As Random
+            Get
+                Return FormWorkspace.MyRandom
+            End Get
+        End Property
 
         ''' <summary>
         ''' maxValue is exclusive, so (0, list.Count) gives a valid index into list.
