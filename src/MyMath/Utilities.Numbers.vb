@@ -13,9 +13,14 @@ Namespace MyMath
 #Region "Random values"
 
         ''' <summary>
-        ''' One generator serves every caller, so results come from a single sequence.
+        ''' One generator serves every caller, so results come from a single sequence: the
+        ''' program's own, FormWorkspace.MyRandom.
         ''' </summary>
-        Private m_myRandom As New Random
+        Private ReadOnly Property m_myRandom As Random
+            Get
+                Return FormWorkspace.MyRandom
+            End Get
+        End Property
 
         ''' <summary>
         ''' maxValue is exclusive, so (0, list.Count) gives a valid index into list.
@@ -274,14 +279,6 @@ Namespace MyMath
 #Region "Culture formatting and parsing"
 
         ''' <summary>
-        ''' The number in the current culture with digit grouping and its own decimal places:
-        ''' 1234.5 gives "1,234.5" in en-US and "1.234,5" in de-DE.
-        ''' </summary>
-        Public Function NumberToCurrentCultureFormat(ByVal value As Decimal) As String
-            Return value.ToString("N" & GetNumberOfDecimalPlaces(value).ToString(CultureInfo.InvariantCulture), CultureInfo.CurrentCulture)
-        End Function
-
-        ''' <summary>
         ''' Two decimal places with grouping, without a currency symbol (the caller adds the one the
         ''' user chose).
         ''' </summary>
@@ -327,6 +324,33 @@ Namespace MyMath
         ''' </summary>
         Public Function IsDecimalSeparator(ByVal character As Char) As Boolean
             Return character = GetCurrentDecimalSeparator()
+        End Function
+
+        ''' <summary>
+        ''' Accepts digits with a decimal point only; signs, group separators and spaces fail. Anything
+        ''' unparsable returns 1, so "-2.5" gives 1. value must not be Nothing, since the fallback calls
+        ''' Contains on it.
+        ''' </summary>
+        <Runtime.CompilerServices.Extension()>
+        Public Function DecimalStringToInvariantDecimal(ByVal value As String) As Decimal
+            Dim result As Decimal
+            If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then
+                ' The second try treats a single comma as the decimal point, so "2,5" gives 2.5.
+                Dim invariantValue As String = EnsureInvariantDecimalString(value)
+                If Not Decimal.TryParse(invariantValue, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then result = Decimal.One
+            End If
+            Return result
+        End Function
+
+        Public Function EnsureInvariantDecimalString(ByVal value As String) As String
+            ' Only a string with exactly one comma is changed: "1,5" becomes "1.5", while "1,000,5" is
+            ' returned as is.
+            If value.Contains(",") Then
+                If Not (value.LastIndexOf(",", StringComparison.OrdinalIgnoreCase) > value.IndexOf(",", StringComparison.OrdinalIgnoreCase)) Then
+                    value = value.Replace(",", ".")
+                End If
+            End If
+            Return value
         End Function
 
         ''' <summary>
@@ -519,34 +543,11 @@ Namespace MyMath
 #Region "Symbols and geometry"
 
         ''' <summary>
-        ''' The division sign written between two numbers on one line.
-        ''' </summary>
-        Public Function GetHorizontalDivisionFormat() As String
-            Return ChrW(&HF7)
-        End Function
-
-        ''' <summary>
         ''' 0 gives the times sign, 1 (UseDotForMultiplication) the raised dot.
         ''' </summary>
         Public Function GetMultiplicationFormat(ByVal multiplicationFormat As Integer) As String
             If multiplicationFormat = 1 Then Return ChrW(&HB7)
             Return My.Resources.SymbolMultiplication
-        End Function
-
-        ''' <summary>
-        ''' The sign of a quick facts operation.
-        ''' </summary>
-        Public Function GetOperand(ByVal operation As QuickFactsOperationEnumeration) As String
-            Select Case operation
-                Case QuickFactsOperationEnumeration.Addition
-                    Return My.Resources.SymbolAddition
-                Case QuickFactsOperationEnumeration.Subtraction
-                    Return My.Resources.SymbolSubtraction
-                Case QuickFactsOperationEnumeration.Multiplication
-                    Return My.Resources.SymbolMultiplication
-                Case Else
-                    Return GetHorizontalDivisionFormat()
-            End Select
         End Function
 
         ''' <summary>

@@ -32,6 +32,26 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub AdvancedAdditionDrawsEachAddendInItsRangeAndAddsThem()
+        WithCulture("en-US",
+            Sub()
+                Dim activity As New AdvancedAddition With {.NumberOfExercises = 12, .Decimals = "2"}
+                activity.Addend1.RangeLow = 10
+                activity.Addend1.RangeHigh = 99
+                activity.Addend2.RangeLow = 100
+                activity.Addend2.RangeHigh = 999
+                activity.ExerciseSetGenerate()
+                Assert.Equal(12, activity.NumberSet.Groups.Count)
+                For Each group As NumberGroup In activity.NumberSet.Groups
+                    Assert.InRange(group.Numbers(0).GeneratedValue, 10L, 99L)
+                    Assert.InRange(group.Numbers(1).GeneratedValue, 100L, 999L)
+                    Assert.Equal(CDec(group.Numbers(0).GeneratedValue + group.Numbers(1).GeneratedValue), group.Solution.DecimalValue * 100)
+                    Assert.Equal(group.Solution.DecimalValue.ToString("N2", CultureInfo.CurrentCulture), group.Solution.FormattedValue)
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PrimesStartAtTwo()
         Assert.False(MathUtilities.IsNumberPrime(1))
         Assert.True(MathUtilities.IsNumberPrime(2))
@@ -115,7 +135,6 @@ Public Class MyMathTests
     Public Sub NumbersFormatInTheCurrentCulture()
         WithCulture("de-DE",
             Sub()
-                Assert.Equal("1.234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
                 Dim number As New Number With {.ModifiedValue = 123450, .DecimalPlaces = 2, .DecimalPadding = True}
                 number.SetDecimalFormatting()
                 Assert.Equal(1234.5D, number.DecimalValue)
@@ -133,6 +152,28 @@ Public Class MyMathTests
                 number.SetDecimalFormatting()
                 Assert.Equal("$2.50", number.FormattedValue)
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NumbersAndTheDivisionSignFollowTheOptions()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        Dim settings As MyApplicationSettings = FormWorkspace.AppSettings
+        Dim grouping As Boolean = settings.DigitGrouping
+        Dim division As Integer = settings.HorizontalDivisionFormat
+        Try
+            WithCulture("de-DE",
+                Sub()
+                    settings.DigitGrouping = True
+                    Assert.Equal("1.234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
+                    settings.DigitGrouping = False
+                    Assert.Equal("1234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
+                End Sub)
+            settings.HorizontalDivisionFormat = 2
+            Assert.Equal("/", MathUtilities.GetOperand(QuickFactsOperationEnumeration.Division))
+        Finally
+            settings.DigitGrouping = grouping
+            settings.HorizontalDivisionFormat = division
+        End Try
     End Sub
 
     <Fact>
