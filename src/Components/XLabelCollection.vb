@@ -16,6 +16,15 @@ Namespace Components
         End Sub
 
         ''' <summary>
+        ''' Adds the label under key, with tag (the kind of label, e.g. "number" for an operand)
+        ''' stored in its Tag1.
+        ''' </summary>
+        Public Overloads Sub Add(ByVal item As XLabel, ByVal key As String, ByVal tag As String)
+            item.Tag1 = tag
+            Me.Add(item, key)
+        End Sub
+
+        ''' <summary>
         ''' The first label whose Key is key, or Nothing when there is none.
         ''' </summary>
         Default Public Overloads ReadOnly Property Item(ByVal key As String) As XLabel
