@@ -10,6 +10,7 @@ Public Class EditorTests
     Private Class DropDownService
         Implements IWindowsFormsEditorService
         Private ReadOnly _use As Action(Of Control)
+        Public Dialog As Func(Of Form, DialogResult)
         Public Sub New(use As Action(Of Control))
             _use = use
         End Sub
@@ -24,7 +25,7 @@ Public Class EditorTests
         Public Sub CloseDropDown() Implements IWindowsFormsEditorService.CloseDropDown
         End Sub
         Public Function ShowDialog(dialog As Form) As DialogResult Implements IWindowsFormsEditorService.ShowDialog
-            Return dialog.ShowDialog()
+            Return Me.Dialog(dialog)
         End Function
     End Class
 
@@ -70,6 +71,19 @@ Public Class EditorTests
         Assert.Equal("2", none)
         Dim closed = Edit(New EditorDecimals(), "2", Sub(c) Check(c, "4", True))
         Assert.Equal("2", closed)
+    End Sub
+
+    <Fact>
+    Public Sub MultiLineTextTakesTheEditOnlyOnOk()
+        For Each answer As DialogResult In {DialogResult.OK, DialogResult.Cancel}
+            Dim service As New DropDownService(Nothing)
+            service.Dialog = Function(form)
+                                 form.Controls.OfType(Of TextBox)().First().Text = "Line 1" & vbCrLf & "Line 2"
+                                 Return answer
+                             End Function
+            Dim result = New EditorMultiLineText().EditValue(Nothing, New Provider(service), "Old")
+            Assert.Equal(If(answer = DialogResult.OK, "Line 1" & vbCrLf & "Line 2", "Old"), result)
+        Next
     End Sub
 
     <Fact>
