@@ -695,15 +695,11 @@ Public Class FormWorkspace
             If formHeaderFooter.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
             If sender Is MenuItemHeader Then
                 view.DocumentData.Properties.MyHeaderProperties = CType(formHeaderFooter.MyHeaderProperties.Clone, HeaderProperties)
-                view.DocumentPages.MyHeaderProperties = CType(formHeaderFooter.MyHeaderProperties.Clone, HeaderProperties)
-                view.DocumentPages.ConstructHeader(view.DocumentData.Properties.MyHeaderProperties)
             Else
                 view.DocumentData.Properties.MyFooterProperties = CType(formHeaderFooter.MyFooterProperties.Clone, FooterProperties)
-                view.DocumentPages.MyFooterProperties = CType(formHeaderFooter.MyFooterProperties.Clone, FooterProperties)
-                view.DocumentPages.ConstructFooter(view.DocumentData.Properties.MyFooterProperties)
             End If
         End Using
-        view.RefreshAllElementsAndBuild()
+        view.RefreshNoElementsAndBuild()
     End Sub
 
     ''' <summary>
