@@ -21,7 +21,7 @@ Public Class LowestCommonMultipleValueSet
             b = r
         Loop
         ' a is now the greatest common factor; with a zero value there is no common multiple.
-        Dim lcm As Integer = If(a = 0, 0, Math.Abs(Value1) \ a * Math.Abs(Value2))
+        Dim lcm As Integer = If(a = 0, 0, (Math.Abs(Value1) \ a) * Math.Abs(Value2))
         Multiples1 = If(lcm = 0, String.Empty, Utilities.GetMultiples(Value1, lcm \ Math.Abs(Value1)))
         Multiples2 = If(lcm = 0, String.Empty, Utilities.GetMultiples(Value2, lcm \ Math.Abs(Value2)))
         Solution = Utilities.NumberToCurrentCultureFormat(lcm)
