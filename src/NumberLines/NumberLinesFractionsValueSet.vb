@@ -377,6 +377,18 @@ Namespace NumberLines
         End Function
 
         ''' <summary>
+        ''' The values of integers in random order. Every value is kept, so count (the answers
+        ''' wanted) only bounds how many the caller takes.
+        ''' </summary>
+        Private Shared Function RandomizeIntegerArray(ByVal integers As ArrayList, ByVal count As Integer) As ArrayList
+            Dim randomized As New ArrayList
+            For Each index As Integer In GetRandomIndexArray(integers.Count, integers.Count)
+                randomized.Add(integers(index))
+            Next
+            Return randomized
+        End Function
+
+        ''' <summary>
         ''' Only the settings and SetPoints are saved, never Points. Points must be rebuilt with
         ''' CreatePointsAfterOpen after reading. DisplayedPointValues is written as its integer
         ''' value, so renumbering that enumeration changes the meaning of saved files.
