@@ -145,6 +145,66 @@ Public Class NumbersActivitiesTests
         lcm.CalculateSolution()
         Assert.Equal("0", lcm.Solution)
     End Sub
+
+    <Fact>
+    Public Sub MeanMedianModeAndRangeOfASet()
+        Dim valueSet As New MeanMedianModeValueSet
+        Dim values As New MyCollections.TCollection(Of Decimal) From {10D, 3D, 7D, 3D, 5D, 2D}
+        valueSet.LoadValues(values, New ArrayList From {1, 2, 3, 4})
+        Assert.Equal({"Mean =", "Median =", "Mode =", "Range ="}, valueSet.Elements.Select(Function(e) e.Label))
+        Assert.Equal({"5", "4", "3", "8"}, valueSet.Elements.Select(Function(e) e.Value))
+
+        Dim noMode As New MeanMedianModeValueSet
+        noMode.LoadValues(New MyCollections.TCollection(Of Decimal) From {1D, 2D, 4D}, New ArrayList From {3})
+        Assert.Equal("none", noMode.Elements(0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub ExponentsOfNegativeBasesAndNegativeExponents()
+        Dim enclosed As New ExponentsValueSet With {.Base = -2, .Exponent = 2, .EncloseNegativeValues = True}
+        enclosed.CalculateSolution()
+        Assert.Equal("4", enclosed.WholeNumber)
+        Dim notEnclosed As New ExponentsValueSet With {.Base = -2, .Exponent = 2}
+        notEnclosed.CalculateSolution()
+        Assert.Equal("-4", notEnclosed.WholeNumber)
+        Dim negativeExponent As New ExponentsValueSet With {.Base = 2, .Exponent = -3}
+        negativeExponent.CalculateSolution()
+        Assert.Equal({"0", "1", "8"}, {negativeExponent.WholeNumber, negativeExponent.Numerator, negativeExponent.Denominator})
+    End Sub
+
+    <Fact>
+    Public Sub ScientificNotationSplitsCoefficientAndExponent()
+        Dim large As New ScientificNotationValueSet With {.Number = 45000D}
+        large.CalculateSolution()
+        Assert.Equal({"4.5", "4"}, {large.Coefficient, large.Exponent})
+        Dim small As New ScientificNotationValueSet With {.Number = 0.0032D}
+        small.CalculateSolution()
+        Assert.Equal({"3.2", "-3"}, {small.Coefficient, small.Exponent})
+    End Sub
+
+    <Fact>
+    Public Sub OrderingCountingAndPrimeSolutions()
+        Dim ordering As New OrderingNumbersValueSet With {.Order = OrderingNumbersOrderEnumeration.GreatestToLeast}
+        For Each n As Decimal In {3D, -7.5D, 12D, 3D}
+            ordering.Numbers.Add(n)
+        Next
+        ordering.CalculateSolution()
+        Assert.Equal({12D, 3D, 3D, -7.5D}, ordering.OrderedNumbers)
+        ordering.Order = OrderingNumbersOrderEnumeration.LeastToGreatest
+        ordering.CalculateSolution()
+        Assert.Equal({-7.5D, 3D, 3D, 12D}, ordering.OrderedNumbers)
+
+        Dim counting As New CountingPatternsValueSet With {.NumberOfCounts = 4, .CountFrom = 5, .CountBy = 3, .Direction = CountingPatternsDirectionEnumeration.Descend}
+        counting.CalculateSolution()
+        Assert.Equal({5, 2, -1, -4}, counting.Values.Cast(Of Integer))
+
+        Dim prime As New PrimeNumbersValueSet With {.NumericValue = 12}
+        prime.CalculateSolution()
+        Assert.Equal("2×2×3 (No)", prime.Solution)
+        prime.NumericValue = 13
+        prime.CalculateSolution()
+        Assert.Equal("13 (Yes)", prime.Solution)
+    End Sub
 #End Region
 
 End Class
