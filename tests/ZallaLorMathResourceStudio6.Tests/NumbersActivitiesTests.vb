@@ -196,7 +196,8 @@ Public Class NumbersActivitiesTests
 
         Dim counting As New CountingPatternsValueSet With {.NumberOfCounts = 4, .CountFrom = 5, .CountBy = 3, .Direction = CountingPatternsDirectionEnumeration.Descend}
         counting.CalculateSolution()
-        Assert.Equal({5, 2, -1, -4}, counting.Values.Cast(Of Integer))
+        counting.SetPatternInstructions()
+        Assert.Equal("Count by 3 from 5 to -4", counting.Instructions)
 
         Dim prime As New PrimeNumbersValueSet With {.NumericValue = 12}
         prime.CalculateSolution()
