@@ -8,14 +8,19 @@ Namespace MyMath
     ''' ranges, decimal places, culture-aware formatting and parsing, rounding, primes, factors,
     ''' multiples and Roman numerals.
     ''' </summary>
-    Partial Module Utilities
+    Public Partial Module Utilities
 
 #Region "Random values"
 
         ''' <summary>
-        ''' One generator serves every caller, so results come from a single sequence.
+        ''' One generator serves every caller, so results come from a single sequence: the
+        ''' program's own, FormWorkspace.MyRandom.
         ''' </summary>
-        Private m_myRandom As New Random
+        Private ReadOnly Property m_myRandom As Random
+            Get
+                Return FormWorkspace.MyRandom
+            End Get
+        End Property
 
         ''' <summary>
         ''' maxValue is exclusive, so (0, list.Count) gives a valid index into list.
@@ -54,8 +59,8 @@ Namespace MyMath
         Public Function GetRandomLong(ByVal minValue As Long, ByVal maxValue As Long, ByVal distribution As DistributionEnumeration, ByVal ranges As TCollection(Of DigitRange)) As Long
             If distribution = DistributionEnumeration.Balanced AndAlso ranges IsNot Nothing AndAlso ranges.Count > 0 Then
                 Dim range As DigitRange = ranges(m_myRandom.Next(ranges.Count))
-                minValue = range.Low
-                maxValue = range.High
+                minValue = range.Min
+                maxValue = range.Max
             End If
             Return minValue + CLng(Math.Floor(m_myRandom.NextDouble() * (maxValue - minValue + 1)))
         End Function
@@ -266,24 +271,12 @@ Namespace MyMath
         ''' gives ".05" (in the current culture), 125 with 2 gives "1.25".
         ''' </summary>
         Public Function GetDecimalValue(ByVal value As Integer, ByVal decimalCount As Integer) As String
-            Dim text As String = New Decimal(Math.Abs(value), 0, 0, value < 0, CByte(decimalCount)).ToString(CultureInfo.CurrentCulture)
-            If text.StartsWith("0" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, StringComparison.Ordinal) Then
-                text = text.Substring(1)
-            End If
-            Return text
+            Return FormatNumber(value * New Decimal(1, 0, 0, False, CByte(decimalCount)), decimalCount, False)
         End Function
 
 #End Region
 
 #Region "Culture formatting and parsing"
-
-        ''' <summary>
-        ''' The number in the current culture with digit grouping and its own decimal places:
-        ''' 1234.5 gives "1,234.5" in en-US and "1.234,5" in de-DE.
-        ''' </summary>
-        Public Function NumberToCurrentCultureFormat(ByVal value As Decimal) As String
-            Return value.ToString("N" & GetNumberOfDecimalPlaces(value).ToString(CultureInfo.InvariantCulture), CultureInfo.CurrentCulture)
-        End Function
 
         ''' <summary>
         ''' Two decimal places with grouping, without a currency symbol (the caller adds the one the
@@ -301,12 +294,21 @@ Namespace MyMath
         End Function
 
         ''' <summary>
-        ''' The value with decimalPlaces places in the current culture, with grouping when
-        ''' useGrouping is True.
+        ''' The value with decimalPlaces places and digit grouping in the current culture. Without
+        ''' includeLeadingZero a zero before the decimal separator is left out: 0.37 gives ".37".
         ''' </summary>
-        Public Function FormatNumber(ByVal value As Decimal, ByVal decimalPlaces As Integer, ByVal useGrouping As Boolean) As String
-            Dim format As String = If(useGrouping, "N", "F") & decimalPlaces.ToString(CultureInfo.InvariantCulture)
-            Return value.ToString(format, CultureInfo.CurrentCulture)
+        Public Function FormatNumber(ByVal value As Decimal, ByVal decimalPlaces As Integer, ByVal includeLeadingZero As Boolean) As String
+            Dim text As String = value.ToString("N" & decimalPlaces.ToString(CultureInfo.InvariantCulture), CultureInfo.CurrentCulture)
+            Dim zeroPoint As String = "0" & CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            If Not includeLeadingZero Then
+                Dim sign As String = CultureInfo.CurrentCulture.NumberFormat.NegativeSign
+                If text.StartsWith(zeroPoint, StringComparison.Ordinal) Then
+                    text = text.Substring(1)
+                ElseIf text.StartsWith(sign & zeroPoint, StringComparison.Ordinal) Then
+                    text = sign & text.Substring(sign.Length + 1)
+                End If
+            End If
+            Return text
         End Function
 
         Public Function GetCurrentDecimalSeparator() As Char
@@ -325,9 +327,37 @@ Namespace MyMath
         End Function
 
         ''' <summary>
-        ''' Saved files hold numbers in the invariant culture, so they read back the same under
-        ''' every locale.
+        ''' Accepts digits with a decimal point only; signs, group separators and spaces fail. Anything
+        ''' unparsable returns 1, so "-2.5" gives 1. value must not be Nothing, since the fallback calls
+        ''' Contains on it.
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
+        Public Function DecimalStringToInvariantDecimal(ByVal value As String) As Decimal
+            Dim result As Decimal
+            If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then
+                ' The second try treats a single comma as the decimal point, so "2,5" gives 2.5.
+                Dim invariantValue As String = EnsureInvariantDecimalString(value)
+                If Not Decimal.TryParse(invariantValue, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then result = Decimal.One
+            End If
+            Return result
+        End Function
+
+        Public Function EnsureInvariantDecimalString(ByVal value As String) As String
+            ' Only a string with exactly one comma is changed: "1,5" becomes "1.5", while "1,000,5" is
+            ' returned as is.
+            If value.Contains(",") Then
+                If Not (value.LastIndexOf(",", StringComparison.OrdinalIgnoreCase) > value.IndexOf(",", StringComparison.OrdinalIgnoreCase)) Then
+                    value = value.Replace(",", ".")
+                End If
+            End If
+            Return value
+        End Function
+
+        ''' <summary>
+        ''' Saved files hold numbers in the invariant culture, so they read back the same under
+        ''' every locale. Also called as text.IntegerStringToInvariantInteger().
+        ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function IntegerStringToInvariantInteger(ByVal value As String) As Integer
             Return Integer.Parse(value, CultureInfo.InvariantCulture)
         End Function
@@ -377,8 +407,15 @@ Namespace MyMath
 
 #Region "Whole numbers"
 
-        Public Function IsEven(ByVal value As Long) As Boolean
+        Public Function IsEven(ByVal value As Decimal) As Boolean
             Return value Mod 2 = 0
+        End Function
+
+        ''' <summary>
+        ''' True when the value has a part after the decimal point: 2.5 but not 2.0.
+        ''' </summary>
+        Public Function IsFractional(ByVal value As Decimal) As Boolean
+            Return value <> Decimal.Truncate(value)
         End Function
 
         Public Function IsNegative(ByVal value As Decimal) As Boolean
@@ -506,34 +543,11 @@ Namespace MyMath
 #Region "Symbols and geometry"
 
         ''' <summary>
-        ''' The division sign written between two numbers on one line.
-        ''' </summary>
-        Public Function GetHorizontalDivisionFormat() As String
-            Return ChrW(&HF7)
-        End Function
-
-        ''' <summary>
         ''' 0 gives the times sign, 1 (UseDotForMultiplication) the raised dot.
         ''' </summary>
         Public Function GetMultiplicationFormat(ByVal multiplicationFormat As Integer) As String
             If multiplicationFormat = 1 Then Return ChrW(&HB7)
             Return My.Resources.SymbolMultiplication
-        End Function
-
-        ''' <summary>
-        ''' The sign of a quick facts operation.
-        ''' </summary>
-        Public Function GetOperand(ByVal operation As QuickFactsOperationEnumeration) As String
-            Select Case operation
-                Case QuickFactsOperationEnumeration.Addition
-                    Return My.Resources.SymbolAddition
-                Case QuickFactsOperationEnumeration.Subtraction
-                    Return My.Resources.SymbolSubtraction
-                Case QuickFactsOperationEnumeration.Multiplication
-                    Return My.Resources.SymbolMultiplication
-                Case Else
-                    Return GetHorizontalDivisionFormat()
-            End Select
         End Function
 
         ''' <summary>

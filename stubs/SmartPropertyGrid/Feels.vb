@@ -34,14 +34,15 @@ Namespace VisualHint.SmartPropertyGrid
     End Interface
 
     ''' <summary>
-    ''' A text box; the text is converted and written when the row loses focus or Enter is pressed.
+    ''' A text box; the text is converted and written when the row loses focus or Enter is pressed
+    ''' (a multiline box takes Enter as a new line).
     ''' </summary>
     Public Class PropInPlaceTextbox
         Inherits Panel
         Implements IInPlaceCtrl
 
-        Protected ReadOnly Grid As PropertyGrid
-        Protected ReadOnly Row As [Property]
+        Private ReadOnly Grid As PropertyGrid
+        Private ReadOnly Row As [Property]
         Private ReadOnly _textBox As New TextBox
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal multiline As Boolean)
@@ -49,6 +50,9 @@ Namespace VisualHint.SmartPropertyGrid
             Me.Row = row
             _textBox.BorderStyle = BorderStyle.None
             _textBox.Multiline = multiline
+            _textBox.AcceptsReturn = multiline
+            ' Text is typed only where the property can be set and its TypeConverter reads text.
+            _textBox.ReadOnly = row.Value.Descriptor.IsReadOnly OrElse Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
             _textBox.Dock = DockStyle.Fill
             _textBox.BackColor = grid.BackColor
             Controls.Add(_textBox)
@@ -70,31 +74,36 @@ Namespace VisualHint.SmartPropertyGrid
             End If
         End Sub
 
-        Friend Overridable Sub ShowValue() Implements IInPlaceCtrl.ShowValue
+        Friend Sub ShowValue() Implements IInPlaceCtrl.ShowValue
             _textBox.Text = Row.Value.GetDisplayString()
             If Row.Value.ForeColor <> Color.Empty Then _textBox.ForeColor = Row.Value.ForeColor
+            Invalidate(True)
         End Sub
 
         ''' <summary>
-        ''' Adds a button at the right of the text box (or to the given panel), showing text or,
-        ''' when arrow is Up or Down, a triangle pointing that way (Left: none).
+        ''' Adds a button at the right of the text box (or to the given panel) showing a triangle
+        ''' for Up or Down, or three dots for Left.
         ''' </summary>
-        Protected Function AddButton(ByVal text As String, Optional ByVal arrow As ArrowDirection = ArrowDirection.Left, Optional ByVal container As Control = Nothing) As Button
+        Protected Function AddButton(ByVal arrow As ArrowDirection, Optional ByVal container As Control = Nothing) As Button
             Dim button As New Button
-            button.Text = text
             If container Is Nothing Then button.Dock = DockStyle.Right
-            button.Width = If(text.Length > 0, 24, 18)
+            button.Width = 18
             button.FlatStyle = FlatStyle.Flat
             button.FlatAppearance.BorderSize = 0
             button.BackColor = SystemColors.Control
-            If arrow <> ArrowDirection.Left Then
-                AddHandler button.Paint, Sub(sender, e)
-                                             Dim middle As Integer = button.Width \ 2
-                                             Dim tip As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, -2, 2)
-                                             Dim base As Integer = button.Height \ 2 + If(arrow = ArrowDirection.Up, 2, -2)
-                                             e.Graphics.FillPolygon(Brushes.Black, New Point() {New Point(middle - 4, base), New Point(middle + 4, base), New Point(middle, tip)})
-                                         End Sub
-            End If
+            AddHandler button.Paint, Sub(sender, e)
+                                         Dim middleX As Integer = button.Width \ 2
+                                         Dim middleY As Integer = button.Height \ 2
+                                         If arrow = ArrowDirection.Left Then
+                                             For dot As Integer = -1 To 1
+                                                 e.Graphics.FillRectangle(Brushes.Black, middleX + dot * 4 - 1, middleY + 2, 2, 2)
+                                             Next
+                                         Else
+                                             Dim tip As Integer = middleY + If(arrow = ArrowDirection.Up, -2, 2)
+                                             Dim base As Integer = middleY + If(arrow = ArrowDirection.Up, 2, -2)
+                                             e.Graphics.FillPolygon(Brushes.Black, New Point() {New Point(middleX - 4, base), New Point(middleX + 4, base), New Point(middleX, tip)})
+                                         End If
+                                     End Sub
             If container Is Nothing Then Controls.Add(button) Else container.Controls.Add(button)
             Return button
         End Function
@@ -110,8 +119,8 @@ Namespace VisualHint.SmartPropertyGrid
             buttons.Dock = DockStyle.Right
             buttons.Width = 18
             Controls.Add(buttons)
-            Dim up As Button = AddButton(String.Empty, ArrowDirection.Up, buttons)
-            Dim down As Button = AddButton(String.Empty, ArrowDirection.Down, buttons)
+            Dim up As Button = AddButton(ArrowDirection.Up, buttons)
+            Dim down As Button = AddButton(ArrowDirection.Down, buttons)
             AddHandler buttons.Layout, Sub()
                                            up.SetBounds(0, 0, buttons.Width, buttons.Height \ 2)
                                            down.SetBounds(0, buttons.Height \ 2, buttons.Width, buttons.Height - buttons.Height \ 2)
@@ -129,13 +138,7 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property])
             MyBase.New(grid, row, False)
-            TextBox.ReadOnly = True
-            Dim button As Button = AddButton("...")
-            If grid.ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < grid.ImageList.Images.Count Then
-                button.Image = grid.ImageList.Images(row.ImageIndex)
-                button.TextImageRelation = TextImageRelation.ImageBeforeText
-                button.Width = 44
-            End If
+            Dim button As Button = AddButton(ArrowDirection.Left)
             AddHandler button.Click, Sub() grid.ClickButton(row)
         End Sub
     End Class
@@ -148,14 +151,21 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub New(ByVal grid As PropertyGrid, ByVal row As [Property], ByVal editor As Drawing.Design.UITypeEditor)
             MyBase.New(grid, row, False)
-            TextBox.ReadOnly = Not row.Value.Descriptor.Converter.CanConvertFrom(row.Value, GetType(String))
             Dim button As Button
             If editor.GetEditStyle(row.Value) = Drawing.Design.UITypeEditorEditStyle.DropDown Then
-                button = AddButton(String.Empty, ArrowDirection.Down)
+                button = AddButton(ArrowDirection.Down)
             Else
-                button = AddButton("...")
+                button = AddButton(ArrowDirection.Left)
             End If
             AddHandler button.Click, Sub() grid.RunEditor(row, editor)
+            If editor.GetPaintValueSupported(row.Value) Then
+                ' The editor draws the value (a color's swatch, for one) at the left of the text.
+                Dim swatch As New Panel
+                swatch.Dock = DockStyle.Left
+                swatch.Width = 22
+                AddHandler swatch.Paint, Sub(sender, e) editor.PaintValue(row.Value.GetValue(), e.Graphics, New Rectangle(2, 3, 18, swatch.Height - 7))
+                Controls.Add(swatch)
+            End If
         End Sub
     End Class
 
@@ -216,11 +226,11 @@ Namespace VisualHint.SmartPropertyGrid
             _grid = grid
             _row = row
             Dim displayed As String() = row.Value.GetDisplayedValues()
-            If row.Value.IsEnum Then
+            If Not row.Value.IsBoolean Then
                 For i As Integer = 0 To displayed.Length - 1
                     Dim choice As Object = row.Value.ChoiceValue(i)
                     ' A member without bits (None) has no check box of its own.
-                    If IsCheckbox AndAlso Convert.ToInt64(choice) = 0 Then Continue For
+                    If IsCheckbox AndAlso row.Value.IsEnum AndAlso Convert.ToInt64(choice) = 0 Then Continue For
                     AddChoice(displayed(i), choice)
                 Next
             Else
@@ -271,8 +281,8 @@ Namespace VisualHint.SmartPropertyGrid
 
         ''' <summary>The value the boxes stand for: the checked bits, or the checked choice.</summary>
         Private Function CheckedValue() As Object
-            If Not _row.Value.IsEnum Then Return IsChecked(0)
-            If IsCheckbox Then
+            If _row.Value.IsBoolean Then Return IsChecked(0)
+            If IsCheckbox AndAlso _row.Value.IsEnum Then
                 Dim bits As Long = 0
                 For i As Integer = 0 To _buttons.Count - 1
                     If IsChecked(i) Then bits = bits Or Convert.ToInt64(_values(i))
@@ -296,9 +306,9 @@ Namespace VisualHint.SmartPropertyGrid
             Dim current As Object = _row.Value.GetValue()
             For i As Integer = 0 To _buttons.Count - 1
                 Dim isOn As Boolean
-                If Not _row.Value.IsEnum Then
+                If _row.Value.IsBoolean Then
                     isOn = CBool(current) = CBool(_values(i))
-                ElseIf IsCheckbox Then
+                ElseIf IsCheckbox AndAlso _row.Value.IsEnum Then
                     Dim bits As Long = Convert.ToInt64(_values(i))
                     isOn = (Convert.ToInt64(current) And bits) = bits
                 Else

@@ -53,9 +53,8 @@ Namespace VisualHint.SmartPropertyGrid
             _commentPanel.BorderStyle = BorderStyle.FixedSingle
             _commentText.Dock = DockStyle.Fill
             _commentTitle.Dock = DockStyle.Top
-            _commentTitle.Font = New Font(Font, FontStyle.Bold)
             _commentTitle.AutoSize = False
-            _commentTitle.Height = Font.Height + 4
+            OnFontChanged(System.EventArgs.Empty)
             _commentPanel.Controls.Add(_commentText)
             _commentPanel.Controls.Add(_commentTitle)
             Controls.Add(_rowsPanel)
@@ -65,6 +64,14 @@ Namespace VisualHint.SmartPropertyGrid
 #End Region
 
 #Region "Appearance"
+        ''' <summary>The comment's title is the grid's font in bold; rows take the font when rebuilt.</summary>
+        Protected Overrides Sub OnFontChanged(ByVal e As System.EventArgs)
+            MyBase.OnFontChanged(e)
+            _commentTitle.Font = New Font(Font, FontStyle.Bold)
+            _commentTitle.Height = Font.Height + 4
+            ScheduleRebuild()
+        End Sub
+
         Private _propertyVerticalMargin As Integer = 2
         ''' <summary>Space above and below the text of a row.</summary>
         Public Property PropertyVerticalMargin As Integer
@@ -261,10 +268,14 @@ Namespace VisualHint.SmartPropertyGrid
                 Array.ForEach(oldRows, Sub(c) c.Dispose())
             End If
             _rowControls.Clear()
+            ' Rows are placed from the top of the scrolled area, then the scroll position comes back.
+            Dim scrolled As Point = _rowsPanel.AutoScrollPosition
+            _rowsPanel.AutoScrollPosition = Point.Empty
             Dim top As Integer = 0
             AddRows(_roots, If(ShowAdditionalIndentation, 1, 0), top)
             _rowsPanel.ResumeLayout()
             FitRowWidths()
+            _rowsPanel.AutoScrollPosition = New Point(-scrolled.X, -scrolled.Y)
         End Sub
 
         Private Sub AddRows(ByVal siblings As List(Of [Property]), ByVal depth As Integer, ByRef top As Integer)
@@ -285,15 +296,30 @@ Namespace VisualHint.SmartPropertyGrid
             label.AutoSize = False
             label.Height = rowPanel.Height - 1
             label.TextAlign = ContentAlignment.TopLeft
-            label.Padding = New Padding(depth * 14, PropertyVerticalMargin, 0, 0)
-            label.Text = If(row.Children.Count > 0, If(row.Expanded, "− ", "+ "), "   ") & row.DisplayName
+            label.AutoEllipsis = True
+            Dim image As Image = Nothing
+            If ImageList IsNot Nothing AndAlso row.ImageIndex >= 0 AndAlso row.ImageIndex < ImageList.Images.Count Then image = ImageList.Images(row.ImageIndex)
+            ' The expand sign, then the row's image from ImageList, then the label text.
+            Dim indent As Integer = depth * 14
+            label.Padding = New Padding(indent + 14 + If(image Is Nothing, 0, 18), PropertyVerticalMargin, 0, 0)
+            label.Text = row.DisplayName
             label.ForeColor = GridForeColor
             label.BackColor = If(row.IsCategory, GridColor, GridBackColor)
             If row.IsCategory Then label.Font = New Font(Font, FontStyle.Bold)
             If ToolTipMode = ToolTipModes.TooltipForLabel OrElse ToolTipMode = ToolTipModes.TooltipForBoth Then _toolTip.SetToolTip(label, row.DisplayName)
+            AddHandler label.Paint, Sub(sender, e)
+                                        Dim middle As Integer = PropertyVerticalMargin + Font.Height \ 2
+                                        If row.Children.Count > 0 Then
+                                            Dim box As New Rectangle(indent + 2, middle - 4, 8, 8)
+                                            e.Graphics.DrawRectangle(Pens.Gray, box)
+                                            e.Graphics.DrawLine(Pens.Black, box.Left + 2, middle, box.Right - 2, middle)
+                                            If Not row.Expanded Then e.Graphics.DrawLine(Pens.Black, box.Left + 4, box.Top + 2, box.Left + 4, box.Bottom - 2)
+                                        End If
+                                        If image IsNot Nothing Then e.Graphics.DrawImage(image, indent + 14, middle - 8, 16, 16)
+                                    End Sub
             AddHandler label.MouseDown, Sub(sender, e)
                                             SelectRow(row)
-                                            If row.Children.Count > 0 AndAlso (e.Clicks > 1 OrElse e.X < depth * 14 + 14) Then ExpandProperty(EnumeratorFor(row), Not row.Expanded)
+                                            If row.Children.Count > 0 AndAlso (e.Clicks > 1 OrElse e.X < indent + 14) Then ExpandProperty(EnumeratorFor(row), Not row.Expanded)
                                         End Sub
             rowPanel.Controls.Add(label)
             rowPanel.Tag = label
@@ -339,13 +365,13 @@ Namespace VisualHint.SmartPropertyGrid
             End Select
         End Function
 
-        ''' <summary>The label column takes two fifths of the width, the editor the rest.</summary>
+        ''' <summary>The label column takes half the width, the editor the rest.</summary>
         Private Sub FitRowWidths()
             Dim width As Integer = _rowsPanel.ClientSize.Width
             For Each rowPanel As Control In _rowsPanel.Controls
                 rowPanel.Width = width
                 Dim label As Control = DirectCast(rowPanel.Tag, Control)
-                label.Width = If(rowPanel.Controls.Count > 1, width * 2 \ 5, width)
+                label.Width = If(rowPanel.Controls.Count > 1, width \ 2, width)
                 If rowPanel.Controls.Count > 1 Then
                     rowPanel.Controls(1).Left = label.Width + 1
                     rowPanel.Controls(1).Width = Math.Max(0, width - label.Width - 1)
@@ -377,7 +403,7 @@ Namespace VisualHint.SmartPropertyGrid
             Dim label As Control = DirectCast(rowControl.Tag, Control)
             If row Is _selected Then
                 label.BackColor = If(ContainsFocus, SelectedBackColor, SelectedNotFocusedBackColor)
-                label.ForeColor = HighlightedTextColor
+                label.ForeColor = If(ContainsFocus, HighlightedTextColor, GridForeColor)
             Else
                 label.BackColor = If(row.IsCategory, GridColor, GridBackColor)
                 label.ForeColor = GridForeColor
@@ -418,8 +444,7 @@ Namespace VisualHint.SmartPropertyGrid
 
         Friend Sub CommitValue(ByVal row As [Property], ByVal value As Object)
             If Object.Equals(value, row.Value.GetValue()) Then Return
-            If row.Value.SetValue(value) Then Changed(row)
-            ShowValues()
+            If row.Value.SetValue(value) Then Changed(row) Else ShowValues()
         End Sub
 
         Private Sub Changed(ByVal row As [Property])
@@ -457,7 +482,7 @@ Namespace VisualHint.SmartPropertyGrid
             _dropDown.Items.Add(New ToolStripControlHost(control))
             Dim rowControl As Control = Nothing
             Dim where As Point = Point.Empty
-            If _selected IsNot Nothing AndAlso _rowControls.TryGetValue(_selected, rowControl) Then where = rowControl.PointToScreen(New Point(rowControl.Width * 2 \ 5, rowControl.Height))
+            If _selected IsNot Nothing AndAlso _rowControls.TryGetValue(_selected, rowControl) Then where = rowControl.PointToScreen(New Point(rowControl.Width \ 2, rowControl.Height))
             _dropDown.Show(where)
             Do While _dropDown.Visible
                 Application.DoEvents()
