@@ -10,16 +10,6 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' </summary>
 Public Class NumberFactsActivityTests
 
-    ''' <summary>Shows My.Forms.FormWorkspace, which loads the settings every activity reads.</summary>
-    Friend Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
     Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
         Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
         Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
@@ -59,7 +49,7 @@ Public Class NumberFactsActivityTests
     <InlineData("Input Output", "InputOutput")>
     <InlineData("Magic Squares", "MagicSquares")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "act8-" & elementName & ".mrd")
         Try
             Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)

@@ -1,3 +1,5 @@
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports System.Text
 Imports System.Xml
 Imports ZallaLor.MathResourceStudio6
@@ -11,8 +13,18 @@ Imports ZallaLor.MathResourceStudio6.Enumerations
 Public Class NumberFactsRuleTests
 
     Public Sub New()
-        NumberFactsActivityTests.StartWorkspace()
+        StartWorkspace()
     End Sub
+
+    ''' <summary>Shows My.Forms.FormWorkspace, which loads the settings every activity reads.</summary>
+    Friend Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
 
     Private Shared Function Values(group As MyMath.NumberGroup) As Long()
         Return group.Numbers.Cast(Of MyMath.Number)().Select(Function(n) n.GeneratedValue).ToArray()
