@@ -464,9 +464,8 @@ Public Class InputOutput
             Me.ValueSets.Add(valueSet.Clone)
         Next
 
-        For Each exerciseItem As Exercise In exercises
-            Me.Items.Add(exerciseItem.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
 

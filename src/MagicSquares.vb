@@ -678,9 +678,8 @@ Public Class MagicSquares : Inherits DocData.ExerciseSet
             ValueSets.Add(vs.Clone)
         Next
 
-        For Each Item As Exercise In TmpItems
-            Items.Add(Item.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

@@ -373,9 +373,8 @@ Public Class QuickFacts
         For Each myValueSet As QuickFactsValueSet In cloneValueSets
             ValueSets.Add(CType(myValueSet.Clone, QuickFactsValueSet))
         Next
-        For Each myExercise As Exercise In cloneItems
-            Items.Add(CType(myExercise.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

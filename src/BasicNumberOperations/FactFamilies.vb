@@ -315,9 +315,8 @@ Public Class FactFamilies
             Me.ValueSets.Add(CType(valueSet.Clone(), FactFamiliesValueSet))
         Next
 
-        For Each item As Exercise In shuffledItemCollection
-            Me.Items.Add(CType(item.Clone(), Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

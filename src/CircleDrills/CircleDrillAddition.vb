@@ -536,9 +536,8 @@ Namespace CircleDrills
                 ValueSets.Add(CType(drillValueSet.Clone, CircleDrillValueSet))
             Next drillValueSet
 
-            For Each exerciseItem As Exercise In localItems
-                Items.Add(DirectCast(exerciseItem.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
 
         End Sub
 

@@ -355,9 +355,8 @@ Public Class CircleDrillDivision
             ValueSets.Add(CType(valueSet.Clone, CircleDrillValueSet))
         Next
 
-        For Each exercise As Exercise In newExercises
-            Items.Add(CType(exercise.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

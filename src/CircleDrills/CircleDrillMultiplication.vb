@@ -471,9 +471,8 @@ Public Class CircleDrillMultiplication
             ValueSets.Add(CType(vs.Clone, CircleDrillValueSet))
         Next 'vs
 
-        For Each ei As Items.Exercise In tempEI
-            Items.Add(CType(ei.Clone, Items.Exercise))
-        Next 'ei
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     ''' <summary>

@@ -503,9 +503,8 @@ Namespace CircleDrills
 
       Next
 
-      For Each exercise As MathResourceStudio6.Items.Exercise In nItems
-        Me.Items.Add(DirectCast(exercise.Clone(), MathResourceStudio6.Items.Exercise))
-      Next
+      CreateExercises()
+      CreateStructure()
     End Sub
 
 #Region " XML "

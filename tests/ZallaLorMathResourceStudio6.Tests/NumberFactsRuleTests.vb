@@ -122,6 +122,20 @@ Public Class NumberFactsRuleTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ShuffledQuickFactsEditTheValuesTheySave()
+        Dim facts As New QuickFacts With {.NumberOfExercises = 20}
+        facts.ExerciseSetGenerate()
+        facts.Shuffle()
+        ' Each exercise is built again on the value set at its place, so an edit reaches what is
+        ' saved and the answer-bank entry of that place.
+        For i As Integer = 0 To facts.Items.Count - 1
+            Dim exercise As Items.Exercise = CType(facts.Items(i), Items.Exercise)
+            Assert.Equal(i, exercise.ExerciseIndex)
+            Assert.Equal(CStr(facts.ValueSets(i).Solution), exercise.AcquireFormattedSolution())
+        Next
+    End Sub
+
     ''' <summary>The value sets of a fact-family set, read from what it saves.</summary>
     Private Shared Function SavedFamilies(families As FactFamilies) As List(Of Integer())
         Dim text As New StringBuilder
