@@ -4,7 +4,7 @@ Imports ZallaLor.MathResourceStudio6.MyCollections
 
 Namespace MyMath
     ''' <summary>
-    ''' The number side of Utilities: random values drawn from the module's one generator, value
+    ''' The number side of Utilities: random values drawn from the program's one generator, value
     ''' ranges, decimal places, culture-aware formatting and parsing, rounding, primes, factors,
     ''' multiples and Roman numerals.
     ''' </summary>
@@ -104,10 +104,6 @@ Namespace MyMath
         End Function
 
         Public Function CheckMinValue(ByVal low As Long, ByVal high As Long) As Long
-            Return Math.Min(low, high)
-        End Function
-
-        Public Function CheckMinValue(ByVal low As Decimal, ByVal high As Decimal) As Decimal
             Return Math.Min(low, high)
         End Function
 
