@@ -39,11 +39,6 @@ Namespace DocData
             ResetIndexing()
         End Sub
 
-        Protected Overrides Sub SetItem(ByVal index As Integer, ByVal item As T)
-            MyBase.SetItem(index, item)
-            item.Index = index
-        End Sub
-
         Private Sub ResetIndexing()
             For i As Integer = 0 To Count - 1
                 Items(i).Index = i
