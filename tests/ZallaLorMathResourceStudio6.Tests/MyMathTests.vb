@@ -267,6 +267,22 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub ElementIndexesFollowTheirPlaces()
+        Dim elements As New DocData.ElementCollection
+        Dim first As New DocData.LineSpaceElement
+        Dim second As New DocData.LineSpaceElement
+        Dim inserted As New DocData.LineSpaceElement
+        elements.Add(first)
+        elements.Add(second)
+        elements.InsertBefore(1, inserted)
+        Assert.Equal(New Integer() {0, 1, 2}, {first.Index, inserted.Index, second.Index})
+        elements.RemoveItemAt(0)
+        Assert.Equal(New Integer() {0, 1}, {inserted.Index, second.Index})
+        elements.InsertAfter(1, first)
+        Assert.Equal(2, first.Index)
+    End Sub
+
+    <Fact>
     Public Sub RecentDocumentsReadBackWhatWasSaved()
         Dim documents As New RecentDocumentCollection
         documents.Add(New RecentDocument With {.FilePath = "/a/b.ro6", .FileName = "b.ro6", .FileFolder = "/a"})
