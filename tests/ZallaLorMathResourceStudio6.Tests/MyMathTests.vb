@@ -283,6 +283,25 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub SavedCollectionsReadBackElementByElement()
+        Dim units As New TCollection(Of Money.CurrencyUnit)
+        For Each value As Decimal In {0.25D, 1D}
+            units.Add(New Money.CurrencyUnit With {.Value = value, .IsActive = True})
+        Next
+        Dim text As New StringWriter
+        Using writer As New XmlTextWriter(text)
+            writer.WriteStartElement("valueSet", "http://www.zallalor.com")
+            units.WriteXml(writer, "CurrencyUnits")
+            writer.WriteEndElement()
+        End Using
+        Dim iterator As XPathNodeIterator = New XPathDocument(New StringReader(text.ToString())).CreateNavigator().SelectChildren(XPathNodeType.Element)
+        iterator.MoveNext()
+        Dim read As New TCollection(Of Money.CurrencyUnit)
+        read.ReadXml(iterator, "CurrencyUnits", "Money.CurrencyUnit")
+        Assert.Equal(New Decimal() {0.25D, 1D}, read.Select(Function(unit) unit.Value).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub RecentDocumentsReadBackWhatWasSaved()
         Dim documents As New RecentDocumentCollection
         documents.Add(New RecentDocument With {.FilePath = "/a/b.ro6", .FileName = "b.ro6", .FileFolder = "/a"})
