@@ -45,7 +45,7 @@ Namespace Components
         ''' </summary>
         Public Property DrawInCircle As Boolean
         ''' <summary>
-        ''' On the answer key, circles the label in KeyColor.
+        ''' On the answer key, rings the label in KeyColor.
         ''' </summary>
         Public Property DrawAnswerCircle As Boolean
         ''' <summary>
@@ -162,8 +162,10 @@ Namespace Components
                 End Using
             End If
             If drawKey AndAlso Me.DrawAnswerCircle Then
+                ' An oval just around the box, so it stays clear of the labels above and below.
                 Using myPen As New Pen(Me.KeyColor, zoom)
-                    graphics.DrawEllipse(myPen, GetCircle(myBounds))
+                    myBounds.Inflate(2 * zoom, zoom)
+                    graphics.DrawEllipse(myPen, myBounds)
                 End Using
             End If
         End Sub
