@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports System.Windows.Forms.Design
+Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.Properties.Editors
 
 Public Class EditorTests
@@ -60,6 +61,25 @@ Public Class EditorTests
                                                              PressOk(c)
                                                          End Sub)
         Assert.Equal("3|5|8", result)
+    End Sub
+
+    <Fact>
+    Public Sub QuickFactsFirstValueChosenInItsEditorIsTheOnlyFirstOperand()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        Dim facts As New QuickFacts
+        Dim editor = CType(System.ComponentModel.TypeDescriptor.GetProperties(facts)("FirstValue").GetEditor(GetType(Drawing.Design.UITypeEditor)), Drawing.Design.UITypeEditor)
+        facts.FirstValue = CStr(Edit(editor, facts.FirstValue, Sub(c)
+                                                                  Dim list As CheckedListBox = DirectCast(c.Controls.Find("CheckList", True)(0), CheckedListBox)
+                                                                  Assert.Equal(13, list.Items.Count)
+                                                                  For i As Integer = 0 To list.Items.Count - 1
+                                                                      list.SetItemChecked(i, CStr(list.Items(i)) = "7")
+                                                                  Next
+                                                                  PressOk(c)
+                                                              End Sub))
+        Assert.Equal("7", facts.FirstValue)
+        facts.GenerateNewData()
+        Assert.NotEmpty(facts.ValueSets)
+        Assert.All(facts.ValueSets, Sub(v) Assert.Equal(7, v.FirstValue))
     End Sub
 
     <Fact>
