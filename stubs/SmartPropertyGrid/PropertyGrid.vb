@@ -488,8 +488,8 @@ Namespace VisualHint.SmartPropertyGrid
                 Application.DoEvents()
                 Threading.Thread.Sleep(10)
             Loop
+            ' Not disposed: under Mono a disposed drop-down makes the next modal dialog fail as it closes.
             _dropDown.Items.Clear()
-            _dropDown.Dispose()
             _dropDown = Nothing
         End Sub
 
