@@ -1,0 +1,147 @@
+Imports System.Drawing.Printing
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' The document core as a user drives it: activities and a text block on a page, saved and opened
+''' again, an addition undone and redone, the document printed.
+''' </summary>
+Public Class DocumentTests
+
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    Private Shared Sub AddActivity(workspace As FormWorkspace, listName As String)
+        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Calls one of the view's Friend jobs (AddDesignElement, Save, GenerateSet).</summary>
+    Private Shared Function Run(view As UDocumentView, job As String, ParamArray args As Object()) As Object
+        Return GetType(UDocumentView).GetMethod(job, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(view, args)
+    End Function
+
+    Private Shared Function Elements(view As UDocumentView) As ElementCollection
+        Return view.DocumentData.Sections(0).DataElements
+    End Function
+
+    Private Shared Function Solutions(element As Element) As String()
+        Return element.Items.Cast(Of Items.Exercise)().Select(Function(exercise) exercise.AcquireFormattedSolution()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DocumentOpensAgainWithTheSameElementsAndValues()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "core-document.ro6")
+        Try
+            AddActivity(workspace, "Quick Facts")
+            AddActivity(workspace, "Basic Division")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Run(view, "AddDesignElement", "Text Block")
+            CType(Elements(view)(2), TextElement).Text = "Name and date"
+            view.FilePath = filePath
+            Assert.True(CBool(Run(view, "Save")))
+            Dim names As String() = Elements(view).Cast(Of Element)().Select(Function(e) e.ElementName).ToArray()
+            Dim counts As Integer() = {CType(Elements(view)(0), ExerciseSet).NumberOfExercises, CType(Elements(view)(1), ExerciseSet).NumberOfExercises}
+            Dim instructions As String() = {CType(Elements(view)(0), ExerciseSet).Instructions.Text, CType(Elements(view)(1), ExerciseSet).Instructions.Text}
+            Dim answers As String()() = {Solutions(Elements(view)(0)), Solutions(Elements(view)(1))}
+            ' The saved document is closed, so opening the file reads it rather than selecting its tab.
+            workspace.CloseActiveDocument()
+
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Dim opened As UDocumentView = SelectedView(workspace)
+            Assert.NotSame(view, opened)
+            Assert.Equal(names, Elements(opened).Cast(Of Element)().Select(Function(e) e.ElementName).ToArray())
+            For i As Integer = 0 To 1
+                Dim reopened As ExerciseSet = CType(Elements(opened)(i), ExerciseSet)
+                Assert.Equal(counts(i), reopened.NumberOfExercises)
+                Assert.Equal(instructions(i), reopened.Instructions.Text)
+                Assert.Equal(answers(i), Solutions(reopened))
+            Next
+            Assert.Equal("Name and date", CType(Elements(opened)(2), TextElement).Text)
+        Finally
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UndoTakesAnAddedElementAwayAndRedoBringsItBack()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            AddActivity(workspace, "Quick Facts")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Run(view, "AddDesignElement", "Text Block")
+            Assert.Equal(2, Elements(view).Count)
+
+            view.Undo()
+            Assert.Equal(1, Elements(view).Count)
+            Assert.Equal("QuickFacts", Elements(view)(0).ElementName)
+
+            view.Redo()
+            Assert.Equal(2, Elements(view).Count)
+            Assert.IsType(Of TextElement)(Elements(view)(1))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Needs the PDF printer of CUPS as the default printer (.ci/run sets it up); each job arrives as
+    ''' a PDF in $HOME/PDF. Quick print sends the document and then its answer key.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintedDocumentReachesThePrinterWithOnePagePerDocumentPage()
+        Assert.Equal("PDF", New PrinterSettings().PrinterName)
+        Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            AddActivity(workspace, "Quick Facts")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim facts As ExerciseSet = CType(Elements(view)(0), ExerciseSet)
+            ' Wide row spacing spreads the exercises over more than one page.
+            facts.Appearance.RowSpacing = 300
+            facts.NumberOfExercises = 40
+            Run(view, "GenerateSet")
+            Dim pageCount As Integer = view.DocumentPages.Pages.Count
+            Assert.True(pageCount > 1)
+
+            view.QuickPrint()
+
+            Dim printed As String() = {}
+            For wait As Integer = 1 To 60
+                printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
+                If printed.Length = 2 Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.Equal(2, printed.Length)
+            For Each pdf As String In printed
+                Threading.Thread.Sleep(500)
+                Dim pages As Integer = Regex.Matches(File.ReadAllText(pdf, Text.Encoding.GetEncoding(28591)), "/Type\s*/Page[^s]").Count
+                Assert.Equal(pageCount, pages)
+                File.Delete(pdf)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+End Class
