@@ -364,14 +364,23 @@ Public Class FormWorkspace
 #Region " Activity list and design gallery "
 
     ''' <summary>
-    ''' One menu item per activity of the list whose class is in this program.
+    ''' One menu item per activity of the list whose class is in this program, in a sub-menu per
+    ''' category.
     ''' </summary>
     Private Sub LoadActivityList()
         For Each setRef As SetReference In SetReferences.Items
             If GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6." & setRef.ClassName) IsNot Nothing Then
                 Dim item As New ToolStripMenuItem(setRef.ListName) With {.Tag = setRef}
                 AddHandler item.Click, AddressOf ActivityItem_Click
-                MenuItemActivities.DropDownItems.Add(item)
+                Dim folder As ToolStripMenuItem = MenuItemActivities
+                If setRef.Category <> String.Empty Then
+                    folder = CType(MenuItemActivities.DropDownItems(setRef.Category), ToolStripMenuItem)
+                    If folder Is Nothing Then
+                        folder = New ToolStripMenuItem(setRef.Category) With {.Name = setRef.Category}
+                        MenuItemActivities.DropDownItems.Add(folder)
+                    End If
+                End If
+                folder.DropDownItems.Add(item)
             End If
         Next
     End Sub

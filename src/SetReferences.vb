@@ -9,6 +9,7 @@ Public Class SetReference
 
     Private _listName As String = String.Empty
     Private _className As String = String.Empty
+    Private _category As String = String.Empty
 
     Public Property ListName() As String
         Get
@@ -28,11 +29,21 @@ Public Class SetReference
         End Set
     End Property
 
+    ''' <summary>The folder of the activity list that holds the activity.</summary>
+    Public Property Category() As String
+        Get
+            Return _category
+        End Get
+        Set(ByVal value As String)
+            _category = value
+        End Set
+    End Property
+
 End Class
 
 ''' <summary>
 ''' The activity list, read from SetReferences.xml, which is shipped beside the program. Each
-''' SetReference element of the file carries a ListName and a ClassName attribute.
+''' SetReference element of the file carries a ListName, a ClassName and a Category attribute.
 ''' </summary>
 Public Class SetReferences
 
@@ -55,7 +66,7 @@ Public Class SetReferences
         doc.XmlResolver = Nothing
         doc.Load(filePath)
         For Each node As XmlElement In doc.SelectNodes("/SetReferences/SetReference")
-            _items.Add(New SetReference With {.ListName = node.GetAttribute("ListName"), .ClassName = node.GetAttribute("ClassName")})
+            _items.Add(New SetReference With {.ListName = node.GetAttribute("ListName"), .ClassName = node.GetAttribute("ClassName"), .Category = node.GetAttribute("Category")})
         Next
     End Sub
 
