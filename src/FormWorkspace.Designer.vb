@@ -190,31 +190,26 @@ Partial Class FormWorkspace
         '
         Me.MenuItemUndo.Name = "MenuItemUndo"
         Me.MenuItemUndo.Text = "&Undo"
-        Me.MenuItemUndo.ShortcutKeys = CType((Keys.Control Or Keys.Z), System.Windows.Forms.Keys)
         '
         'MenuItemRedo
         '
         Me.MenuItemRedo.Name = "MenuItemRedo"
         Me.MenuItemRedo.Text = "&Redo"
-        Me.MenuItemRedo.ShortcutKeys = CType((Keys.Control Or Keys.Y), System.Windows.Forms.Keys)
         '
         'MenuItemCut
         '
         Me.MenuItemCut.Name = "MenuItemCut"
         Me.MenuItemCut.Text = "Cu&t"
-        Me.MenuItemCut.ShortcutKeys = CType((Keys.Control Or Keys.X), System.Windows.Forms.Keys)
         '
         'MenuItemCopy
         '
         Me.MenuItemCopy.Name = "MenuItemCopy"
         Me.MenuItemCopy.Text = "&Copy"
-        Me.MenuItemCopy.ShortcutKeys = CType((Keys.Control Or Keys.C), System.Windows.Forms.Keys)
         '
         'MenuItemPaste
         '
         Me.MenuItemPaste.Name = "MenuItemPaste"
         Me.MenuItemPaste.Text = "&Paste"
-        Me.MenuItemPaste.ShortcutKeys = CType((Keys.Control Or Keys.V), System.Windows.Forms.Keys)
         '
         'MenuItemDelete
         '
