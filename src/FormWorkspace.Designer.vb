@@ -28,6 +28,8 @@ Partial Class FormWorkspace
         Me.ContextMenuStripDesignGallery = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ButtonItemDesignGallery = New DevComponents.DotNetBar.ButtonItem()
         Me.TabControlDocuments = New DevComponents.DotNetBar.SuperTabControl()
+        Me.TreeViewActivities = New System.Windows.Forms.TreeView()
+        Me.SplitterActivities = New System.Windows.Forms.Splitter()
         Me.PanelZoom = New System.Windows.Forms.Panel()
         Me.SliderItemZoom = New System.Windows.Forms.TrackBar()
         Me.LabelZoom = New System.Windows.Forms.Label()
@@ -425,6 +427,22 @@ Partial Class FormWorkspace
         Me.TabControlDocuments.Size = New System.Drawing.Size(1200, 711)
         Me.TabControlDocuments.TabIndex = 3
         '
+        'TreeViewActivities
+        '
+        Me.TreeViewActivities.Dock = System.Windows.Forms.DockStyle.Left
+        Me.TreeViewActivities.HideSelection = False
+        Me.TreeViewActivities.Location = New System.Drawing.Point(0, 56)
+        Me.TreeViewActivities.Name = "TreeViewActivities"
+        Me.TreeViewActivities.Size = New System.Drawing.Size(250, 734)
+        Me.TreeViewActivities.TabIndex = 2
+        '
+        'SplitterActivities
+        '
+        Me.SplitterActivities.Location = New System.Drawing.Point(250, 56)
+        Me.SplitterActivities.Name = "SplitterActivities"
+        Me.SplitterActivities.Size = New System.Drawing.Size(4, 734)
+        Me.SplitterActivities.TabStop = False
+        '
         'PanelZoom
         '
         Me.PanelZoom.Controls.Add(Me.SliderItemZoom)
@@ -465,6 +483,8 @@ Partial Class FormWorkspace
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1200, 820)
         Me.Controls.Add(Me.TabControlDocuments)
+        Me.Controls.Add(Me.SplitterActivities)
+        Me.Controls.Add(Me.TreeViewActivities)
         Me.Controls.Add(Me.PanelZoom)
         Me.Controls.Add(Me.ItemPanelQat)
         Me.Controls.Add(Me.MenuStripRibbon)
@@ -488,6 +508,8 @@ Partial Class FormWorkspace
     Friend WithEvents ContextMenuStripDesignGallery As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents ButtonItemDesignGallery As DevComponents.DotNetBar.ButtonItem
     Friend WithEvents TabControlDocuments As DevComponents.DotNetBar.SuperTabControl
+    Friend WithEvents TreeViewActivities As System.Windows.Forms.TreeView
+    Friend WithEvents SplitterActivities As System.Windows.Forms.Splitter
     Friend WithEvents PanelZoom As System.Windows.Forms.Panel
     Friend WithEvents SliderItemZoom As System.Windows.Forms.TrackBar
     Friend WithEvents LabelZoom As System.Windows.Forms.Label

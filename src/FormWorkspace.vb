@@ -364,31 +364,57 @@ Public Class FormWorkspace
 #Region " Activity list and design gallery "
 
     ''' <summary>
-    ''' One menu item per activity of the list whose class is in this program, in a sub-menu per
-    ''' category.
+    ''' Each activity of the list whose class is in this program goes into the Activities menu and,
+    ''' under its category's folder, into the activity list beside the documents. The folders open as
+    ''' they were left (AppSettings.ActivityFolders).
     ''' </summary>
     Private Sub LoadActivityList()
+        TreeViewActivities.Width = AppSettings.BarItemsWidth
         For Each setRef As SetReference In SetReferences.Items
             If GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6." & setRef.ClassName) IsNot Nothing Then
                 Dim item As New ToolStripMenuItem(setRef.ListName) With {.Tag = setRef}
                 AddHandler item.Click, AddressOf ActivityItem_Click
-                Dim folder As ToolStripMenuItem = MenuItemActivities
-                If setRef.Category <> String.Empty Then
-                    folder = CType(MenuItemActivities.DropDownItems(setRef.Category), ToolStripMenuItem)
-                    If folder Is Nothing Then
-                        folder = New ToolStripMenuItem(setRef.Category) With {.Name = setRef.Category}
-                        MenuItemActivities.DropDownItems.Add(folder)
-                    End If
+                MenuItemActivities.DropDownItems.Add(item)
+
+                Dim folder As TreeNode = TreeViewActivities.Nodes(setRef.Category)
+                If folder Is Nothing Then
+                    ' "RatioPercent" is shown as "Ratio Percent".
+                    folder = TreeViewActivities.Nodes.Add(setRef.Category, System.Text.RegularExpressions.Regex.Replace(setRef.Category, "(?<=[a-z])(?=[A-Z])", " "))
                 End If
-                folder.DropDownItems.Add(item)
+                folder.Nodes.Add(New TreeNode(setRef.ListName) With {.Tag = setRef})
             End If
+        Next
+        For Each folder As TreeNode In TreeViewActivities.Nodes
+            If CBool(CallByName(AppSettings.ActivityFolders, folder.Name, CallType.Get)) Then folder.Expand()
         Next
     End Sub
 
+    Private Sub TreeViewActivities_AfterExpandCollapse(sender As Object, e As TreeViewEventArgs) Handles TreeViewActivities.AfterExpand, TreeViewActivities.AfterCollapse
+        CallByName(AppSettings.ActivityFolders, e.Node.Name, CallType.Let, e.Node.IsExpanded)
+    End Sub
+
+    Private Sub TreeViewActivities_NodeMouseDoubleClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles TreeViewActivities.NodeMouseDoubleClick
+        If e.Node.Tag IsNot Nothing Then AddActivity(CType(e.Node.Tag, SetReference))
+    End Sub
+
+    Private Sub TreeViewActivities_KeyDown(sender As Object, e As KeyEventArgs) Handles TreeViewActivities.KeyDown
+        If e.KeyCode = Keys.Enter AndAlso TreeViewActivities.SelectedNode IsNot Nothing AndAlso TreeViewActivities.SelectedNode.Tag IsNot Nothing Then
+            AddActivity(CType(TreeViewActivities.SelectedNode.Tag, SetReference))
+        End If
+    End Sub
+
+    Private Sub SplitterActivities_SplitterMoved(sender As Object, e As SplitterEventArgs) Handles SplitterActivities.SplitterMoved
+        AppSettings.BarItemsWidth = TreeViewActivities.Width
+    End Sub
+
     Private Sub ActivityItem_Click(sender As Object, e As System.EventArgs)
+        AddActivity(CType(CType(sender, ToolStripMenuItem).Tag, SetReference))
+    End Sub
+
+    ''' <summary>Adds the activity to the active document; the notice says it will print obscured.</summary>
+    Private Sub AddActivity(ByVal setRef As SetReference)
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
-        Dim setRef As SetReference = CType(CType(sender, ToolStripMenuItem).Tag, SetReference)
         Cursor = Cursors.WaitCursor
         Try
             view.AddExerciseSetElement(setRef.ListName, False, GetElementIsActive(setRef))

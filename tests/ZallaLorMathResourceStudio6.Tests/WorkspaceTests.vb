@@ -24,8 +24,7 @@ Public Class WorkspaceTests
         Dim workspace As FormWorkspace = StartWorkspace()
         Try
             Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            Dim folder As ToolStripMenuItem = CType(activities.DropDownItems("Advanced Number Operations"), ToolStripMenuItem)
-            folder.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Advanced Addition").PerformClick()
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Advanced Addition").PerformClick()
             Application.DoEvents()
 
             Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
