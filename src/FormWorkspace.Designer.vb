@@ -35,8 +35,6 @@ Partial Class FormWorkspace
         Me.LabelZoom = New System.Windows.Forms.Label()
         Me.StyleManager1 = New DevComponents.DotNetBar.StyleManager(Me.components)
         Me.TimerSaveReminder = New System.Windows.Forms.Timer(Me.components)
-        Me.StyleManager1.MetroColorParameters.BaseColor = System.Drawing.Color.FromArgb(43, 87, 154)
-        Me.StyleManager1.MetroColorParameters.CanvasColor = System.Drawing.Color.White
         Me.MenuItemFile = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemNew = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemOpen = New System.Windows.Forms.ToolStripMenuItem()

@@ -175,6 +175,8 @@ Public Class FormWorkspace
             If .WindowState = FormWindowState.Maximized Then WindowState = FormWindowState.Maximized
         End With
 
+        ApplyTheme()
+
         _setReferences.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetReferences.xml"))
         LoadActivityList()
         LoadDesignGallery()
@@ -797,8 +799,28 @@ Public Class FormWorkspace
 
     Private Sub MenuItemOptions_Click(sender As Object, e As System.EventArgs) Handles MenuItemOptions.Click
         Using formOptions As New FormOptions
-            formOptions.ShowDialog(Me)
+            If formOptions.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
         End Using
+        ApplyTheme()
+    End Sub
+
+    ''' <summary>
+    ''' Sets the theme chosen in Options (AppSettings.SelectedTheme, in the order of its list: White,
+    ''' Light Gray, Dark Gray, Antique, Creamsicle, Provence, Olive, Mint, Rhubarb) as the canvas and
+    ''' base colors that the views and dialogs read from StyleManager1.
+    ''' </summary>
+    Private Sub ApplyTheme()
+        Dim canvasColors() As Color = {Color.White, Color.FromArgb(235, 235, 235), Color.FromArgb(160, 160, 160), Color.FloralWhite, Color.White,
+                                       Color.FromArgb(240, 236, 246), Color.FromArgb(242, 240, 230), Color.White, Color.White}
+        Dim baseColors() As Color = {Color.FromArgb(43, 87, 154), Color.FromArgb(43, 87, 154), Color.FromArgb(0, 0, 0), Color.FromArgb(106, 76, 61),
+                                     Color.FromArgb(211, 115, 11), Color.FromArgb(86, 36, 128), Color.FromArgb(110, 99, 48), Color.FromArgb(25, 143, 125),
+                                     Color.FromArgb(164, 55, 58)}
+        Dim theme As Integer = If(AppSettings.SelectedTheme >= 0 AndAlso AppSettings.SelectedTheme < canvasColors.Length, AppSettings.SelectedTheme, 0)
+        StyleManager1.MetroColorParameters.CanvasColor = canvasColors(theme)
+        StyleManager1.MetroColorParameters.BaseColor = baseColors(theme)
+        For Each view As UDocumentView In DocumentViews()
+            view.UpdateThemeColors()
+        Next
     End Sub
 
     Private Sub MenuItemAbout_Click(sender As Object, e As System.EventArgs) Handles MenuItemAbout.Click
