@@ -378,16 +378,20 @@ Public Class FormWorkspace
                 AddHandler item.Click, AddressOf ActivityItem_Click
                 MenuItemActivities.DropDownItems.Add(item)
 
-                Dim folder As TreeNode = TreeViewActivities.Nodes(setRef.Category)
-                If folder Is Nothing Then
-                    ' "RatioPercent" is shown as "Ratio Percent".
-                    folder = TreeViewActivities.Nodes.Add(setRef.Category, System.Text.RegularExpressions.Regex.Replace(setRef.Category, "(?<=[a-z])(?=[A-Z])", " "))
+                ' An activity with no category stands outside the folders.
+                Dim nodes As TreeNodeCollection = TreeViewActivities.Nodes
+                If setRef.Category <> String.Empty Then
+                    If nodes(setRef.Category) Is Nothing Then
+                        ' "RatioPercent" is shown as "Ratio Percent".
+                        nodes.Add(setRef.Category, System.Text.RegularExpressions.Regex.Replace(setRef.Category, "(?<=[a-z])(?=[A-Z])", " "))
+                    End If
+                    nodes = nodes(setRef.Category).Nodes
                 End If
-                folder.Nodes.Add(New TreeNode(setRef.ListName) With {.Tag = setRef})
+                nodes.Add(New TreeNode(setRef.ListName) With {.Tag = setRef})
             End If
         Next
         For Each folder As TreeNode In TreeViewActivities.Nodes
-            If CBool(CallByName(AppSettings.ActivityFolders, folder.Name, CallType.Get)) Then folder.Expand()
+            If folder.Tag Is Nothing AndAlso CBool(CallByName(AppSettings.ActivityFolders, folder.Name, CallType.Get)) Then folder.Expand()
         Next
     End Sub
 
