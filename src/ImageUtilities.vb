@@ -36,7 +36,8 @@ Public Module ImageUtilities
         If image Is Nothing Then Return String.Empty
         Using myStream As New MemoryStream
             Using myBitmap As New Bitmap(image)
-                myBitmap.SetResolution(image.HorizontalResolution, image.VerticalResolution)
+                ' A new bitmap can report a resolution of 0 (Mono), which SetResolution refuses.
+                If image.HorizontalResolution > 0 AndAlso image.VerticalResolution > 0 Then myBitmap.SetResolution(image.HorizontalResolution, image.VerticalResolution)
                 myBitmap.Save(myStream, ImageFormat.Png)
             End Using
             Return Convert.ToBase64String(myStream.ToArray())
@@ -52,7 +53,7 @@ Public Module ImageUtilities
             Using myImage As Image = Image.FromStream(myStream)
                 ' The copy no longer needs the stream, which is closed here.
                 Dim myBitmap As New Bitmap(myImage)
-                myBitmap.SetResolution(myImage.HorizontalResolution, myImage.VerticalResolution)
+                If myImage.HorizontalResolution > 0 AndAlso myImage.VerticalResolution > 0 Then myBitmap.SetResolution(myImage.HorizontalResolution, myImage.VerticalResolution)
                 Return myBitmap
             End Using
         End Using
