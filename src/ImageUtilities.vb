@@ -36,8 +36,7 @@ Public Module ImageUtilities
         If image Is Nothing Then Return String.Empty
         Using myStream As New MemoryStream
             Using myBitmap As New Bitmap(image)
-                ' Under Mono a bitmap made in memory reports a resolution of 0, which SetResolution
-                ' refuses; such a copy keeps its own default resolution.
+                ' A new bitmap can report a resolution of 0 (Mono), which SetResolution refuses.
                 If image.HorizontalResolution > 0 AndAlso image.VerticalResolution > 0 Then myBitmap.SetResolution(image.HorizontalResolution, image.VerticalResolution)
                 myBitmap.Save(myStream, ImageFormat.Png)
             End Using
