@@ -175,6 +175,8 @@ Public Class FormWorkspace
             If .WindowState = FormWindowState.Maximized Then WindowState = FormWindowState.Maximized
         End With
 
+        ApplyTheme()
+
         _setReferences.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SetReferences.xml"))
         LoadActivityList()
         LoadDesignGallery()
@@ -364,22 +366,61 @@ Public Class FormWorkspace
 #Region " Activity list and design gallery "
 
     ''' <summary>
-    ''' One menu item per activity of the list whose class is in this program.
+    ''' Each activity of the list whose class is in this program goes into the Activities menu and,
+    ''' under its category's folder, into the activity list beside the documents. The folders open as
+    ''' they were left (AppSettings.ActivityFolders).
     ''' </summary>
     Private Sub LoadActivityList()
+        TreeViewActivities.Width = AppSettings.BarItemsWidth
         For Each setRef As SetReference In SetReferences.Items
             If GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6." & setRef.ClassName) IsNot Nothing Then
                 Dim item As New ToolStripMenuItem(setRef.ListName) With {.Tag = setRef}
                 AddHandler item.Click, AddressOf ActivityItem_Click
                 MenuItemActivities.DropDownItems.Add(item)
+
+                ' An activity with no category stands outside the folders.
+                Dim nodes As TreeNodeCollection = TreeViewActivities.Nodes
+                If setRef.Category <> String.Empty Then
+                    If nodes(setRef.Category) Is Nothing Then
+                        ' "RatioPercent" is shown as "Ratio Percent".
+                        nodes.Add(setRef.Category, System.Text.RegularExpressions.Regex.Replace(setRef.Category, "(?<=[a-z])(?=[A-Z])", " "))
+                    End If
+                    nodes = nodes(setRef.Category).Nodes
+                End If
+                nodes.Add(New TreeNode(setRef.ListName) With {.Tag = setRef})
             End If
+        Next
+        For Each folder As TreeNode In TreeViewActivities.Nodes
+            If folder.Tag Is Nothing AndAlso CBool(CallByName(AppSettings.ActivityFolders, folder.Name, CallType.Get)) Then folder.Expand()
         Next
     End Sub
 
+    Private Sub TreeViewActivities_AfterExpandCollapse(sender As Object, e As TreeViewEventArgs) Handles TreeViewActivities.AfterExpand, TreeViewActivities.AfterCollapse
+        CallByName(AppSettings.ActivityFolders, e.Node.Name, CallType.Let, e.Node.IsExpanded)
+    End Sub
+
+    Private Sub TreeViewActivities_NodeMouseDoubleClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles TreeViewActivities.NodeMouseDoubleClick
+        If e.Node.Tag IsNot Nothing Then AddActivity(CType(e.Node.Tag, SetReference))
+    End Sub
+
+    Private Sub TreeViewActivities_KeyDown(sender As Object, e As KeyEventArgs) Handles TreeViewActivities.KeyDown
+        If e.KeyCode = Keys.Enter AndAlso TreeViewActivities.SelectedNode IsNot Nothing AndAlso TreeViewActivities.SelectedNode.Tag IsNot Nothing Then
+            AddActivity(CType(TreeViewActivities.SelectedNode.Tag, SetReference))
+        End If
+    End Sub
+
+    Private Sub SplitterActivities_SplitterMoved(sender As Object, e As SplitterEventArgs) Handles SplitterActivities.SplitterMoved
+        AppSettings.BarItemsWidth = TreeViewActivities.Width
+    End Sub
+
     Private Sub ActivityItem_Click(sender As Object, e As System.EventArgs)
+        AddActivity(CType(CType(sender, ToolStripMenuItem).Tag, SetReference))
+    End Sub
+
+    ''' <summary>Adds the activity to the active document; the notice says it will print obscured.</summary>
+    Private Sub AddActivity(ByVal setRef As SetReference)
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
-        Dim setRef As SetReference = CType(CType(sender, ToolStripMenuItem).Tag, SetReference)
         Cursor = Cursors.WaitCursor
         Try
             view.AddExerciseSetElement(setRef.ListName, False, GetElementIsActive(setRef))
@@ -762,8 +803,28 @@ Public Class FormWorkspace
 
     Private Sub MenuItemOptions_Click(sender As Object, e As System.EventArgs) Handles MenuItemOptions.Click
         Using formOptions As New FormOptions
-            formOptions.ShowDialog(Me)
+            If formOptions.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
         End Using
+        ApplyTheme()
+    End Sub
+
+    ''' <summary>
+    ''' Sets the theme chosen in Options (AppSettings.SelectedTheme, in the order of its list: White,
+    ''' Light Gray, Dark Gray, Antique, Creamsicle, Provence, Olive, Mint, Rhubarb) as the canvas and
+    ''' base colors that the views and dialogs read from StyleManager1.
+    ''' </summary>
+    Private Sub ApplyTheme()
+        Dim canvasColors() As Color = {Color.White, Color.FromArgb(235, 235, 235), Color.FromArgb(160, 160, 160), Color.FloralWhite, Color.White,
+                                       Color.FromArgb(240, 236, 246), Color.FromArgb(242, 240, 230), Color.White, Color.White}
+        Dim baseColors() As Color = {Color.FromArgb(43, 87, 154), Color.FromArgb(43, 87, 154), Color.FromArgb(0, 0, 0), Color.FromArgb(106, 76, 61),
+                                     Color.FromArgb(211, 115, 11), Color.FromArgb(86, 36, 128), Color.FromArgb(110, 99, 48), Color.FromArgb(25, 143, 125),
+                                     Color.FromArgb(164, 55, 58)}
+        Dim theme As Integer = If(AppSettings.SelectedTheme >= 0 AndAlso AppSettings.SelectedTheme < canvasColors.Length, AppSettings.SelectedTheme, 0)
+        StyleManager1.MetroColorParameters.CanvasColor = canvasColors(theme)
+        StyleManager1.MetroColorParameters.BaseColor = baseColors(theme)
+        For Each view As UDocumentView In DocumentViews()
+            view.UpdateThemeColors()
+        Next
     End Sub
 
     Private Sub MenuItemAbout_Click(sender As Object, e As System.EventArgs) Handles MenuItemAbout.Click
