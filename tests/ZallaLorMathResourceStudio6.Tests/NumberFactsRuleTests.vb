@@ -69,6 +69,37 @@ Public Class NumberFactsRuleTests
     End Sub
 
     <Fact>
+    Public Sub DivisionWithRemaindersLeavesLessThanTheDivisor()
+        Dim division As New AdvancedDivisionRemainders With {.NumberOfExercises = 25}
+        division.Dividend.RangeLow = 100 : division.Dividend.RangeHigh = 999
+        division.Divisor.RangeLow = 3 : division.Divisor.RangeHigh = 40
+        division.ExerciseSetGenerate()
+        For Each exercise As AdvancedOperationsExercise In division.Items
+            Dim pair As Long() = Values(exercise.NumberGroup)
+            Assert.InRange(pair(0), 100, 999)
+            Assert.InRange(pair(1), 3, 40)
+            ' The answer reads "quotient R remainder".
+            Dim parts As String() = exercise.AcquireFormattedSolution().Split(New String() {" R"}, StringSplitOptions.None)
+            Dim quotient As Long = Long.Parse(parts(0), Globalization.NumberStyles.AllowThousands)
+            Dim remainder As Long = Long.Parse(parts(1))
+            Assert.InRange(remainder, 0, pair(1) - 1)
+            Assert.Equal(pair(0), quotient * pair(1) + remainder)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MultipleAddendsTakeTheirCountFromTheChosenCounts()
+        Dim addends As New MultipleAddends With {.NumberOfExercises = 20, .Addends = "3|5", .RangeLow = 10, .RangeHigh = 20}
+        addends.ExerciseSetGenerate()
+        For Each exercise As AdvancedOperationsExercise In addends.Items
+            Dim numbers As Long() = Values(exercise.NumberGroup)
+            Assert.Contains(numbers.Length, {3, 5})
+            Assert.All(numbers, Sub(n) Assert.InRange(n, 10, 20))
+            Assert.Equal(CDec(numbers.Sum()), exercise.NumberGroup.Solution.DecimalValue)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MixedBasicOpsKeepsSubtractionDifferencesWithinTheLimits()
         Dim mixed As New MixedBasicOps With {.NumberOfExercises = 25, .Operation = MixedBasicOpsEnumerations.Subtraction}
         mixed.Minuend.RangeLow = 10 : mixed.Minuend.RangeHigh = 40
