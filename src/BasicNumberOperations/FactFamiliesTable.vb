@@ -19,6 +19,8 @@ Public Class FactFamiliesTable
         Public Property Row As Integer
         Public Property Column As Integer
         Public Property Width As Integer
+        ''' <summary>Distance of the cell from the table's left edge.</summary>
+        Public Property Offset As Integer
         Public Property Height As Integer
         Public Property Left As Integer
         Public Property Top As Integer
@@ -37,6 +39,7 @@ Public Class FactFamiliesTable
             Dim format As StringFormat = CType(myStringFormat.Clone(), StringFormat)
             format.Alignment = StringAlignment.Center
             format.LineAlignment = StringAlignment.Center
+            format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
 
             If Answer Then
                 Using linePen As New Pen(TextColor, 1 * zoom)
@@ -121,20 +124,29 @@ Public Class FactFamiliesTable
     End Sub
 
     ''' <summary>
-    ''' Sizes the table from the font: each row is 2.4 font sizes high, each fact cell as wide.
+    ''' Sizes the table from the font: each row is 2.4 font sizes high; a number column is 4 font
+    ''' sizes wide, room for 9,801, and a sign column 1.6.
     ''' </summary>
     Public Sub Refresh(font As Font, color As Color, keyColor As Color)
         If font Is Nothing Then Throw New ArgumentNullException("font")
 
-        Dim cellSize As Integer = CInt(font.Size * 2.4)
-        Width = cellSize * FactCells
-        Height = cellSize * RowCount
+        Dim rowHeight As Integer = CInt(font.Size * 2.4)
+        Dim numberWidth As Integer = CInt(font.Size * 4)
+        Dim signWidth As Integer = CInt(font.Size * 1.6)
+        Width = numberWidth * 3 + signWidth * 2
+        Height = rowHeight * RowCount
         For Each myCell As Cell In _cells
             myCell.Font = font
             myCell.TextColor = color
             myCell.KeyColor = keyColor
-            myCell.Height = cellSize
-            If myCell.Row = 0 Then myCell.Width = Width \ 3 Else myCell.Width = cellSize
+            myCell.Height = rowHeight
+            If myCell.Row = 0 Then
+                myCell.Width = Width \ 3
+                myCell.Offset = myCell.Column * (Width \ 3)
+            Else
+                myCell.Width = If(myCell.Column Mod 2 = 0, numberWidth, signWidth)
+                myCell.Offset = (myCell.Column \ 2) * (numberWidth + signWidth) + (myCell.Column Mod 2) * numberWidth
+            End If
         Next
         SetLocationLeft(Left)
         SetLocationTop(Top)
@@ -149,7 +161,7 @@ Public Class FactFamiliesTable
     Public Sub SetLocationLeft(left As Integer)
         Me.Left = left
         For Each myCell As Cell In _cells
-            myCell.Left = left + myCell.Column * myCell.Width
+            myCell.Left = left + myCell.Offset
         Next
     End Sub
 
