@@ -312,6 +312,8 @@ Public Class InputOutput
                             output = input1 * input2
                         Case InputOutputOperationEnumeration.Division
                             input1 = MyRandom.Next(firstRangeLow, firstRangeHigh + 1)
+                            ' A zero divisor becomes 1, as in quick facts, so no table divides by 0.
+                            If input2 = 0 Then input2 = 1
                             ' Division tables store the product as the input, so the quotient is
                             ' always a whole number. Example: second value 4 and a draw of 7 give
                             ' input 28 and output 7.

@@ -195,6 +195,9 @@ Public Class FactFamilies
                         End If
                     Loop
 
+                    ' A zero would divide the family's quotients; it becomes 1, as in quick facts.
+                    If selectedOperation = 1 AndAlso firstValue = 0 Then firstValue = 1
+                    If selectedOperation = 1 AndAlso secondValue = 0 Then secondValue = 1
                     newExerciseValueSet.FactFamilyType = selectedOperation
                     newExerciseValueSet.Value1 = firstValue
                     newExerciseValueSet.Value2 = secondValue

@@ -193,28 +193,39 @@ Public Class NumberFactsRuleTests
             Assert.Equal(family(1) * family(2), family(3))
         Next
 
+        ' A zero would be divided by: it becomes 1.
+        families.FirstValueRangeLow = 0 : families.FirstValueRangeHigh = 0
+        families.GenerateNewData()
+        Assert.All(SavedFamilies(families), Sub(family) Assert.Equal(New Integer() {1, 1, family(2), family(2)}, family))
+
         ' With no operation chosen the families are of addition and subtraction.
+        families.FirstValueRangeLow = 2 : families.FirstValueRangeHigh = 9
         families.Operation = CType(0, FactFamiliesOperationEnumerations)
         families.GenerateNewData()
         Assert.All(SavedFamilies(families), Sub(family) Assert.Equal(New Integer() {0, family(1), family(2), family(1) + family(2)}, family))
     End Sub
 
-    <Fact>
-    Public Sub InputOutputTablesFollowOneRuleWithWholeQuotients()
-        Dim tables As New InputOutput With {.NumberOfExercises = 8, .Operation = InputOutputOperationEnumerations.Division,
-                                            .FirstValueRangeLow = 1, .FirstValueRangeHigh = 12, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
-        tables.GenerateNewData()
+    ''' <summary>The rows of each table an input-output set saves: input, rule value, output.</summary>
+    Private Shared Function SavedTables(tables As InputOutput) As List(Of List(Of Integer()))
         Dim text As New StringBuilder
         Using stringWriter As New IO.StringWriter(text), writer As New XmlTextWriter(stringWriter)
             tables.WriteElement(writer)
         End Using
         Dim document As New XmlDocument
         document.LoadXml(text.ToString())
-        Dim tablesSaved As IEnumerable(Of XmlElement) = document.GetElementsByTagName("inputOutputValues").Cast(Of XmlElement)()
-        Assert.Equal(8, tablesSaved.Count())
-        For Each table As XmlElement In tablesSaved
-            Dim rows As List(Of Integer()) = table.ChildNodes.Cast(Of XmlElement)().Select(
-                Function(e) New Integer() {CInt(e("input1").InnerText), CInt(e("input2").InnerText), CInt(e("output").InnerText)}).ToList()
+        Return document.GetElementsByTagName("inputOutputValues").Cast(Of XmlElement)().Select(
+            Function(table) table.ChildNodes.Cast(Of XmlElement)().Select(
+                Function(e) New Integer() {CInt(e("input1").InnerText), CInt(e("input2").InnerText), CInt(e("output").InnerText)}).ToList()).ToList()
+    End Function
+
+    <Fact>
+    Public Sub InputOutputTablesFollowOneRuleWithWholeQuotients()
+        Dim tables As New InputOutput With {.NumberOfExercises = 8, .Operation = InputOutputOperationEnumerations.Division,
+                                            .FirstValueRangeLow = 1, .FirstValueRangeHigh = 12, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
+        tables.GenerateNewData()
+        Dim saved As List(Of List(Of Integer())) = SavedTables(tables)
+        Assert.Equal(8, saved.Count)
+        For Each rows As List(Of Integer()) In saved
             Assert.Equal(4, rows.Count)
             ' One divisor for the whole table; every input is a multiple of it.
             Assert.Single(rows.Select(Function(r) r(1)).Distinct())
@@ -224,6 +235,11 @@ Public Class NumberFactsRuleTests
                 Assert.InRange(row(2), 1, 12)
             Next
         Next
+
+        ' A divisor range of only 0 divides by 1.
+        tables.SecondValueRangeLow = 0 : tables.SecondValueRangeHigh = 0
+        tables.GenerateNewData()
+        Assert.All(SavedTables(tables).SelectMany(Function(rows) rows), Sub(row) Assert.Equal(New Integer() {row(2), 1, row(2)}, row))
     End Sub
 
     <Fact>
