@@ -457,7 +457,7 @@ Public Class ExpandedNotation
         writer.WriteStartElement(ElementName, "http://www.resourcestudio.example")
 
         'Write the general properties.
-        writer = Xml.XmlUtilities.WriteProperties(writer, Me, "General")
+        writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
         'Write the base class.
         writer = MyBase.WriteElement(writer)
@@ -481,7 +481,7 @@ Public Class ExpandedNotation
         If writer Is Nothing Then Throw New System.ArgumentNullException("writer")
 
         'Write the general properties.
-        writer = Xml.XmlUtilities.WriteProperties(writer, Me, "General")
+        writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
         'Write the base class.
         writer = MyBase.WriteOptions(writer)
@@ -495,7 +495,7 @@ Public Class ExpandedNotation
         If iterator Is Nothing Then Exit Sub
 
         'Read the general properties.
-        Xml.XmlUtilities.ReadProperties(iterator, Me, "General")
+        XmlUtilities.ReadProperties(iterator, Me, "General")
 
         'Read the exercise set base class.
         MyBase.ReadElement(iterator)
@@ -523,7 +523,7 @@ Public Class ExpandedNotation
 
         'Read the general properties.
         If iterator IsNot Nothing Then
-            Xml.XmlUtilities.ReadProperties(iterator, Me, "General")
+            XmlUtilities.ReadProperties(iterator, Me, "General")
 
             'Read the base class.
             MyBase.ReadOptions(iterator)
