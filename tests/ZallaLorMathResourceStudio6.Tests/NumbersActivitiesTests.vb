@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.NumberLines
 Imports ZallaLor.MathResourceStudio6.Numeration
 
@@ -10,6 +11,13 @@ Imports ZallaLor.MathResourceStudio6.Numeration
 ''' The activities about numbers, place value, number theory and number lines (issue 9).
 ''' </summary>
 Public Class NumbersActivitiesTests
+
+    ''' <summary>
+    ''' Number formatting follows the user's settings, which the main window loads at start.
+    ''' </summary>
+    Public Sub New()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+    End Sub
 
 #Region " Through the main window "
     Private Shared Function StartWorkspace() As FormWorkspace
@@ -72,8 +80,10 @@ Public Class NumbersActivitiesTests
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
 
-            view.FilePath = path
-            GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+            ' Written as Save writes it (Save itself falls back to the Save As dialog on failure).
+            Using stream As FileStream = File.Create(path)
+                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+            End Using
             workspace.OpenDocument(path)
             Application.DoEvents()
 
