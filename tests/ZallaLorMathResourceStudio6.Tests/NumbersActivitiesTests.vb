@@ -218,4 +218,47 @@ Public Class NumbersActivitiesTests
     End Sub
 #End Region
 
+#Region " Generated values "
+    ''' <summary>
+    ''' Values stay in the range; a range too small for the exercises repeats values and says so.
+    ''' </summary>
+    <Fact>
+    Public Sub BaseTenBlocksKeepsItsRangeAndCountsRepeats()
+        Dim blocks As New BaseTenBlocks With {.RangeLow = 5, .RangeHigh = 9, .NumberOfExercises = 8}
+        blocks.GenerateNewData()
+        Assert.Equal(8, blocks.ValueSets.Count)
+        Assert.All(blocks.ValueSets, Sub(v) Assert.InRange(v.NumericValue, 5, 9))
+        Assert.Equal(5, blocks.ValueSets.Select(Function(v) v.NumericValue).Distinct().Count())
+        Assert.Equal(3, blocks.DuplicateCount)
+        Assert.True(blocks.ShowDuplicates)
+    End Sub
+
+    ''' <summary>
+    ''' A low end above the high end draws only the high end.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparingNumbersWithLowAboveHighUsesTheHighEnd()
+        Dim comparing As New ComparingNumbers With {.RangeLow = 50, .RangeHigh = 7, .NumberOfExercises = 3}
+        comparing.GenerateNewData()
+        Assert.All(comparing.ValueSets, Sub(v)
+                                            Assert.Equal(7D, v.DValue1)
+                                            Assert.Equal("=", v.Comparison)
+                                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NumberLinesOfIntegersFollowTheirSettings()
+        Dim lines As New NumberLinesIntegers With {.NumberOfPointsLow = 3, .NumberOfPointsHigh = 5, .StartPointLow = -30, .StartPointHigh = 30,
+            .Increments = "5", .NumberOfPlacementPoints = NumberOfPlacementPointsEnumeration.Two, .NumberOfExercises = 6}
+        lines.GenerateNewData()
+        Assert.Equal(6, lines.ValueSets.Count)
+        For Each valueSet As NumberLinesIntegersValueSet In lines.ValueSets
+            Assert.InRange(valueSet.NumberOfDisplayedPoints, 3, 5)
+            Assert.InRange(valueSet.StartPoint, -30L, 30L)
+            Assert.Equal((valueSet.NumberOfDisplayedPoints - 1) * 5 + 1, valueSet.Points.Count)
+            Assert.Equal(2, valueSet.Points.Cast(Of NumberLinePoint).Count(Function(p) p.IsAnswerPoint))
+        Next
+    End Sub
+#End Region
+
 End Class
