@@ -10,24 +10,16 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' </summary>
 Public Class NumberFactsActivityTests
 
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
     Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
         Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
         Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
     End Function
 
-    ''' <summary>The Sections part of a saved document: everything the exercises are.</summary>
+    ''' <summary>The Sections part of the document as the view saves it: everything the exercises are.</summary>
     Private Shared Function SavedSections(view As UDocumentView, filePath As String) As String
-        view.FilePath = filePath
-        Assert.True(CBool(GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)))
+        Using stream As FileStream = File.Create(filePath)
+            Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+        End Using
         Dim text As String = File.ReadAllText(filePath)
         Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
     End Function
@@ -57,7 +49,7 @@ Public Class NumberFactsActivityTests
     <InlineData("Input Output", "InputOutput")>
     <InlineData("Magic Squares", "MagicSquares")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "act8-" & elementName & ".mrd")
         Try
             Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
