@@ -150,8 +150,8 @@ Public MustInherit Class FractionOperations
   Private Sub CalculateSolutions()
 
     For Each item As Items.Item In Me.Items
-      Dim exercise As Fractions.FractionExercise
-      exercise = DirectCast(item, Fractions.FractionExercise)
+      Dim exercise As FractionExercise
+      exercise = DirectCast(item, FractionExercise)
       ' The flags must be copied onto each exercise before CalculateSolution reads them.
       exercise.AnswerInLowestTerms = Me.AnswersInLowestTerms
       exercise.AnswerAsMixedNumber = Me.AnswersAsMixedNumber

@@ -80,15 +80,15 @@ Public Class FractionsCardinalNumberProperties
         End If
         Dim subCategoryEnum As PropertyEnumerator = Nothing
         Dim pEnum As PropertyEnumerator = Nothing
-        subCategoryEnum = propGrid.AppendSubCategory(catEnum:=categoryEnum, level:=1, subcategory:=subcategoryName)
+        subCategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
 
-        pEnum = propGrid.AppendProperty(subCategoryEnum, level:=2, displayName:="Use Cardinal Numbers", obj:=Me, propName:="UseCardinalNumbers", customHint:="")
+        pEnum = propGrid.AppendProperty(subCategoryEnum, 2, "Use Cardinal Numbers", Me, "UseCardinalNumbers", "")
         pEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pEnum.Property.Value.Look = New PropertyCheckboxLook
         pEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
         pEnum.Property.Comment = "Specifies whether cardinal numbers are used to generate mixed numbers."
 
-        pEnum = propGrid.AppendProperty(subCategoryEnum, level:=3, displayName:="Display As", obj:=Me, propName:="DisplayAs", customHint:="")
+        pEnum = propGrid.AppendProperty(subCategoryEnum, 3, "Display As", Me, "DisplayAs", "")
         pEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pEnum.Property.Value.Look = New PropertyRadioButtonLook
         ' One line per radio button; the three labels declared on DisplayAs make this row three
@@ -97,11 +97,11 @@ Public Class FractionsCardinalNumberProperties
         pEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
         pEnum.Property.Comment = "Determines whether cardinal number values are displayed as mixed numbers or improper fractions."
 
-        pEnum = propGrid.AppendProperty(subCategoryEnum, level:=1, displayName:="Range High", obj:=Me, propName:="RangeHigh", customHint:="")
+        pEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Range High", Me, "RangeHigh", "")
         pEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         pEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pEnum = propGrid.AppendProperty(subCategoryEnum, level:=1, displayName:="Range Low", obj:=Me, propName:="RangeLow", customHint:="")
+        pEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Range Low", Me, "RangeLow", "")
         pEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         pEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
     End Sub
@@ -110,11 +110,11 @@ Public Class FractionsCardinalNumberProperties
         ' A null writer yields Nothing rather than an exception.
         If writer Is Nothing Then Return Nothing
         ' The element name must match the one ReadProperties looks for.
-        Return XmlUtilities.WriteProperties(writer:=writer, obj:=Me, name:="CardinalNumbers")
+        Return XmlUtilities.WriteProperties(writer, Me, "CardinalNumbers")
     End Function
 
     Public Function ReadProperties(ByVal iterator As System.Xml.XPath.XPathNodeIterator) As Boolean
-        XmlUtilities.ReadProperties(iterator:=iterator, obj:=Me, name:="CardinalNumbers")
+        XmlUtilities.ReadProperties(iterator, Me, "CardinalNumbers")
         ' Always True, whatever the XML held.
         Return True
     End Function

@@ -352,7 +352,7 @@ Public Class ComparingFractions
     Public Sub CreateExercises()
         Me.Items.Clear()
         Dim exercise As ComparingFractionsExercise
-        For index = 0 To FractionGroups.Count - 1
+        For index As Integer = 0 To FractionGroups.Count - 1
             exercise = New ComparingFractionsExercise(FractionGroups(index))
             exercise.CalculateSolution()
             exercise.ExerciseIndex = index

@@ -279,7 +279,7 @@ Public Class MultiplicationXWholeNumbersExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim form As New MultiplicationXWholeNumbersEditor
+        Dim form As New DivisionWholeNumbersEditor
         form.GroupBox1.Text = MyBase.ExerciseNumber.Text
 
         ' The editor is always given the fraction first. Task 0 keeps the fraction in Fraction1;

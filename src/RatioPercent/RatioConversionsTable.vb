@@ -153,7 +153,7 @@ Namespace RatioPercent
                             ' the student sheet.
                             _rows(rowIndex + 1).Cells(colIndex).Text = ratioValues(rowIndex).IndexValue
                         Case 1
-                            _rows(rowIndex + 1).Cells(colIndex).Text = ratioValues(rowIndex).bc
+                            _rows(rowIndex + 1).Cells(colIndex).Text = ratioValues(rowIndex).RatioValue
                             ' Answer marks a hidden cell, whose text is drawn only on the answer
                             ' key.
                             _rows(rowIndex + 1).Cells(colIndex).Answer = ratioValues(rowIndex).RatioHidden
