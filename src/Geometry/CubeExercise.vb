@@ -390,7 +390,7 @@ Namespace Geometry
         End Property
 
 
-        Public Sub ReadXml(myIterator As Xml.XPath.XPathNodeIterator)
+        Public Sub ReadXml(myIterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
             If Not myIterator Is Nothing Then
                 XmlUtilities.ReadProperties(myIterator, Me)
                 TopDepthLines.ReadXml(myIterator, "TopDepthLines", "Geometry.TopCubeLine")
