@@ -130,7 +130,7 @@ Namespace Measurement
       If myGraphics Is Nothing Then Throw New ArgumentNullException("graphics")
 
       If Visible = True Then
-        Using myPen As Pen = Nothing
+        Using myPen As New Pen(MyColor, CInt(LineWidth * zoom))
           Dim myWidth As Integer = 0
           Dim myX1 As Single
           Dim myX2 As Single
@@ -148,7 +148,6 @@ Namespace Measurement
           myY1 = (Top) * zoom - offsetTop
           myY2 = (Top) * zoom - offsetTop
 
-          myPen = New Pen(MyColor, myWidth)
           Try
             ' A GDI+ ExternalException is caught and ignored, so one failed line does not stop the
             ' caller drawing the rest.
@@ -263,7 +262,7 @@ Namespace Measurement
       If myGraphics Is Nothing Then Throw New ArgumentNullException("graphics")
 
       If Visible = True Then
-        Using myBrush As SolidBrush = Nothing
+        Using myBrush As New SolidBrush(Color.Red)
           Dim myX1 As Single
           Dim myY1 As Single
           Dim myWidth As Single
@@ -277,8 +276,6 @@ Namespace Measurement
           myHeight = Height * zoom
 
           Dim mercuryRect As New RectangleF(myX1, myY1, myWidth, myHeight)
-          ' Unlike Increment, the fill colour is fixed and cannot be set.
-          myBrush = New SolidBrush(Color.Red)
           Try
             ' Drawing errors from GDI+ are swallowed here as in Increment.Draw.
             myGraphics.FillRectangle(myBrush, mercuryRect)
