@@ -25,6 +25,28 @@ Public Class GreatestCommonFactorValueSet
         Solution = Utilities.NumberToCurrentCultureFormat(a)
     End Sub
 
+    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+        writer.WriteStartElement("valueSet")
+        writer.WriteElementString("value1", CStr(Value1))
+        writer.WriteElementString("value2", CStr(Value2))
+        writer.WriteEndElement() 'valueSet
+        Return writer
+    End Function
+
+    ''' <summary>
+    ''' Reads the child elements of one valueSet element, by name.
+    ''' </summary>
+    Public Sub ReadXml(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
+        While iterator.MoveNext()
+            Select Case iterator.Current.Name
+                Case "value1"
+                    Value1 = CInt(iterator.Current.Value)
+                Case "value2"
+                    Value2 = CInt(iterator.Current.Value)
+            End Select
+        End While
+    End Sub
+
     Public Function Clone() As Object Implements ICloneable.Clone
         Return MemberwiseClone()
     End Function
