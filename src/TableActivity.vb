@@ -287,6 +287,83 @@ Public MustInherit Class TableActivity
     Public MustOverride Sub CreateExercises()
 #End Region
 
+#Region "Header Values"
+    ''' <summary>
+    ''' count numbers from low to high (a low above high gives high alone), different from one
+    ''' another while the range has enough of them, then put in the chosen order.
+    ''' </summary>
+    Protected Shared Function GetHeaderValues(ByVal low As Integer, ByVal high As Integer, ByVal order As Enumerations.OrderEnumeration, ByVal count As Integer) As Integer()
+        low = MyMath.Utilities.CheckMinValue(low, high)
+        Dim values As New List(Of Integer)
+        For i As Integer = 0 To count - 1
+            Dim value As Integer = MyRandom.Next(low, high + 1)
+            Dim tries As Integer = 0
+            Do While values.Contains(value) AndAlso tries < 100
+                value = MyRandom.Next(low, high + 1)
+                tries += 1
+            Loop
+            values.Add(value)
+        Next
+        If order = Enumerations.OrderEnumeration.Ascending Then values.Sort()
+        If order = Enumerations.OrderEnumeration.Descending Then
+            values.Sort()
+            values.Reverse()
+        End If
+        Return values.ToArray()
+    End Function
+#End Region
+
+#Region "Xml"
+    ''' <summary>
+    ''' Writes each exercise (its values table and hints) in an Exercises element.
+    ''' </summary>
+    Protected Function WriteExercises(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
+        For Each exercise As Items.Exercise In Me.Items
+            writer = exercise.WriteXml(writer)
+        Next
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    ''' <summary>
+    ''' Reads what WriteExercises wrote into MyValuesTables and MyHintsCollections, one entry per
+    ''' exercise, for CreateExercises and SetupAfterOpen.
+    ''' </summary>
+    Protected Sub ReadExercises(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
+        Me.MyValuesTables.Clear()
+        Me.MyHintsCollections.Clear()
+        Dim exercises As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
+        If Not exercises.MoveNext() Then Exit Sub
+        Dim exercise As System.Xml.XPath.XPathNodeIterator = exercises.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
+        While exercise.MoveNext()
+            Dim table As New MyMath.ValuesTable
+            Dim hints As New MySystem.Hints
+            Dim part As System.Xml.XPath.XPathNodeIterator = exercise.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
+            While part.MoveNext()
+                Dim child As System.Xml.XPath.XPathNodeIterator = part.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
+                If part.Current.LocalName = "ValuesTable" Then
+                    table.Columns = CInt(part.Current.GetAttribute("columns", String.Empty))
+                    table.Rows = CInt(part.Current.GetAttribute("rows", String.Empty))
+                    table.SetCountingValues(CInt(part.Current.GetAttribute("countFrom", String.Empty)), CInt(part.Current.GetAttribute("countBy", String.Empty)), part.Current.GetAttribute("instructions", String.Empty))
+                    Dim index As Integer = 0
+                    While child.MoveNext()
+                        table.Cells(index).Value = CInt(child.Current.GetAttribute("value", String.Empty))
+                        table.Cells(index).Remainder = CInt(child.Current.GetAttribute("remainder", String.Empty))
+                        index += 1
+                    End While
+                ElseIf part.Current.LocalName = "hints" Then
+                    While child.MoveNext()
+                        hints.Items.Add(New MySystem.Hint With {.Active = CBool(child.Current.Value)})
+                    End While
+                End If
+            End While
+            Me.MyValuesTables.Add(table)
+            Me.MyHintsCollections.Add(hints)
+        End While
+    End Sub
+#End Region
+
 #Region "Clone"
     Public Overloads Function Clone(ByVal clonedExerciseSet As TableActivity) As TableActivity
         ' Validate parameters.

@@ -42,6 +42,10 @@ Public Class ExerciseFamiliesTests
     <Theory>
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
+    <InlineData("Table Drills Addition", "TableDrillAddition")>
+    <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
+    <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
+    <InlineData("Table Drills Division", "TableDrillDivision")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
