@@ -42,6 +42,7 @@ Public Class ExerciseFamiliesTests
     <Theory>
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
+    <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
