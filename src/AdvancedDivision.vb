@@ -259,7 +259,7 @@ Public Class AdvancedDivision
         writer = MyBase.WriteElement(writer)
         'Write exercises
         writer.WriteStartElement("Exercises", "http://www.zallalor.com")
-        For Each ex As AdvancedDivisionExercise In Me.Items
+        For Each ex As Items.Exercise In Me.Items
             writer = ex.WriteXml(writer)
         Next
         writer.WriteEndElement()

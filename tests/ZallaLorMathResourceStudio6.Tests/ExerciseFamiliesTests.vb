@@ -43,6 +43,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
     <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -58,6 +59,40 @@ Public Class ExerciseFamiliesTests
             Dim opened As ExerciseSet = ReadBack(added, saved)
             Assert.Equal(added.Items.Count, opened.Items.Count)
             Assert.Equal(saved, Written(opened))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoRemaindersDividendsAreWholeMultiplesOfTheirDivisors()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Advanced Division - No Remainders")
+            For Each exercise As AdvancedDivisionNoRemaindersExercise In added.Items
+                Dim dividend As Decimal = exercise.NumberGroup.Numbers(0).DecimalValue
+                Dim divisor As Decimal = exercise.NumberGroup.Numbers(1).DecimalValue
+                Assert.Equal(0D, dividend Mod divisor)
+                Assert.Equal(dividend / divisor, exercise.NumberGroup.Solution.DecimalValue)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Each body cell of a subtraction drill is its column's minuend less its row's subtrahend.</summary>
+    <Fact>
+    Public Sub SubtractionDrillCellsAreTopLessSide()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As TableActivity = CType(AddFromMenu(workspace, "Table Drills Subtraction"), TableActivity)
+            Dim table As MyMath.ValuesTable = added.MyValuesTables(0)
+            Assert.Equal(added.Columns + 1, table.Columns)
+            For row As Integer = 1 To table.Rows - 1
+                For column As Integer = 1 To table.Columns - 1
+                    Assert.Equal(table.Cells(column).Value - table.Cells(row * table.Columns).Value, table.Cells(row * table.Columns + column).Value)
+                Next
+            Next
         Finally
             workspace.Dispose()
         End Try
