@@ -242,6 +242,9 @@ Namespace Components
                   myBrush As New SolidBrush(textColor)
                 If inRectangle Then
                     Using myFormat As StringFormat = GetFormat(myStringFormat, Me.Alignment, Me.LineAlignment)
+                        ' The box is measured at full size; a zoomed font can come out a little wider,
+                        ' and wrapping would then push the last character ("1." or a date's last digit) out of sight.
+                        myFormat.FormatFlags = myFormat.FormatFlags Or StringFormatFlags.NoWrap
                         graphics.DrawString(Me.Text, myFont, myBrush, myBounds, myFormat)
                     End Using
                 Else
