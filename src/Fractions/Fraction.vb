@@ -557,8 +557,8 @@ Namespace Fractions
                 denominator = frac1.Denominator
             End If
 
-            Dim numerator1 As Integer = denominator \ frac1.Denominator * frac1.Numerator
-            Dim numerator2 As Integer = denominator \ frac2.Denominator * frac2.Numerator
+            Dim numerator1 As Integer = (denominator \ frac1.Denominator) * frac1.Numerator
+            Dim numerator2 As Integer = (denominator \ frac2.Denominator) * frac2.Numerator
 
             Return New Fraction(numerator1 - numerator2, denominator, 0)
         End Operator
@@ -586,8 +586,8 @@ Namespace Fractions
                 denominator = frac1.Denominator
             End If
 
-            Dim numerator1 As Integer = denominator \ frac1.Denominator * frac1.Numerator
-            Dim numerator2 As Integer = denominator \ frac2.Denominator * frac2.Numerator
+            Dim numerator1 As Integer = (denominator \ frac1.Denominator) * frac1.Numerator
+            Dim numerator2 As Integer = (denominator \ frac2.Denominator) * frac2.Numerator
 
 
             Return New Fraction(numerator1 - numerator2, denominator, 0)
@@ -753,8 +753,8 @@ Namespace Fractions
             Dim denominator, numerator1, numerator2 As Integer
             If Not frac1._denominator = frac2._denominator Then
                 denominator = frac1._denominator * frac2._denominator
-                numerator1 = denominator \ frac1._denominator * frac1._numerator
-                numerator2 = denominator \ frac2._denominator * frac2._numerator
+                numerator1 = (denominator \ frac1._denominator) * frac1._numerator
+                numerator2 = (denominator \ frac2._denominator) * frac2._numerator
             Else
                 numerator1 = frac1._numerator
                 numerator2 = frac2._numerator
@@ -791,8 +791,8 @@ Namespace Fractions
             Dim denominator, numerator1, numerator2 As Integer
             If Not frac1._denominator = frac2._denominator Then
                 denominator = frac1._denominator * frac2._denominator
-                numerator1 = denominator \ frac1._denominator * frac1._numerator
-                numerator2 = denominator \ frac2._denominator * frac2._numerator
+                numerator1 = (denominator \ frac1._denominator) * frac1._numerator
+                numerator2 = (denominator \ frac2._denominator) * frac2._numerator
             Else
                 numerator1 = frac1._numerator
                 numerator2 = frac2._numerator
@@ -827,8 +827,8 @@ Namespace Fractions
             Dim denominator, numerator1, numerator2 As Integer
             If Not frac1._denominator = frac2._denominator Then
                 denominator = frac1._denominator * frac2._denominator
-                numerator1 = denominator \ frac1._denominator * frac1._numerator
-                numerator2 = denominator \ frac2._denominator * frac2._numerator
+                numerator1 = (denominator \ frac1._denominator) * frac1._numerator
+                numerator2 = (denominator \ frac2._denominator) * frac2._numerator
             Else
                 numerator1 = frac1._numerator
                 numerator2 = frac2._numerator
