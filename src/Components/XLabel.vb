@@ -45,7 +45,7 @@ Namespace Components
         ''' </summary>
         Public Property DrawInCircle As Boolean
         ''' <summary>
-        ''' On the answer key, circles the label in KeyColor.
+        ''' On the answer key, rings the label in KeyColor.
         ''' </summary>
         Public Property DrawAnswerCircle As Boolean
         ''' <summary>
@@ -162,8 +162,10 @@ Namespace Components
                 End Using
             End If
             If drawKey AndAlso Me.DrawAnswerCircle Then
+                ' An oval just around the box, so it stays clear of the labels above and below.
                 Using myPen As New Pen(Me.KeyColor, zoom)
-                    graphics.DrawEllipse(myPen, GetCircle(myBounds))
+                    myBounds.Inflate(2 * zoom, zoom)
+                    graphics.DrawEllipse(myPen, myBounds)
                 End Using
             End If
         End Sub
@@ -240,6 +242,9 @@ Namespace Components
                   myBrush As New SolidBrush(textColor)
                 If inRectangle Then
                     Using myFormat As StringFormat = GetFormat(myStringFormat, Me.Alignment, Me.LineAlignment)
+                        ' The box is measured at full size; a zoomed font can come out a little wider,
+                        ' and wrapping would then push the last character ("1." or a date's last digit) out of sight.
+                        myFormat.FormatFlags = myFormat.FormatFlags Or StringFormatFlags.NoWrap
                         graphics.DrawString(Me.Text, myFont, myBrush, myBounds, myFormat)
                     End Using
                 Else

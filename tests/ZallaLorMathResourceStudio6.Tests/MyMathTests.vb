@@ -267,6 +267,41 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub ElementIndexesFollowTheirPlaces()
+        Dim elements As New DocData.ElementCollection
+        Dim first As New DocData.LineSpaceElement
+        Dim second As New DocData.LineSpaceElement
+        Dim inserted As New DocData.LineSpaceElement
+        elements.Add(first)
+        elements.Add(second)
+        elements.InsertBefore(1, inserted)
+        Assert.Equal(New Integer() {0, 1, 2}, {first.Index, inserted.Index, second.Index})
+        elements.RemoveItemAt(0)
+        Assert.Equal(New Integer() {0, 1}, {inserted.Index, second.Index})
+        elements.InsertAfter(1, first)
+        Assert.Equal(2, first.Index)
+    End Sub
+
+    <Fact>
+    Public Sub SavedCollectionsReadBackElementByElement()
+        Dim units As New TCollection(Of Money.CurrencyUnit)
+        For Each value As Decimal In {0.25D, 1D}
+            units.Add(New Money.CurrencyUnit With {.Value = value, .IsActive = True})
+        Next
+        Dim text As New StringWriter
+        Using writer As New XmlTextWriter(text)
+            writer.WriteStartElement("valueSet", "http://www.zallalor.com")
+            units.WriteXml(writer, "CurrencyUnits")
+            writer.WriteEndElement()
+        End Using
+        Dim iterator As XPathNodeIterator = New XPathDocument(New StringReader(text.ToString())).CreateNavigator().SelectChildren(XPathNodeType.Element)
+        iterator.MoveNext()
+        Dim read As New TCollection(Of Money.CurrencyUnit)
+        read.ReadXml(iterator, "CurrencyUnits", "Money.CurrencyUnit")
+        Assert.Equal(New Decimal() {0.25D, 1D}, read.Select(Function(unit) unit.Value).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub RecentDocumentsReadBackWhatWasSaved()
         Dim documents As New RecentDocumentCollection
         documents.Add(New RecentDocument With {.FilePath = "/a/b.ro6", .FileName = "b.ro6", .FileFolder = "/a"})
