@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' The activities about fractions, decimals, percent and ratio (issue 10).
+''' </summary>
+Public Class FractionsActivityTests
+
+#Region " Through the main window "
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function ActiveView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    Private Shared Function ElementXml(element As Element) As String
+        Dim sw As New StringWriter()
+        Dim writer As New XmlTextWriter(sw)
+        element.WriteElement(writer)
+        writer.Flush()
+        Return sw.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Chooses the activity in the Activities menu, saves the document the way Save does and opens
+    ''' it again in a new tab: the opened activity writes the same exercises and the same answers.
+    ''' </summary>
+    <Theory>
+    <InlineData("Comparing Fractions", "Fractions.ComparingFractions")>
+    <InlineData("Division with Whole Numbers", "Fractions.DivisionWholeNumbers")>
+    <InlineData("Equivalent Fractions", "Fractions.EquivalentFractions")>
+    <InlineData("Fraction Identification - Grids", "Fractions.FractionGrids")>
+    <InlineData("Fraction Identification - Rectangles", "Fractions.FractionRectangles")>
+    <InlineData("Fractions and Decimals", "Fractions.FractionsDecimals")>
+    <InlineData("Mixed Operations with Fractions", "Fractions.MixedOperations")>
+    <InlineData("Multiplication with Whole Numbers", "Fractions.MultiplicationXWholeNumbers")>
+    <InlineData("Simplifying Fractions", "Fractions.SimplifyingFractions")>
+    <InlineData("Percent - Basic", "PercentBasic")>
+    <InlineData("Percent - Advanced", "PercentAdvanced")>
+    <InlineData("Percent and Decimals", "PercentDecimals")>
+    <InlineData("Ratio Conversions", "RatioPercent.RatioConversions")>
+    Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "act10-" & elementName & ".mrd")
+        Try
+            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+            Application.DoEvents()
+
+            Dim view As UDocumentView = ActiveView(workspace)
+            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+
+            Using stream As FileStream = File.Create(path)
+                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+            End Using
+            workspace.OpenDocument(path)
+            Application.DoEvents()
+
+            Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
+            Assert.NotSame(added, opened)
+            Assert.Equal(added.Items.Count, opened.Items.Count)
+            Assert.Equal(ElementXml(added), ElementXml(opened))
+            For i As Integer = 0 To added.Items.Count - 1
+                Dim exercise As Items.Exercise = TryCast(added.Items(i), Items.Exercise)
+                If exercise IsNot Nothing Then Assert.Equal(exercise.AcquireFormattedSolution(), CType(opened.Items(i), Items.Exercise).AcquireFormattedSolution())
+            Next
+        Finally
+            workspace.Dispose()
+            If File.Exists(path) Then File.Delete(path)
+        End Try
+    End Sub
+#End Region
+
+End Class
