@@ -524,7 +524,7 @@ Public Class PercentBasicValueSet
             Me.Percent = MyMath.Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
 
             iterator.Current.MoveToNextAttribute()
-            Me.Solution = MyMath.Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
+            Me.Solution = Double.Parse(iterator.Current.Value, CultureInfo.InvariantCulture)
 
             iterator.Current.MoveToNextAttribute()
             Me.Currency = CType(iterator.Current.Value, Boolean)

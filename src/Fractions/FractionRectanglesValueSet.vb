@@ -65,9 +65,8 @@ Public Class FractionRectanglesValueSet
             iterator.Current.MoveToParent()
             Fraction = New Fraction()
             Fraction.ReadXml(iterator)
-            ' ReducedFraction is read as a separate instance, not derived by CalculateSolution.
-            ReducedFraction = New Fraction()
-            ReducedFraction.ReadXml(iterator)
+            ' Only Fraction is written, so the answer is worked out again from it.
+            CalculateSolution()
         End If
     End Sub
 
