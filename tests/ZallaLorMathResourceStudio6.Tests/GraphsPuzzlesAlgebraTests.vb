@@ -1,0 +1,79 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' The activities of graphs, coordinates, algebra, puzzles and custom word problems (issue 12).
+''' </summary>
+Public Class GraphsPuzzlesAlgebraTests
+
+#Region " Through the main window "
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function ActiveView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    Private Shared Function ElementXml(element As Element) As String
+        Dim sw As New StringWriter()
+        Dim writer As New XmlTextWriter(sw)
+        element.WriteElement(writer)
+        writer.Flush()
+        Return sw.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Chooses the activity in the Activities menu, saves the document the way Save does and opens
+    ''' it again in a new tab: the opened activity writes the same exercises.
+    ''' </summary>
+    <Theory>
+    <InlineData("Bar Graphs - Graph Paper", "GraphPaper.BarGraphs")>
+    <InlineData("Line Graphs - Graph Paper", "GraphPaper.LineGraphs")>
+    <InlineData("XY Graphs", "GraphPaper.XYGraphs")>
+    <InlineData("Bar Graphs", "MakeABarGraph.BarGraphs")>
+    <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
+    <InlineData("Inequalities", "Algebra.Inequalities")>
+    <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
+    <InlineData("Addition Box", "Puzzles.AdditionBox")>
+    <InlineData("Multiplication Box", "Puzzles.MultiplicationBox")>
+    <InlineData("Secret Trails", "Puzzles.SecretTrails")>
+    Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
+        Try
+            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+            Application.DoEvents()
+
+            Dim view As UDocumentView = ActiveView(workspace)
+            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+
+            view.FilePath = path
+            GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+            workspace.OpenDocument(path)
+            Application.DoEvents()
+
+            Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
+            Assert.NotSame(added, opened)
+            Assert.Equal(added.Items.Count, opened.Items.Count)
+            Assert.Equal(ElementXml(added), ElementXml(opened))
+        Finally
+            workspace.Dispose()
+            If File.Exists(path) Then File.Delete(path)
+        End Try
+    End Sub
+#End Region
+
+End Class
