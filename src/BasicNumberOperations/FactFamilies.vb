@@ -195,6 +195,9 @@ Public Class FactFamilies
                         End If
                     Loop
 
+                    ' A zero would divide the family's quotients; it becomes 1, as in quick facts.
+                    If selectedOperation = 1 AndAlso firstValue = 0 Then firstValue = 1
+                    If selectedOperation = 1 AndAlso secondValue = 0 Then secondValue = 1
                     newExerciseValueSet.FactFamilyType = selectedOperation
                     newExerciseValueSet.Value1 = firstValue
                     newExerciseValueSet.Value2 = secondValue
@@ -315,9 +318,8 @@ Public Class FactFamilies
             Me.ValueSets.Add(CType(valueSet.Clone(), FactFamiliesValueSet))
         Next
 
-        For Each item As Exercise In shuffledItemCollection
-            Me.Items.Add(CType(item.Clone(), Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

@@ -69,6 +69,37 @@ Public Class NumberFactsRuleTests
     End Sub
 
     <Fact>
+    Public Sub DivisionWithRemaindersLeavesLessThanTheDivisor()
+        Dim division As New AdvancedDivisionRemainders With {.NumberOfExercises = 25}
+        division.Dividend.RangeLow = 100 : division.Dividend.RangeHigh = 999
+        division.Divisor.RangeLow = 3 : division.Divisor.RangeHigh = 40
+        division.ExerciseSetGenerate()
+        For Each exercise As AdvancedOperationsExercise In division.Items
+            Dim pair As Long() = Values(exercise.NumberGroup)
+            Assert.InRange(pair(0), 100, 999)
+            Assert.InRange(pair(1), 3, 40)
+            ' The answer reads "quotient R remainder".
+            Dim parts As String() = exercise.AcquireFormattedSolution().Split(New String() {" R"}, StringSplitOptions.None)
+            Dim quotient As Long = Long.Parse(parts(0), Globalization.NumberStyles.AllowThousands)
+            Dim remainder As Long = Long.Parse(parts(1))
+            Assert.InRange(remainder, 0, pair(1) - 1)
+            Assert.Equal(pair(0), quotient * pair(1) + remainder)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MultipleAddendsTakeTheirCountFromTheChosenCounts()
+        Dim addends As New MultipleAddends With {.NumberOfExercises = 20, .Addends = "3|5", .RangeLow = 10, .RangeHigh = 20}
+        addends.ExerciseSetGenerate()
+        For Each exercise As AdvancedOperationsExercise In addends.Items
+            Dim numbers As Long() = Values(exercise.NumberGroup)
+            Assert.Contains(numbers.Length, {3, 5})
+            Assert.All(numbers, Sub(n) Assert.InRange(n, 10, 20))
+            Assert.Equal(CDec(numbers.Sum()), exercise.NumberGroup.Solution.DecimalValue)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub MixedBasicOpsKeepsSubtractionDifferencesWithinTheLimits()
         Dim mixed As New MixedBasicOps With {.NumberOfExercises = 25, .Operation = MixedBasicOpsEnumerations.Subtraction}
         mixed.Minuend.RangeLow = 10 : mixed.Minuend.RangeHigh = 40
@@ -122,6 +153,20 @@ Public Class NumberFactsRuleTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ShuffledQuickFactsEditTheValuesTheySave()
+        Dim facts As New QuickFacts With {.NumberOfExercises = 20}
+        facts.ExerciseSetGenerate()
+        facts.Shuffle()
+        ' Each exercise is built again on the value set at its place, so an edit reaches what is
+        ' saved and the answer-bank entry of that place.
+        For i As Integer = 0 To facts.Items.Count - 1
+            Dim exercise As Items.Exercise = CType(facts.Items(i), Items.Exercise)
+            Assert.Equal(i, exercise.ExerciseIndex)
+            Assert.Equal(CStr(facts.ValueSets(i).Solution), exercise.AcquireFormattedSolution())
+        Next
+    End Sub
+
     ''' <summary>The value sets of a fact-family set, read from what it saves.</summary>
     Private Shared Function SavedFamilies(families As FactFamilies) As List(Of Integer())
         Dim text As New StringBuilder
@@ -148,28 +193,39 @@ Public Class NumberFactsRuleTests
             Assert.Equal(family(1) * family(2), family(3))
         Next
 
+        ' A zero would be divided by: it becomes 1.
+        families.FirstValueRangeLow = 0 : families.FirstValueRangeHigh = 0
+        families.GenerateNewData()
+        Assert.All(SavedFamilies(families), Sub(family) Assert.Equal(New Integer() {1, 1, family(2), family(2)}, family))
+
         ' With no operation chosen the families are of addition and subtraction.
+        families.FirstValueRangeLow = 2 : families.FirstValueRangeHigh = 9
         families.Operation = CType(0, FactFamiliesOperationEnumerations)
         families.GenerateNewData()
         Assert.All(SavedFamilies(families), Sub(family) Assert.Equal(New Integer() {0, family(1), family(2), family(1) + family(2)}, family))
     End Sub
 
-    <Fact>
-    Public Sub InputOutputTablesFollowOneRuleWithWholeQuotients()
-        Dim tables As New InputOutput With {.NumberOfExercises = 8, .Operation = InputOutputOperationEnumerations.Division,
-                                            .FirstValueRangeLow = 1, .FirstValueRangeHigh = 12, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
-        tables.GenerateNewData()
+    ''' <summary>The rows of each table an input-output set saves: input, rule value, output.</summary>
+    Private Shared Function SavedTables(tables As InputOutput) As List(Of List(Of Integer()))
         Dim text As New StringBuilder
         Using stringWriter As New IO.StringWriter(text), writer As New XmlTextWriter(stringWriter)
             tables.WriteElement(writer)
         End Using
         Dim document As New XmlDocument
         document.LoadXml(text.ToString())
-        Dim tablesSaved As IEnumerable(Of XmlElement) = document.GetElementsByTagName("inputOutputValues").Cast(Of XmlElement)()
-        Assert.Equal(8, tablesSaved.Count())
-        For Each table As XmlElement In tablesSaved
-            Dim rows As List(Of Integer()) = table.ChildNodes.Cast(Of XmlElement)().Select(
-                Function(e) New Integer() {CInt(e("input1").InnerText), CInt(e("input2").InnerText), CInt(e("output").InnerText)}).ToList()
+        Return document.GetElementsByTagName("inputOutputValues").Cast(Of XmlElement)().Select(
+            Function(table) table.ChildNodes.Cast(Of XmlElement)().Select(
+                Function(e) New Integer() {CInt(e("input1").InnerText), CInt(e("input2").InnerText), CInt(e("output").InnerText)}).ToList()).ToList()
+    End Function
+
+    <Fact>
+    Public Sub InputOutputTablesFollowOneRuleWithWholeQuotients()
+        Dim tables As New InputOutput With {.NumberOfExercises = 8, .Operation = InputOutputOperationEnumerations.Division,
+                                            .FirstValueRangeLow = 1, .FirstValueRangeHigh = 12, .SecondValueRangeLow = 2, .SecondValueRangeHigh = 9}
+        tables.GenerateNewData()
+        Dim saved As List(Of List(Of Integer())) = SavedTables(tables)
+        Assert.Equal(8, saved.Count)
+        For Each rows As List(Of Integer()) In saved
             Assert.Equal(4, rows.Count)
             ' One divisor for the whole table; every input is a multiple of it.
             Assert.Single(rows.Select(Function(r) r(1)).Distinct())
@@ -179,6 +235,11 @@ Public Class NumberFactsRuleTests
                 Assert.InRange(row(2), 1, 12)
             Next
         Next
+
+        ' A divisor range of only 0 divides by 1.
+        tables.SecondValueRangeLow = 0 : tables.SecondValueRangeHigh = 0
+        tables.GenerateNewData()
+        Assert.All(SavedTables(tables).SelectMany(Function(rows) rows), Sub(row) Assert.Equal(New Integer() {row(2), 1, row(2)}, row))
     End Sub
 
     <Fact>

@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.NumberLines
 Imports ZallaLor.MathResourceStudio6.Numeration
 
@@ -10,6 +11,13 @@ Imports ZallaLor.MathResourceStudio6.Numeration
 ''' The activities about numbers, place value, number theory and number lines (issue 9).
 ''' </summary>
 Public Class NumbersActivitiesTests
+
+    ''' <summary>
+    ''' Number formatting follows the user's settings, which the main window loads at start.
+    ''' </summary>
+    Public Sub New()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+    End Sub
 
 #Region " Through the main window "
     Private Shared Function StartWorkspace() As FormWorkspace
@@ -72,8 +80,10 @@ Public Class NumbersActivitiesTests
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
 
-            view.FilePath = path
-            GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+            ' Written as Save writes it (Save itself falls back to the Save As dialog on failure).
+            Using stream As FileStream = File.Create(path)
+                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+            End Using
             workspace.OpenDocument(path)
             Application.DoEvents()
 
@@ -205,6 +215,49 @@ Public Class NumbersActivitiesTests
         prime.NumericValue = 13
         prime.CalculateSolution()
         Assert.Equal("13 (Yes)", prime.Solution)
+    End Sub
+#End Region
+
+#Region " Generated values "
+    ''' <summary>
+    ''' Values stay in the range; a range too small for the exercises repeats values and says so.
+    ''' </summary>
+    <Fact>
+    Public Sub BaseTenBlocksKeepsItsRangeAndCountsRepeats()
+        Dim blocks As New BaseTenBlocks With {.RangeLow = 5, .RangeHigh = 9, .NumberOfExercises = 8}
+        blocks.GenerateNewData()
+        Assert.Equal(8, blocks.ValueSets.Count)
+        Assert.All(blocks.ValueSets, Sub(v) Assert.InRange(v.NumericValue, 5, 9))
+        Assert.Equal(5, blocks.ValueSets.Select(Function(v) v.NumericValue).Distinct().Count())
+        Assert.Equal(3, blocks.DuplicateCount)
+        Assert.True(blocks.ShowDuplicates)
+    End Sub
+
+    ''' <summary>
+    ''' A low end above the high end draws only the high end.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparingNumbersWithLowAboveHighUsesTheHighEnd()
+        Dim comparing As New ComparingNumbers With {.RangeLow = 50, .RangeHigh = 7, .NumberOfExercises = 3}
+        comparing.GenerateNewData()
+        Assert.All(comparing.ValueSets, Sub(v)
+                                            Assert.Equal(7D, v.DValue1)
+                                            Assert.Equal("=", v.Comparison)
+                                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NumberLinesOfIntegersFollowTheirSettings()
+        Dim lines As New NumberLinesIntegers With {.NumberOfPointsLow = 3, .NumberOfPointsHigh = 5, .StartPointLow = -30, .StartPointHigh = 30,
+            .Increments = "5", .NumberOfPlacementPoints = NumberOfPlacementPointsEnumeration.Two, .NumberOfExercises = 6}
+        lines.GenerateNewData()
+        Assert.Equal(6, lines.ValueSets.Count)
+        For Each valueSet As NumberLinesIntegersValueSet In lines.ValueSets
+            Assert.InRange(valueSet.NumberOfDisplayedPoints, 3, 5)
+            Assert.InRange(valueSet.StartPoint, -30L, 30L)
+            Assert.Equal((valueSet.NumberOfDisplayedPoints - 1) * 5 + 1, valueSet.Points.Count)
+            Assert.Equal(2, valueSet.Points.Cast(Of NumberLinePoint).Count(Function(p) p.IsAnswerPoint))
+        Next
     End Sub
 #End Region
 

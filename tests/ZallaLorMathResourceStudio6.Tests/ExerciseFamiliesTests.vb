@@ -1,0 +1,101 @@
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' Exercise families that had no exercise set (issue 13), as a user takes them: chosen from the
+''' Activities menu, written as a saved document holds them and read back.
+''' </summary>
+Public Class ExerciseFamiliesTests
+
+    ''' <summary>The activity that the menu entry puts on the page of a new document.</summary>
+    Friend Shared Function AddFromMenu(workspace As FormWorkspace, listName As String) As ExerciseSet
+        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+        Application.DoEvents()
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+        Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+    End Function
+
+    ''' <summary>The set as it writes itself into a saved document.</summary>
+    Friend Shared Function Written(element As ExerciseSet) As String
+        Using text As New StringWriter()
+            Using writer As New XmlTextWriter(text)
+                element.WriteElement(writer)
+            End Using
+            Return text.ToString()
+        End Using
+    End Function
+
+    ''' <summary>A new set of the saved class, as opening a document makes it, read from what the set wrote.</summary>
+    Friend Shared Function ReadBack(element As ExerciseSet, xml As String) As ExerciseSet
+        Dim opened As ExerciseSet = CType(Activator.CreateInstance(element.GetType()), ExerciseSet)
+        Dim iterator As XPathNodeIterator = New XPathDocument(New StringReader(xml)).CreateNavigator().SelectChildren(XPathNodeType.Element)
+        iterator.MoveNext()
+        opened.ReadElement(iterator)
+        opened.SetupAfterOpen(600)
+        Return opened
+    End Function
+
+    <Theory>
+    <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
+    <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
+    <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
+    <InlineData("Table Drills Addition", "TableDrillAddition")>
+    <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
+    <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
+    <InlineData("Table Drills Division", "TableDrillDivision")>
+    Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, listName)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+            Dim saved As String = Written(added)
+
+            Dim opened As ExerciseSet = ReadBack(added, saved)
+            Assert.Equal(added.Items.Count, opened.Items.Count)
+            Assert.Equal(saved, Written(opened))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoRemaindersDividendsAreWholeMultiplesOfTheirDivisors()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Advanced Division - No Remainders")
+            For Each exercise As AdvancedDivisionNoRemaindersExercise In added.Items
+                Dim dividend As Decimal = exercise.NumberGroup.Numbers(0).DecimalValue
+                Dim divisor As Decimal = exercise.NumberGroup.Numbers(1).DecimalValue
+                Assert.Equal(0D, dividend Mod divisor)
+                Assert.Equal(dividend / divisor, exercise.NumberGroup.Solution.DecimalValue)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Each body cell of a subtraction drill is its column's minuend less its row's subtrahend.</summary>
+    <Fact>
+    Public Sub SubtractionDrillCellsAreTopLessSide()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As TableActivity = CType(AddFromMenu(workspace, "Table Drills Subtraction"), TableActivity)
+            Dim table As MyMath.ValuesTable = added.MyValuesTables(0)
+            Assert.Equal(added.Columns + 1, table.Columns)
+            For row As Integer = 1 To table.Rows - 1
+                For column As Integer = 1 To table.Columns - 1
+                    Assert.Equal(table.Cells(column).Value - table.Cells(row * table.Columns).Value, table.Cells(row * table.Columns + column).Value)
+                Next
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+End Class
