@@ -60,15 +60,22 @@ Public Class GraphsPuzzlesAlgebraTests
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
 
+            ' SaveDocument is what Save runs once the path is known; called straight, a failure
+            ' shows here instead of falling back to the save-as dialog.
+            Dim xml As String = ElementXml(added)
             view.FilePath = path
-            GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+            Using stream As FileStream = File.Create(path)
+                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+            End Using
+            GetType(UDocumentView).GetProperty("DocumentIsChanged", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(view, False)
+            workspace.CloseActiveDocument()
             workspace.OpenDocument(path)
             Application.DoEvents()
 
             Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
             Assert.NotSame(added, opened)
             Assert.Equal(added.Items.Count, opened.Items.Count)
-            Assert.Equal(ElementXml(added), ElementXml(opened))
+            Assert.Equal(xml, ElementXml(opened))
         Finally
             workspace.Dispose()
             If File.Exists(path) Then File.Delete(path)
