@@ -47,6 +47,7 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
     <InlineData("Multiplication Box", "Puzzles.MultiplicationBox")>
     <InlineData("Secret Trails", "Puzzles.SecretTrails")>
+    <InlineData("Sudoku", "Puzzles.Sudoku")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = StartWorkspace()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
