@@ -42,6 +42,8 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("XY Graphs", "GraphPaper.XYGraphs")>
     <InlineData("Bar Graphs", "MakeABarGraph.BarGraphs")>
     <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
+    <InlineData("Plot Lines", "Coordinates.PlotLines")>
+    <InlineData("Slope-Intercept Form", "Coordinates.SlopeIntercept")>
     <InlineData("Inequalities", "Algebra.Inequalities")>
     <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
