@@ -94,7 +94,7 @@ Namespace Items
 						myChar.EndPositionFromCharacterIndex = myRtb.GetPositionFromCharIndex(i + 1).X
 						myChar.Width = (myChar.EndPositionFromCharacterIndex - myChar.StartPositionFromCharacterIndex) + 0.3
 					ElseIf myChar.Text.Trim = String.Empty Then
-						If Asc(myChar.Text) = 32 Then
+						If myChar.Text = " " Then
 							myChar.Width = GetNonBufferedStringWidthAsSingle("f", myChar.Font)
 						End If
 					Else
