@@ -171,13 +171,13 @@ Public Class MixedToImproper
 
     Public Sub RefreshStructure()
         Dim itemFont As Font = Appearance.MyFont
-        ' The small font is 70% of the item font, as in the other fraction activities.
-        Using smallFont As New Font(itemFont.FontFamily, CSng(itemFont.Size * 0.7), itemFont.Style)
-            For Each exercise As MixedToImproperExercise In Items
-                exercise.RefreshStructureFormat(itemFont, smallFont, Appearance.MyColor, Appearance.MyKeyColor)
-                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-            Next
-        End Using
+        ' The small font is 70% of the item font, as in the other fraction activities. The labels
+        ' keep it for drawing, so it is not disposed here.
+        Dim smallFont As New Font(itemFont.FontFamily, CSng(itemFont.Size * 0.7), itemFont.Style)
+        For Each exercise As MixedToImproperExercise In Items
+            exercise.RefreshStructureFormat(itemFont, smallFont, Appearance.MyColor, Appearance.MyKeyColor)
+            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
+        Next
         Dim width As Integer
         For Each exercise As Exercise In Items
             width = Math.Max(width, exercise.AcquireAnswerLabelWidth())
