@@ -38,7 +38,7 @@ Public Class BasicAdditionRegroupingExercise
 
  Public Overrides Function Edit() As Boolean
   ' Create the editor
-  Dim newExerciseEditor As New BasicAdditionRegroupingEditor
+  Dim newExerciseEditor As New BasicAdditionEditor
   ' Set the name of the control group box to the name of the exercise
   newExerciseEditor.GroupBox1.Text = ExerciseNumber.Text
   ' Fill the text boxes on the editor from the numbers

@@ -43,6 +43,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
     <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Basic Addition with Regrouping", "BasicAdditionRegrouping")>
     <InlineData("Mixed Numbers and Improper Fractions", "Fractions.MixedToImproper")>
     <InlineData("Number Patterns", "NumberPatterns")>
     <InlineData("Custom Questions", "CustomQuestions.Custom1")>
@@ -99,6 +100,20 @@ Public Class ExerciseFamiliesTests
         Finally
             workspace.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>Ones set to regroup and tens set not to: every sum carries from the ones and not from the tens.</summary>
+    <Fact>
+    Public Sub RegroupingFollowsTheColumnSettings()
+        NumberFactsRuleTests.StartWorkspace().Dispose()
+        Dim regrouping As New BasicAdditionRegrouping
+        regrouping.Regrouping.Regrouping1 = Enumerations.RegroupingEnumeration.Yes
+        regrouping.Regrouping.Regrouping10 = Enumerations.RegroupingEnumeration.No
+        For Each pair As Long() In {New Long() {21, 13}, New Long() {99, 99}, New Long() {10, 10}, New Long() {45, 50}}
+            Dim values() As Long = regrouping.SetRegrouping(pair(0), pair(1))
+            Assert.True(values(0) Mod 10 + values(1) Mod 10 >= 10)
+            Assert.True((values(0) \ 10) Mod 10 + (values(1) \ 10) Mod 10 + 1 <= 9)
+        Next
     End Sub
 
 End Class
