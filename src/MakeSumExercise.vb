@@ -372,7 +372,7 @@ Public Class MakeSumExercise : Inherits Items.Exercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim makeSumEditor As New MakeSumEditor
+        Dim makeSumEditor As New BasicAdditionEditor
 
         '<adjust controls>
         makeSumEditor.GroupBox1.Text = ExerciseNumber.Text
