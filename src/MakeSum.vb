@@ -76,9 +76,9 @@ Public Class MakeSum
     End Sub
 
     ''' <summary>
-    ''' The first addend and the sum are drawn from their ranges; a sum below the first addend is
-    ''' raised to it, so the missing addend is never negative. A pair already in the set is drawn
-    ''' again, up to 1,000 times; then it is kept and counted.
+    ''' The first addend and the sum are drawn from their ranges; when the sum comes out below the
+    ''' first addend the two change places, so the missing addend is never negative. A pair
+    ''' already in the set is drawn again, up to 1,000 times; then it is kept and counted.
     ''' </summary>
     Public Overrides Sub GenerateNewData()
         Me.NumberSet.Groups.Clear()
@@ -100,7 +100,12 @@ Public Class MakeSum
             For attempts As Integer = 0 To 1000
                 first.GeneratedValue = MyMath.Utilities.GetRandomLong(firstLow, Me.FirstAddend.RangeHigh, Me.FirstAddend.Distribution, firstRanges)
                 Dim total As Long = MyMath.Utilities.GetRandomLong(sumLow, Me.Sum.RangeHigh, Me.Sum.Distribution, sumRanges)
-                missing.GeneratedValue = Math.Max(total, first.GeneratedValue) - first.GeneratedValue
+                If total < first.GeneratedValue Then
+                    Dim larger As Long = first.GeneratedValue
+                    first.GeneratedValue = total
+                    total = larger
+                End If
+                missing.GeneratedValue = total - first.GeneratedValue
                 If Me.NumberSet.CheckForDuplicates(groupIndex, myGroup) = False Then Exit For
                 If attempts = 1000 Then Me.DuplicateCount += 1
             Next
