@@ -43,6 +43,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
     <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Counting Tables", "CountingTable")>
     <InlineData("Make a Sum", "MakeSum")>
     <InlineData("Basic Addition with Regrouping", "BasicAdditionRegrouping")>
     <InlineData("Mixed Numbers and Improper Fractions", "Fractions.MixedToImproper")>
