@@ -43,6 +43,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
     <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Pre-Algebra Equations (One Side)", "Algebra.PreAlgebraEquations1Side")>
     <InlineData("Counting Tables", "CountingTable")>
     <InlineData("Make a Sum", "MakeSum")>
     <InlineData("Basic Addition with Regrouping", "BasicAdditionRegrouping")>
