@@ -5,11 +5,12 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' The exercise families taken from the end of issue 13's list, as a user takes them: chosen from
 ''' the Activities menu, written as a saved document holds them and read back.
 ''' </summary>
-Public Class CoordinatesFamiliesTests
+Public Class ExerciseFamiliesEndTests
 
     <Theory>
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
+    <InlineData("Volume", "Geometry.Volume")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
