@@ -313,7 +313,8 @@ Public Class FormHeaderFooter
     Dim s As New StringFormat
     ' A new bitmap is made at the current preview size on each redraw, so the preview always
     ' matches the box after a resize.
-    PictureBox1.Image = New Bitmap(PictureBox1.Width, PictureBox1.Height, Drawing.Imaging.PixelFormat.Format24bppRgb)
+    ' 32 bits with no alpha: Mono's PictureBox shows a 24-bit bitmap blank.
+    PictureBox1.Image = New Bitmap(PictureBox1.Width, PictureBox1.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
     Dim g As Graphics = Graphics.FromImage(PictureBox1.Image)
     g.Clear(Color.White)
     s = StringFormat.GenericTypographic()
