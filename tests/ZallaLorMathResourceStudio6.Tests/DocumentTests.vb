@@ -144,4 +144,34 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The preview dialog draws every page through the print document; a timer closes it once the
+    ''' pages are drawn, so no dialog is left waiting.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintPreviewShowsEveryPage()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            AddActivity(workspace, "Quick Facts")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim facts As ExerciseSet = CType(Elements(view)(0), ExerciseSet)
+            facts.Appearance.RowSpacing = 300
+            facts.NumberOfExercises = 40
+            Run(view, "GenerateSet")
+            Dim drawn As Integer = 0
+            AddHandler view.MyPrintDocument.PrintPage, Sub() drawn += 1
+            Dim closer As New Timer With {.Interval = 2000}
+            AddHandler closer.Tick, Sub()
+                                        closer.Stop()
+                                        Application.OpenForms.OfType(Of PrintPreviewDialog)().First().Close()
+                                    End Sub
+            closer.Start()
+            CType(CType(workspace.MainMenuStrip.Items("MenuItemFile"), ToolStripMenuItem).DropDownItems("MenuItemPrintPreview"), ToolStripMenuItem).PerformClick()
+            Assert.True(view.DocumentPages.Pages.Count > 1)
+            Assert.Equal(view.DocumentPages.Pages.Count, drawn)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
