@@ -563,9 +563,7 @@ Public Class FormWorkspace
     Private Sub MenuItemPrintPreview_Click(sender As Object, e As System.EventArgs) Handles MenuItemPrintPreview.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
-        view.MyPrintDocument.PrinterSettings.FromPage = 1
-        view.MyPrintDocument.PrinterSettings.ToPage = view.DocumentPages.Pages.Count
-        view.MyPrintDocument.OriginAtMargins = True
+        view.PreparePrintPreview()
         Using preview As New PrintPreviewDialog With {.Document = view.MyPrintDocument, .Width = 900, .Height = 700}
             preview.ShowDialog(Me)
         End Using

@@ -389,6 +389,19 @@ Partial Public Class UDocumentView
         End If
     End Sub
 
+    ''' <summary>
+    ''' Readies the print document for the preview: every page, drawn as the view shows it (with the
+    ''' answers only while the answer key is on), whatever the last print job left behind.
+    ''' </summary>
+    Friend Sub PreparePrintPreview()
+        MyPrintDocument.PrinterSettings.FromPage = 1
+        MyPrintDocument.PrinterSettings.ToPage = DocumentPages.Pages.Count
+        MyPrintDocument.OriginAtMargins = True
+        m_printKey = m_answerKey
+        m_evenOrOddPages = False
+        m_printPageCount = 0
+    End Sub
+
 #End Region
 
 #Region " Refresh PropertyGrid "
