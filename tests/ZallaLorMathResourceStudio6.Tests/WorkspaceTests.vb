@@ -39,4 +39,36 @@ Public Class WorkspaceTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Startup records "program file" in MyGlobalVariables; once the window shows, the file opens in
+    ''' its own tab beside the new document.
+    ''' </summary>
+    <Fact>
+    Public Sub FileNamedOnTheCommandLineOpensWhenTheWindowShows()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "command-line.mrd")
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Quick Facts").PerformClick()
+            Dim view As UDocumentView = SelectedView(workspace)
+            view.FilePath = filePath
+            Assert.True(CBool(GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)))
+            workspace.Dispose()
+
+            MyGlobalVariables.OpenWithFilePath = filePath
+            workspace = StartWorkspace()
+            Dim opened As UDocumentView = SelectedView(workspace)
+            Assert.Equal(filePath, opened.FilePath)
+            Assert.Equal("QuickFacts", opened.DocumentData.Sections(0).DataElements(0).ElementName)
+        Finally
+            MyGlobalVariables.OpenWithFilePath = String.Empty
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
+    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
 End Class
