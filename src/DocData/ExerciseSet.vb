@@ -266,12 +266,22 @@ Public MustInherit Class ExerciseSet
 
     Public Overrides Sub ApplyFontChange(ByVal applyChangeTo As Enumerations.FontChangeEnumeration, ByVal newFont As Font)
         If newFont Is Nothing Then Return
-        If applyChangeTo = Enumerations.FontChangeEnumeration.Numbering Then Numbering.MyFont = newFont
+        Select Case applyChangeTo
+            Case Enumerations.FontChangeEnumeration.Exercises : Appearance.MyFont = newFont
+            Case Enumerations.FontChangeEnumeration.Instructions : Instructions.MyFont = newFont
+            Case Enumerations.FontChangeEnumeration.AnswerBanks : AnswerBank.MyFont = newFont
+            Case Enumerations.FontChangeEnumeration.Numbering : Numbering.MyFont = newFont
+        End Select
     End Sub
 
     Public Overrides Sub ApplyColorChange(ByVal applyChangeTo As Enumerations.ColorChangeEnumeration, ByVal newColor As Color)
         If newColor = Nothing Then Return
-        If applyChangeTo = Enumerations.ColorChangeEnumeration.Numbering Then Numbering.MyColor = newColor
+        Select Case applyChangeTo
+            Case Enumerations.ColorChangeEnumeration.Exercises : Appearance.MyColor = newColor
+            Case Enumerations.ColorChangeEnumeration.Instructions : Instructions.MyColor = newColor
+            Case Enumerations.ColorChangeEnumeration.AnswerBanks : AnswerBank.MyColor = newColor
+            Case Enumerations.ColorChangeEnumeration.Numbering : Numbering.MyColor = newColor
+        End Select
     End Sub
 
     Public Overrides Sub ApplyKeyColorChange(ByVal newColor As Color)
