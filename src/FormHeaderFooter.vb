@@ -312,8 +312,9 @@ Public Class FormHeaderFooter
     ' Re-size the current drawable area of the preview and fill it with the cleared color.
     Dim s As New StringFormat
     ' A new bitmap is made at the current preview size on each redraw, so the preview always
-    ' matches the box after a resize.
-    PictureBox1.Image = New Bitmap(PictureBox1.Width, PictureBox1.Height, Drawing.Imaging.PixelFormat.Format24bppRgb)
+    ' matches the box after a resize. 32 bits: Mono shows a 24-bit bitmap drawn on through a
+    ' Graphics as transparent, so the preview stayed blank.
+    PictureBox1.Image = New Bitmap(PictureBox1.Width, PictureBox1.Height, Drawing.Imaging.PixelFormat.Format32bppArgb)
     Dim g As Graphics = Graphics.FromImage(PictureBox1.Image)
     g.Clear(Color.White)
     s = StringFormat.GenericTypographic()

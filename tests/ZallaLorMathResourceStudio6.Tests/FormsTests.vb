@@ -1,0 +1,44 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ZallaLor.MathResourceStudio6
+
+''' <summary>The program's dialogs, opened without ShowDialog and read back as a person sees them.</summary>
+Public Class FormsTests
+
+    Private Shared Function StartWorkspace() As FormWorkspace
+        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
+        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
+        workspace.Show()
+        Application.DoEvents()
+        Return workspace
+    End Function
+
+    Private Shared Function HasInk(picture As Image) As Boolean
+        Dim bitmap As Bitmap = CType(picture, Bitmap)
+        For x As Integer = 0 To bitmap.Width - 1
+            For y As Integer = 0 To bitmap.Height - 1
+                If bitmap.GetPixel(x, y).GetBrightness() < 0.5F Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub TheFooterDialogPreviewsTheFooterText()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Using dialog As New FormHeaderFooter
+                dialog.LoadFooter(New FooterProperties, String.Empty, "Document1")
+                dialog.Show()
+                Application.DoEvents()
+                Assert.True(HasInk(CType(dialog.Controls.Find("PictureBox1", True)(0), PictureBox).Image))
+                dialog.Close()
+            End Using
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+End Class
