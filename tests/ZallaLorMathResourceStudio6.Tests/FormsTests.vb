@@ -41,4 +41,32 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' What Global Font and Global Color hand to each element: the exercises, instructions and
+    ''' answer bank of an activity take the new font and color, not only its numbering.
+    ''' </summary>
+    <Fact>
+    Public Sub GlobalFontAndColorReachTheActivitysExercisesInstructionsAndAnswerBank()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Quick Facts").PerformClick()
+            Application.DoEvents()
+            Dim tabs As DevComponents.DotNetBar.SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), DevComponents.DotNetBar.SuperTabControl)
+            Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+            Dim activity As DocData.ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), DocData.ExerciseSet)
+            Dim bigFont As New Font("DejaVu Sans", 20)
+            activity.ApplyFontChange(Enumerations.FontChangeEnumeration.Exercises, bigFont)
+            activity.ApplyFontChange(Enumerations.FontChangeEnumeration.Instructions, bigFont)
+            activity.ApplyFontChange(Enumerations.FontChangeEnumeration.AnswerBanks, bigFont)
+            activity.ApplyColorChange(Enumerations.ColorChangeEnumeration.Exercises, Color.Blue)
+            Assert.Equal(20.0F, activity.Appearance.MyFont.Size)
+            Assert.Equal(20.0F, activity.Instructions.MyFont.Size)
+            Assert.Equal(20.0F, activity.AnswerBank.MyFont.Size)
+            Assert.Equal(Color.Blue, activity.Appearance.MyColor)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
