@@ -232,7 +232,10 @@ Public MustInherit Class ExerciseSet
 #End Region
 
 #Region "Edit"
-    ''' <summary>Handles the font buttons of the Appearance (id 9), Numbering (id 8) and answer bank (id 11) rows.</summary>
+    ''' <summary>
+    ''' Handles the font buttons of the Appearance (id 9), Numbering (id 8) and answer bank (id 11)
+    ''' rows, and the activity's own edit buttons (ids 12 to 14: EditElement1 to 3).
+    ''' </summary>
     Public Overrides Function EditItem(ByVal propertyId As Enumerations.PropertyIdEnumeration) As Boolean
         Select Case CInt(propertyId)
             Case 9
@@ -250,6 +253,12 @@ Public MustInherit Class ExerciseSet
                 If newFont Is Nothing Then Return False
                 AnswerBank.MyFont = newFont
                 Return True
+            Case Enumerations.PropertyIdEnumeration.ButtonEditElement1
+                Return EditElement1()
+            Case Enumerations.PropertyIdEnumeration.ButtonEditElement2
+                Return EditElement2()
+            Case Enumerations.PropertyIdEnumeration.ButtonEditElement3
+                Return EditElement3()
         End Select
         Return False
     End Function
