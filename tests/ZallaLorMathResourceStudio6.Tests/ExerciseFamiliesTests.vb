@@ -119,4 +119,40 @@ Public Class ExerciseFamiliesTests
         Next
     End Sub
 
+    ''' <summary>Each match-up answer sits on its own row, and division answers come out whole.</summary>
+    <Fact>
+    Public Sub MatchUpAnswersTakeDistinctRowsAndDivideEvenly()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim matchUp As BasicNumberOperations.MatchUp = CType(AddFromMenu(workspace, "Match-Up"), BasicNumberOperations.MatchUp)
+            matchUp.Operations = Enumerations.OperationEnumerations.Division
+            matchUp.GenerateNewData()
+            For Each valueSet As BasicNumberOperations.MatchUpValueSet In matchUp.ValueSets
+                Dim rows = valueSet.OperationValuesCollection.Select(Function(values) values.MatchIndex).ToList()
+                Assert.Equal(rows.Count, rows.Distinct().Count())
+                For Each values As BasicNumberOperations.OperationValues In valueSet.OperationValuesCollection
+                    Assert.Equal(values.Value1, values.Solution * values.Value2)
+                Next
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>The answer to a number pattern is the term after the last one shown.</summary>
+    <Fact>
+    Public Sub NumberPatternAnswerIsTheNextTerm()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim patterns As NumberPatterns = CType(AddFromMenu(workspace, "Number Patterns"), NumberPatterns)
+            For Each valueSet As NumberPatternsValueSet In patterns.ValueSets
+                Dim terms() As Integer = valueSet.Pattern.TrimEnd(","c).Split(","c).Select(Function(term) Integer.Parse(term.Trim(), Globalization.NumberStyles.AllowThousands)).ToArray()
+                Assert.Equal(patterns.NumberOfTerms, terms.Length)
+                Assert.Equal(terms(terms.Length - 1) * 2 - terms(terms.Length - 2), Integer.Parse(valueSet.Solution, Globalization.NumberStyles.AllowThousands))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
