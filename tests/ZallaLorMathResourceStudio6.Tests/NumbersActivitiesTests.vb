@@ -216,6 +216,26 @@ Public Class NumbersActivitiesTests
         prime.CalculateSolution()
         Assert.Equal("13 (Yes)", prime.Solution)
     End Sub
+
+    <Fact>
+    Public Sub NumberWordsReadBackInTheirOrder()
+        Dim words As New NumberWords
+        For Each word As String In {"zero", "one", "two"}
+            words.Numbers.Add(New NumberWord With {.Word = word})
+        Next
+        Dim sw As New StringWriter()
+        Dim writer As New XmlTextWriter(sw)
+        writer.WriteStartElement("settings")
+        words.WriteProperties(writer, "NumberWordsActive")
+        writer.WriteEndElement()
+        writer.Flush()
+
+        Dim iterator As XPathNodeIterator = New XPathDocument(New StringReader(sw.ToString())).CreateNavigator().Select("settings")
+        iterator.MoveNext()
+        Dim readBack As New NumberWords
+        readBack.ReadProperties(iterator, "NumberWordsActive")
+        Assert.Equal({"zero", "one", "two"}, readBack.Numbers.Select(Function(n) n.Word))
+    End Sub
 #End Region
 
 #Region " Generated values "
