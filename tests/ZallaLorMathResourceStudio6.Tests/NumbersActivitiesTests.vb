@@ -279,6 +279,22 @@ Public Class NumbersActivitiesTests
             Assert.Equal(2, valueSet.Points.Cast(Of NumberLinePoint).Count(Function(p) p.IsAnswerPoint))
         Next
     End Sub
+
+    ''' <summary>
+    ''' With no activity type ticked every exercise asks what comes before; the three numbers are
+    ''' consecutive.
+    ''' </summary>
+    <Fact>
+    Public Sub BeforeAfterBetweenWithNoTypeAsksBefore()
+        Dim activity As New BeforeAfterBetween With {.ActivityType = CType(0, BeforeAfterBetweenActivityTypeEnumerations), .RangeLow = 10, .RangeHigh = 20, .NumberOfExercises = 5}
+        activity.GenerateNewData()
+        Assert.Equal(5, activity.ValueSets.Count)
+        Assert.All(activity.ValueSets, Sub(v)
+                                           Assert.Equal("before", v.ActivityType)
+                                           Assert.InRange(v.Value1, 10, 20)
+                                           Assert.Equal({v.Value1 + 1, v.Value1 + 2}, {v.Value2, v.Value3})
+                                       End Sub)
+    End Sub
 #End Region
 
 End Class
