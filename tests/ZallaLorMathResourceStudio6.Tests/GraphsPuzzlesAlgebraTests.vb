@@ -44,6 +44,7 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
     <InlineData("Plot Lines", "Coordinates.PlotLines")>
     <InlineData("Slope-Intercept Form", "Coordinates.SlopeIntercept")>
+    <InlineData("Equations - Defined Variable", "Algebra.EquationsDefinedVariable")>
     <InlineData("Inequalities", "Algebra.Inequalities")>
     <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
