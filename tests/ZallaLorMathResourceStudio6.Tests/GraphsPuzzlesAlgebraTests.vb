@@ -51,6 +51,7 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Multiplication Box", "Puzzles.MultiplicationBox")>
     <InlineData("Secret Trails", "Puzzles.SecretTrails")>
     <InlineData("Sudoku", "Puzzles.Sudoku")>
+    <InlineData("Custom Word Problems", "CustomWordProblems.MyWordProblems")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = StartWorkspace()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
