@@ -361,7 +361,7 @@ Public Class WordProblemTemplate
                 Case TagTypeEnumeration.Number
                     ' A Number tag in the formula with no matching question tag adds nothing to
                     ' the expression.
-                    ttScreenTag = TemplateTags.Item(theKey)
+                    ttScreenTag = TemplateTags.FirstOrDefault(Function(t) t.Key = theKey)
                     If Not ttScreenTag Is Nothing Then
                         tValue = ttScreenTag.Value
                         expression &= tValue
