@@ -79,7 +79,9 @@ Namespace MakeABarGraph
             Next
             Dim lineHeight As Integer = title.Height
             Dim gridLeft As Integer = lineHeight + scaleWidth + 6
-            Dim gridTop As Integer = lineHeight * 2
+            ' One table row (text height + 6) above the grid, so the table beside it, placed a row
+            ' above GridTop, starts level with the graph.
+            Dim gridTop As Integer = lineHeight + 6
             GridRectangle = New Rectangle(gridLeft, gridTop, Math.Max(10, graphWidth - gridLeft - 4), Math.Max(10, graphHeight - gridTop - lineHeight * 3))
 
             title.Left = (graphWidth - title.Width) \ 2
@@ -99,9 +101,15 @@ Namespace MakeABarGraph
             Next
             Lines.Add(New XLine With {.X1 = GridRectangle.Left, .Y1 = GridRectangle.Top, .X2 = GridRectangle.Left, .Y2 = GridRectangle.Bottom, .Color = graphLineColor})
 
-            Dim slot As Integer = If(Names.Count = 0, GridRectangle.Width, GridRectangle.Width \ Names.Count)
+            ' Names too wide for their place are written smaller, so they do not run together.
+            Dim slot As Integer = SlotWidth()
+            Dim widest As Integer = 1
+            For Each text As String In Names
+                widest = Math.Max(widest, CInt(StringUtilities.GetBufferedStringWidth(text, font)))
+            Next
+            Dim nameFont As Font = If(widest <= slot - 2, font, New Font(font.FontFamily, Math.Max(5.0F, font.Size * (slot - 2) / widest), font.Style))
             For i As Integer = 0 To Names.Count - 1
-                Dim name As XLabel = NewLabel(Names(i), font, color)
+                Dim name As XLabel = NewLabel(Names(i), nameFont, color)
                 name.Left = GridRectangle.Left + i * slot + slot \ 2 - name.Width \ 2
                 name.Top = GridRectangle.Bottom + 2
                 Labels.Add(name)
