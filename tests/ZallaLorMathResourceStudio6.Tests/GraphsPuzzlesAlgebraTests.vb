@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
 
 ''' <summary>
 ''' The activities of graphs, coordinates, algebra, puzzles and custom word problems (issue 12).
@@ -85,6 +86,156 @@ Public Class GraphsPuzzlesAlgebraTests
             workspace.Dispose()
             If File.Exists(path) Then File.Delete(path)
         End Try
+    End Sub
+#End Region
+
+#Region " Rules "
+    Private Shared Function AddActivity(workspace As FormWorkspace, listName As String) As ExerciseSet
+        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+        Application.DoEvents()
+        Return CType(ActiveView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
+    End Function
+
+    Private Shared Function Written(element As Element) As XDocument
+        Return XDocument.Parse(ElementXml(element))
+    End Function
+
+    ''' <summary>
+    ''' The number of ways to fill the blanks (0) of a 9 x 9 grid, counting no further than 2.
+    ''' </summary>
+    Private Shared Function Solutions(grid As Integer(), position As Integer) As Integer
+        If position = 81 Then Return 1
+        If grid(position) <> 0 Then Return Solutions(grid, position + 1)
+        Dim count As Integer = 0
+        Dim r As Integer = position \ 9, c As Integer = position Mod 9
+        For digit As Integer = 1 To 9
+            Dim d As Integer = digit
+            Dim fits As Boolean = Enumerable.Range(0, 9).All(Function(i) grid(r * 9 + i) <> d AndAlso grid(i * 9 + c) <> d AndAlso
+                grid(((r \ 3) * 3 + i \ 3) * 9 + (c \ 3) * 3 + i Mod 3) <> d)
+            If fits Then
+                grid(position) = digit
+                count += Solutions(grid, position + 1)
+                grid(position) = 0
+                If count > 1 Then Exit For
+            End If
+        Next
+        Return count
+    End Function
+
+    <Fact>
+    Public Sub SudokuIsAFullGridWhoseHiddenCellsHaveOneSolution()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim sudoku As Puzzles.Sudoku = CType(AddActivity(workspace, "Sudoku"), Puzzles.Sudoku)
+            For Each level As GameLevelEnum In {GameLevelEnum.VeryEasy, GameLevelEnum.Hard}
+                sudoku.DifficultyLevel = level
+                sudoku.ExerciseSetGenerate()
+                Dim cells = Written(sudoku).Descendants().First(Function(e) e.Name.LocalName = "valueSet").Descendants().Where(Function(e) e.Name.LocalName = "item").ToList()
+                Assert.Equal(81, cells.Count)
+                Dim answers As Integer() = cells.Select(Function(cell) CInt(cell.Attribute("value").Value)).ToArray()
+                For i As Integer = 0 To 8
+                    Dim n As Integer = i
+                    Assert.Equal(Enumerable.Range(1, 9), Enumerable.Range(0, 9).Select(Function(j) answers(n * 9 + j)).OrderBy(Function(v) v))
+                    Assert.Equal(Enumerable.Range(1, 9), Enumerable.Range(0, 9).Select(Function(j) answers(j * 9 + n)).OrderBy(Function(v) v))
+                    Assert.Equal(Enumerable.Range(1, 9), Enumerable.Range(0, 9).Select(Function(j) answers(((n \ 3) * 3 + j \ 3) * 9 + (n Mod 3) * 3 + j Mod 3)).OrderBy(Function(v) v))
+                Next
+                Dim hidden As Boolean() = cells.Select(Function(cell) CBool(cell.Attribute("isAnswer").Value)).ToArray()
+                Assert.Equal(If(level = GameLevelEnum.VeryEasy, 35, 54), hidden.Count(Function(h) h))
+                Dim puzzle As Integer() = Enumerable.Range(0, 81).Select(Function(i) If(hidden(i), 0, answers(i))).ToArray()
+                Assert.Equal(1, Solutions(puzzle, 0))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PlotLinesPointsAreWholeNumberPointsOfTheirLineInsideTheGrid()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim plotLines As Coordinates.PlotLines = CType(AddActivity(workspace, "Plot Lines"), Coordinates.PlotLines)
+            plotLines.QuadrantPoints = 5
+            plotLines.NumberOfPoints = 3
+            plotLines.ExerciseSetGenerate()
+            Dim valueSets = Written(plotLines).Descendants().Where(Function(e) e.Name.LocalName = "valueSet").ToList()
+            Assert.Equal(plotLines.NumberOfExercises, valueSets.Count)
+            For Each valueSet As XElement In valueSets
+                Dim slope As Single = Single.Parse(valueSet.Attribute("slope").Value, Globalization.CultureInfo.InvariantCulture)
+                Dim intercept As Integer = CInt(valueSet.Attribute("intercept").Value)
+                Dim points = valueSet.Descendants().Where(Function(e) e.Name.LocalName = "coordinate").ToList()
+                Assert.InRange(points.Count, 1, 3)
+                For Each point As XElement In points
+                    Dim x As Single = Single.Parse(point.Attribute("x").Value, Globalization.CultureInfo.InvariantCulture)
+                    Dim y As Single = Single.Parse(point.Attribute("y").Value, Globalization.CultureInfo.InvariantCulture)
+                    Assert.Equal(slope * x + intercept, y)
+                    Assert.Equal(Math.Truncate(x), x)
+                    Assert.Equal(Math.Truncate(y), y)
+                    Assert.InRange(x, -5, 5)
+                    Assert.InRange(y, -5, 5)
+                Next
+            Next
+            Dim point1 As New Coordinates.PlotLinesCoordinate With {.CoordinateX = -3, .CoordinateY = 4}
+            point1.CalculateSolution()
+            Assert.Equal("(-3, 4)", point1.Solution)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DefinedVariableExpressionIsCalculatedAndShownWithTheLetter()
+        Dim expression As New Algebra.EquationsDefinedVariableExpression With {.MaxDecimalPlaces = 2, .VariableLetter = "y", .PreventConsecutiveSymbols = True}
+        Dim types As AlgebraComponentTypeEnumeration() = {AlgebraComponentTypeEnumeration.NumberInteger, AlgebraComponentTypeEnumeration.LeftParenthesis,
+            AlgebraComponentTypeEnumeration.Variable, AlgebraComponentTypeEnumeration.SymbolAddition, AlgebraComponentTypeEnumeration.NumberInteger,
+            AlgebraComponentTypeEnumeration.RightParenthesis, AlgebraComponentTypeEnumeration.SymbolDivision, AlgebraComponentTypeEnumeration.NumberInteger}
+        Dim values As String() = {"2", "(", "-3", "+", "-5", ")", "/", "3"}
+        For i As Integer = 0 To types.Length - 1
+            expression.ParseComponents.Add(New Algebra.ParseComponent(types(i), values(i)))
+        Next
+        expression.SetParseValue()
+        ' 2(y + -5) / 3 with y = -3 is -16/3, kept to two places.
+        Assert.True(expression.CalculateSolution())
+        Assert.Equal(-5.33D, expression.SolutionValue)
+        Assert.Equal("-5.33", expression.Solution)
+
+        expression.ParseComponents(7).Value = "0"
+        expression.SetParseValue()
+        Assert.False(expression.CalculateSolution())
+        Assert.Equal(String.Empty, expression.Answer)
+    End Sub
+
+    <Fact>
+    Public Sub DefinedVariableSetKeepsSolutionsWholeAndNotNegative()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim equations As Algebra.EquationsDefinedVariable = CType(AddActivity(workspace, "Equations - Defined Variable"), Algebra.EquationsDefinedVariable)
+            equations.Patterns.Clear()
+            equations.Patterns.Add(New PatternItem With {.Value = "n - v / n", .Active = True})
+            equations.RangeLow = 1
+            equations.RangeHigh = 9
+            equations.LimitNegativeSolutions = True
+            equations.LimitFractionalSolutions = True
+            equations.ExerciseSetGenerate()
+            Dim solutions = equations.Items.Cast(Of Items.Exercise)().Select(Function(exercise) Decimal.Parse(exercise.AcquireFormattedSolution())).ToList()
+            Assert.Equal(equations.NumberOfExercises, solutions.Count)
+            ' "Where possible": after 21 tries an exercise keeps its last draw, so allow one miss.
+            Assert.True(solutions.Where(Function(v) v >= 0 AndAlso v = Math.Truncate(v)).Count() >= solutions.Count - 1)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WordProblemTemplateFormulaUsesTheNumbersOfTheQuestion()
+        Dim template As New CustomWordProblems.WordProblemTemplate With {
+            .QuestionTemplate = "<nm1> can cycle <num1(3:15)> miles per hour. How far in <num2(2:20)> hours?", .Formula = "<num1>*<num2>"}
+        template.ParseTemplateTags()
+        template.TemplateTags.First(Function(tag) tag.Key = "<num1>").Value = "12"
+        template.TemplateTags.First(Function(tag) tag.Key = "<num2>").Value = "7"
+        template.ParseFormulaTags()
+        template.CalculateAnswer()
+        Assert.Equal("84", template.Solution)
     End Sub
 #End Region
 
