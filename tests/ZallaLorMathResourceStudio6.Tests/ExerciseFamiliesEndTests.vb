@@ -11,6 +11,7 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
@@ -49,6 +50,31 @@ Public Class ExerciseFamiliesEndTests
                 Assert.Equal(points.Count, points.Distinct().Count())
                 Assert.All(points, Sub(p) Assert.InRange(p.Item1, low, 7))
                 Assert.All(points, Sub(p) Assert.InRange(p.Item2, low, 7))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Every triangle is a right triangle with whole sides, none longer than the maximum; with a
+    ''' maximum below 5 the 3-4-5 triangle stands in.
+    ''' </summary>
+    <Theory>
+    <InlineData(13, 13)>
+    <InlineData(30, 30)>
+    <InlineData(4, 5)>
+    Public Sub PythagoreanSidesAreWholeAndWithinTheMaximum(maximumSide As Integer, longest As Integer)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Geometry.Pythagorean.PythagoreanTheorem = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Pythagorean Theorem"), Geometry.Pythagorean.PythagoreanTheorem)
+            added.MaximumSide = maximumSide
+            added.NumberOfExercises = 20
+            added.ExerciseSetGenerate()
+            Assert.Equal(20, added.Items.Count)
+            For Each valueSet As Geometry.Pythagorean.PythagoreanTheoremValueSet In added.ValueSets
+                Assert.Equal(Math.Round(valueSet.Hypotenuse), valueSet.Hypotenuse)
+                Assert.InRange(valueSet.Hypotenuse, 5D, CDec(longest))
             Next
         Finally
             workspace.Dispose()
