@@ -11,6 +11,7 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
     <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
@@ -80,5 +81,42 @@ Public Class ExerciseFamiliesEndTests
             workspace.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Sides are whole quarter inches within their range (a minimum above the maximum comes down
+    ''' to it), drawn at that size, with the perimeter and area the key gives.
+    ''' </summary>
+    <Theory>
+    <InlineData(100, 300, 50, 60)>
+    <InlineData(400, 200, 80, 80)>
+    Public Sub RectanglesAreQuarterInchesWithinTheirRange(minWidth As Integer, maxWidth As Integer, minHeight As Integer, maxHeight As Integer)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Geometry.MeasuringRectangles = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Measuring Rectangles"), Geometry.MeasuringRectangles)
+            added.MinWidth = minWidth
+            added.MaxWidth = maxWidth
+            added.MinHeight = minHeight
+            added.MaxHeight = maxHeight
+            added.NumberOfExercises = 20
+            added.ExerciseSetGenerate()
+            For Each valueSet As Geometry.MeasuringRectanglesValueSet In added.ValueSets
+                Assert.Equal(0, valueSet.Width Mod 25)
+                Assert.InRange(valueSet.Width, Math.Min(minWidth, maxWidth), maxWidth)
+                Assert.InRange(valueSet.Height, Math.Min(minHeight, maxHeight), maxHeight + 24)
+                Assert.Equal(valueSet.BaseWidth * 100, CDec(valueSet.Width))
+                Dim width As New Fractions.Fraction(valueSet.BaseWidth)
+                width.Normalize(True)
+                Assert.Equal(width.ToString(), valueSet.SolutionWidth.ToString())
+                Assert.Equal(2 * (valueSet.BaseWidth + valueSet.BaseHeight), Fraction(valueSet.SolutionPerimeter))
+                Assert.Equal(valueSet.BaseWidth * valueSet.BaseHeight, Fraction(valueSet.SolutionArea))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    Private Shared Function Fraction(value As Fractions.Fraction) As Decimal
+        Return value.CardinalNumber + If(value.Denominator = 0, 0D, CDec(value.Numerator) / value.Denominator)
+    End Function
 
 End Class
