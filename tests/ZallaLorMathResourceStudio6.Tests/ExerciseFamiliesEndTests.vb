@@ -11,6 +11,8 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
+    <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
     <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
     <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
@@ -118,5 +120,28 @@ Public Class ExerciseFamiliesEndTests
     Private Shared Function Fraction(value As Fractions.Fraction) As Decimal
         Return value.CardinalNumber + If(value.Denominator = 0, 0D, CDec(value.Numerator) / value.Denominator)
     End Function
+
+    ''' <summary>
+    ''' Each simple-interest problem's answer is the value its template leaves out, worked out as
+    ''' principal times rate times time; every unknown comes up in turn.
+    ''' </summary>
+    <Fact>
+    Public Sub SimpleInterestAnswersTheValueItsProblemLeavesOut()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ConsumerMath.SimpleInterest = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Simple Interest"), ConsumerMath.SimpleInterest)
+            Assert.Equal({0, 1, 2, 3, 4}, added.ValueSets.Select(Function(v) v.SolveFor).ToArray())
+            For Each valueSet As ConsumerMath.SimpleInterestValueSet In added.ValueSets
+                Assert.Equal(valueSet.Principal * valueSet.Rate / 100 * valueSet.Time, valueSet.Interest)
+                Assert.Equal(valueSet.Principal + valueSet.Interest, valueSet.Balance)
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+                Assert.DoesNotContain(valueSet.Solution, valueSet.ProblemText)
+            Next
+            Assert.Equal(FormatCurrency(added.ValueSets(0).Interest, 2), added.ValueSets(0).Solution)
+            Assert.Equal(added.ValueSets(3).Rate & "%", added.ValueSets(3).Solution)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
 
 End Class

@@ -1,0 +1,252 @@
+Imports System.ComponentModel
+Imports System.Xml
+Imports System.Xml.XPath
+Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.Items
+Imports ZallaLor.MathResourceStudio6.MyCollections
+Imports ZallaLor.MathResourceStudio6.MyMath
+Imports VisualHint.SmartPropertyGrid
+
+Namespace ConsumerMath
+    ''' <summary>
+    ''' Worksheet of simple-interest word problems: each asks for the interest, the balance, the
+    ''' principal, the time or the rate, from whole-number rates and years.
+    ''' </summary>
+    Public Class SimpleInterest
+        Inherits ExerciseSet
+
+        ''' <summary>
+        ''' One template per unknown, indexed by the value set's SolveFor (0 interest, 1 principal,
+        ''' 2 time, 3 rate, 4 balance).
+        ''' </summary>
+        Private Shared ReadOnly Templates As String() = {
+            "What is the simple interest on <p> invested for <t> at <r> per year?",
+            "What amount invested at <r> simple interest per year earns <i> in <t>?",
+            "How long does it take <p> invested at <r> simple interest per year to earn <i>?",
+            "At what yearly rate of simple interest does <p> earn <i> in <t>?",
+            "<p> is invested at <r> simple interest per year. What is the balance after <t>?"}
+
+        Private _valueSets As New TCollection(Of SimpleInterestValueSet)
+
+        Public ReadOnly Property ValueSets() As TCollection(Of SimpleInterestValueSet)
+            Get
+                Return _valueSets
+            End Get
+        End Property
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 1000000)>
+        Public Property MinPrincipal As Integer = 100
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 1000000)>
+        Public Property MaxPrincipal As Integer = 5000
+
+        <Browsable(True), PropertyValueDisplayedAs("", "")>
+        Public Property PrincipalShowCents As Boolean
+
+        ''' <summary>
+        ''' Yearly rates in whole percents.
+        ''' </summary>
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 50)>
+        Public Property MinRate As Integer = 1
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 50)>
+        Public Property MaxRate As Integer = 10
+
+        ''' <summary>
+        ''' Times in whole years.
+        ''' </summary>
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9)>
+        Public Property MinTime As Integer = 1
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9)>
+        Public Property MaxTime As Integer = 5
+
+        Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
+            If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
+            Dim initialProperty As PropertyEnumerator = GetInitialProperties(propGrid)
+            AppendRange(propGrid, initialProperty, "Principal", "MinPrincipal", "MaxPrincipal", "the amount invested, in whole currency units. Valid values: 1 to 1000000")
+            Dim showCents As PropertyEnumerator = propGrid.AppendProperty(initialProperty, 2, "Principal Shows Cents", Me, "PrincipalShowCents", "")
+            showCents.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+            showCents.Property.Value.Look = New PropertyCheckboxLook
+            showCents.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            showCents.Property.Comment = "Determines whether the principal includes cents."
+            AppendRange(propGrid, initialProperty, "Rate", "MinRate", "MaxRate", "the yearly interest rate in percent. Valid values: 1 to 50")
+            AppendRange(propGrid, initialProperty, "Time", "MinTime", "MaxTime", "the time in years. Valid values: 1 to 9")
+            GetFinalProperties(propGrid)
+        End Sub
+
+        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String, comment As String)
+            Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
+            Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
+            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            currentProperty.Property.Comment = "Sets the smallest value of " & comment
+            currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
+            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            currentProperty.Property.Comment = "Sets the largest value of " & comment
+        End Sub
+
+        Public Sub New()
+            ElementName = "ConsumerMath.SimpleInterest"
+            Name = "Simple Interest"
+            Instructions.Text = "Solve each problem."
+            HasAnswerBank = True
+            NumberOfExercises = 5
+        End Sub
+
+        Public Overrides Sub ExerciseSetGenerate()
+            GenerateNewData()
+            CreateExercises()
+            CreateStructure()
+            MyBase.ExerciseSetGenerate()
+        End Sub
+
+        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
+            CreateExercises()
+            CreateStructure()
+            RefreshStructure()
+            MyBase.SetupAfterOpen(width)
+        End Sub
+
+        Public Overrides Sub Refresh()
+            MyBase.Refresh()
+            RefreshStructure()
+        End Sub
+
+        ''' <summary>
+        ''' The templates are taken in turn, so every unknown comes up; principal, rate and time are
+        ''' drawn from their ranges (a minimum above its maximum comes down to it).
+        ''' </summary>
+        Public Overrides Sub GenerateNewData()
+            Dim minPrincipal As Integer = CheckMinValue(Me.MinPrincipal, Me.MaxPrincipal)
+            Dim minRate As Integer = CheckMinValue(Me.MinRate, Me.MaxRate)
+            Dim minTime As Integer = CheckMinValue(Me.MinTime, Me.MaxTime)
+            Me.ValueSets.Clear()
+            For i As Integer = 0 To Me.NumberOfExercises - 1
+                Dim valueSet As New SimpleInterestValueSet
+                valueSet.ItemIndex = i
+                valueSet.SolveFor = i Mod Templates.Length
+                valueSet.ProblemTemplate = Templates(valueSet.SolveFor)
+                valueSet.PrincipalShowCents = Me.PrincipalShowCents
+                valueSet.Principal = MyRandom.Next(minPrincipal, Me.MaxPrincipal + 1)
+                If Me.PrincipalShowCents Then valueSet.Principal += MyRandom.Next(100) / 100D
+                valueSet.Rate = MyRandom.Next(minRate, Me.MaxRate + 1)
+                valueSet.Time = MyRandom.Next(minTime, Me.MaxTime + 1)
+                valueSet.CreateQuestion()
+                Me.ValueSets.Add(valueSet)
+            Next
+        End Sub
+
+        Public Sub CreateExercises()
+            Me.Items.Clear()
+            For i As Integer = 0 To Me.ValueSets.Count - 1
+                Dim exercise As New SimpleInterestExercise(Me.ValueSets(i))
+                exercise.ExerciseIndex = i
+                Me.Items.Add(exercise)
+            Next
+        End Sub
+
+        Public Sub CreateStructure()
+            For Each exercise As Exercise In Items
+                exercise.CreateStructure()
+            Next
+        End Sub
+
+        Public Sub RefreshStructure()
+            For Each exercise As SimpleInterestExercise In Items
+                exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
+                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
+            Next
+            For Each exercise As SimpleInterestExercise In Items
+                exercise.CalculateDimensions()
+                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Each problem's text wraps to the width of its column.
+        ''' </summary>
+        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
+            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
+            For Each exercise As SimpleInterestExercise In Items
+                exercise.ReCalculateDimensions(itemColumnWidth)
+                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            Next
+        End Sub
+
+        Public Overrides Sub Shuffle()
+            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
+            Dim scrambledValueSets As New TCollection(Of SimpleInterestValueSet)
+            For i As Integer = 0 To Me.ValueSets.Count - 1
+                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
+            Next
+            _valueSets = scrambledValueSets
+            CreateExercises()
+            CreateStructure()
+        End Sub
+
+        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
+            If writer Is Nothing Then Throw New ArgumentNullException("writer")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
+            writer = XmlUtilities.WriteProperties(writer, Me, "General")
+            writer = MyBase.WriteElement(writer)
+            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
+            For Each valueSet As SimpleInterestValueSet In Me.ValueSets
+                writer = valueSet.WriteXml(writer)
+            Next
+            writer.WriteEndElement()
+            writer.WriteEndElement()
+            Return writer
+        End Function
+
+        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+            If writer Is Nothing Then Throw New ArgumentNullException("writer")
+            writer = XmlUtilities.WriteProperties(writer, Me, "General")
+            writer = MyBase.WriteOptions(writer)
+            Return writer
+        End Function
+
+        ''' <summary>
+        ''' Every child element of ValueSets is one value set: its problem text and solution.
+        ''' </summary>
+        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
+            If iterator Is Nothing Then Exit Sub
+            XmlUtilities.ReadProperties(iterator, Me, "General")
+            MyBase.ReadElement(iterator)
+            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
+            If Not valueSetsIterator.MoveNext() Then Exit Sub
+            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
+            Me.ValueSets.Clear()
+            Do While childIterator.MoveNext()
+                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
+                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
+                valueSetIterator.MoveNext()
+                Dim valueSet As New SimpleInterestValueSet
+                valueSet.ReadXml(valueSetIterator)
+                Me.ValueSets.Add(valueSet)
+            Loop
+        End Sub
+
+        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
+            If iterator Is Nothing Then Exit Sub
+            XmlUtilities.ReadProperties(iterator, Me, "General")
+            MyBase.ReadOptions(iterator)
+        End Sub
+
+        Public Overrides Function EditItem(ByVal item As Item) As Boolean
+            Dim exercise As SimpleInterestExercise = TryCast(item, SimpleInterestExercise)
+            If exercise IsNot Nothing Then Return exercise.Edit()
+            Return False
+        End Function
+
+        Public Overrides Function Clone() As Object
+            Dim activity As SimpleInterest = CType(Me.MemberwiseClone, SimpleInterest)
+            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of SimpleInterestValueSet))
+            activity = CType(MyBase.Clone(activity), SimpleInterest)
+            Return activity
+        End Function
+
+    End Class
+End Namespace
