@@ -11,6 +11,10 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
+    <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
+    <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
+    <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
@@ -50,6 +54,91 @@ Public Class ExerciseFamiliesEndTests
                 Assert.All(points, Sub(p) Assert.InRange(p.Item1, low, 7))
                 Assert.All(points, Sub(p) Assert.InRange(p.Item2, low, 7))
             Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Every triangle is a right triangle with whole sides, none longer than the maximum; with a
+    ''' maximum below 5 the 3-4-5 triangle stands in.
+    ''' </summary>
+    <Theory>
+    <InlineData(13, 13)>
+    <InlineData(30, 30)>
+    <InlineData(4, 5)>
+    Public Sub PythagoreanSidesAreWholeAndWithinTheMaximum(maximumSide As Integer, longest As Integer)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Geometry.Pythagorean.PythagoreanTheorem = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Pythagorean Theorem"), Geometry.Pythagorean.PythagoreanTheorem)
+            added.MaximumSide = maximumSide
+            added.NumberOfExercises = 20
+            added.ExerciseSetGenerate()
+            Assert.Equal(20, added.Items.Count)
+            For Each valueSet As Geometry.Pythagorean.PythagoreanTheoremValueSet In added.ValueSets
+                Assert.Equal(Math.Round(valueSet.Hypotenuse), valueSet.Hypotenuse)
+                Assert.InRange(valueSet.Hypotenuse, 5D, CDec(longest))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Sides are whole quarter inches within their range (a minimum above the maximum comes down
+    ''' to it), drawn at that size, with the perimeter and area the key gives.
+    ''' </summary>
+    <Theory>
+    <InlineData(100, 300, 50, 60)>
+    <InlineData(400, 200, 80, 80)>
+    Public Sub RectanglesAreQuarterInchesWithinTheirRange(minWidth As Integer, maxWidth As Integer, minHeight As Integer, maxHeight As Integer)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Geometry.MeasuringRectangles = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Measuring Rectangles"), Geometry.MeasuringRectangles)
+            added.MinWidth = minWidth
+            added.MaxWidth = maxWidth
+            added.MinHeight = minHeight
+            added.MaxHeight = maxHeight
+            added.NumberOfExercises = 20
+            added.ExerciseSetGenerate()
+            For Each valueSet As Geometry.MeasuringRectanglesValueSet In added.ValueSets
+                Assert.Equal(0, valueSet.Width Mod 25)
+                Assert.InRange(valueSet.Width, Math.Min(minWidth, maxWidth), maxWidth)
+                Assert.InRange(valueSet.Height, Math.Min(minHeight, maxHeight), maxHeight + 24)
+                Assert.Equal(valueSet.BaseWidth * 100, CDec(valueSet.Width))
+                Dim width As New Fractions.Fraction(valueSet.BaseWidth)
+                width.Normalize(True)
+                Assert.Equal(width.ToString(), valueSet.SolutionWidth.ToString())
+                Assert.Equal(2 * (valueSet.BaseWidth + valueSet.BaseHeight), Fraction(valueSet.SolutionPerimeter))
+                Assert.Equal(valueSet.BaseWidth * valueSet.BaseHeight, Fraction(valueSet.SolutionArea))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    Private Shared Function Fraction(value As Fractions.Fraction) As Decimal
+        Return value.CardinalNumber + If(value.Denominator = 0, 0D, CDec(value.Numerator) / value.Denominator)
+    End Function
+
+    ''' <summary>
+    ''' Each simple-interest problem's answer is the value its template leaves out, worked out as
+    ''' principal times rate times time; every unknown comes up in turn.
+    ''' </summary>
+    <Fact>
+    Public Sub SimpleInterestAnswersTheValueItsProblemLeavesOut()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ConsumerMath.SimpleInterest = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Simple Interest"), ConsumerMath.SimpleInterest)
+            Assert.Equal({0, 1, 2, 3, 4}, added.ValueSets.Select(Function(v) v.SolveFor).ToArray())
+            For Each valueSet As ConsumerMath.SimpleInterestValueSet In added.ValueSets
+                Assert.Equal(valueSet.Principal * valueSet.Rate / 100 * valueSet.Time, valueSet.Interest)
+                Assert.Equal(valueSet.Principal + valueSet.Interest, valueSet.Balance)
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+                Assert.DoesNotContain(valueSet.Solution, valueSet.ProblemText)
+            Next
+            Assert.Equal(FormatCurrency(added.ValueSets(0).Interest, 2), added.ValueSets(0).Solution)
+            Assert.Equal(added.ValueSets(3).Rate & "%", added.ValueSets(3).Solution)
         Finally
             workspace.Dispose()
         End Try
