@@ -297,6 +297,7 @@ Partial Public Class UDocumentView
 
         'The active element object should always be the same as the current active section if the element has no name
         DocumentData.SelectedObject = newSection
+        LoadElementPropertyGrid(newSection)
 
         ' The active section is now the inserted one; the label is 1-based, so index 3 shows
         ' "Section 4".

@@ -13,13 +13,13 @@ Partial Public Class UDocumentView
         Select Case zoomValue
             Case "width"
                 controlWidth = PanelDocumentViewDocumentBase.Width
-                pageWidth = BoundsWidth
+                pageWidth = DocumentPages.PageWidth
                 docZoom = controlWidth / (pageWidth + 40) * 100
             Case "page"
                 controlWidth = PanelDocumentViewDocumentBase.Width
                 controlHeight = PanelDocumentViewDocumentBase.Height
-                pageWidth = BoundsWidth
-                pageHeight = BoundsHeight
+                pageWidth = DocumentPages.PageWidth
+                pageHeight = DocumentPages.PageHeight
                 If (controlWidth / pageWidth) < (controlHeight / pageHeight) Then
                     docZoom = controlWidth / (pageWidth + 40) * 100
                 Else

@@ -174,4 +174,19 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ZoomToPageWidthFitsALandscapePage()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            view.MyPrintDocument.DefaultPageSettings.Landscape = True
+            Run(view, "UpdateAfterPagePrinterChange")
+            CType(CType(workspace.MainMenuStrip.Items("MenuItemView"), ToolStripMenuItem).DropDownItems("MenuItemZoomPageWidth"), ToolStripMenuItem).PerformClick()
+            Dim panelWidth As Integer = view.Controls.Find("PanelDocumentViewDocumentBase", True)(0).Width
+            Assert.InRange(view.DocumentPages.PageWidth * view.Zoom \ 100, panelWidth * 9 \ 10, panelWidth)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
