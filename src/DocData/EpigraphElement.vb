@@ -361,6 +361,8 @@ Public Class EpigraphElement
     ' MemberwiseClone copies references, so Border and Padding are replaced with clones to keep
     ' the copy's edits separate. The base Clone then clones the items and the property expansion.
     Dim clonedElement As EpigraphElement = DirectCast(Me.MemberwiseClone, EpigraphElement)
+    ' The copy gets its own font, since Dispose disposes it.
+    clonedElement._myFont = DirectCast(Me._myFont.Clone, Font)
     clonedElement.Border = DirectCast(Me.Border.Clone, BorderProperties)
     clonedElement.Padding = DirectCast(Me.Padding.Clone, PaddingProperties)
     clonedElement = DirectCast(MyBase.Clone(clonedElement), EpigraphElement)

@@ -402,6 +402,8 @@ Namespace DocData
             ' MemberwiseClone copies fields by reference, so Border and Padding are replaced with
             ' their own clones to keep edits on the copy from reaching the original.
             Dim elem As TextElement = CType(MemberwiseClone(), TextElement)
+            ' The copy gets its own font, since Dispose disposes it.
+            elem._myFont = CType(_myFont.Clone, Font)
             elem.Border = CType(Border.Clone, Properties.Common.BorderProperties)
             elem.Padding = CType(Padding.Clone, Properties.Common.PaddingProperties)
             elem = CType(MyBase.Clone(elem), TextElement)
@@ -817,6 +819,8 @@ Namespace DocData
             ' Border and Padding get their own clones, since MemberwiseClone would leave them
             ' shared with the original.
             Dim elem As TitleElement = CType(MemberwiseClone(), TitleElement)
+            ' The copy gets its own font, since Dispose disposes it.
+            elem._myFont = CType(_myFont.Clone, Font)
             elem.Border = CType(Border.Clone, Properties.Common.BorderProperties)
             elem.Padding = CType(Padding.Clone, Properties.Common.PaddingProperties)
             elem = CType(MyBase.Clone(elem), TitleElement)

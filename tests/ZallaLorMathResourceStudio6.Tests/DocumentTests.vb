@@ -189,4 +189,28 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A cut text block pastes back, and a deleted one comes back on undo, both drawn with their
+    ''' own font.
+    ''' </summary>
+    <Fact>
+    Public Sub CutOrDeletedTextBlockComesBackByPasteOrUndo()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            Run(view, "AddDesignElement", "Text Block")
+            Dim cut As DocObject = CType(Run(view, "CutSelectedObject"), DocObject)
+            Run(view, "PasteObject", cut, Enumerations.PastePositionEnumeration.PasteAfter)
+            Assert.IsType(Of TextElement)(Elements(view)(0))
+
+            Run(view, "DeleteObject")
+            Assert.Equal(0, Elements(view).Count)
+            view.Undo()
+            Assert.IsType(Of TextElement)(Elements(view)(0))
+            Run(view, "DrawPageWithResize", 0)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
