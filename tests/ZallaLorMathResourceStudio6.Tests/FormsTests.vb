@@ -69,4 +69,21 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>The About box names the product, its version and its copyright (read from the assembly).</summary>
+    <Fact>
+    Public Sub TheAboutBoxNamesTheProductVersionAndCopyright()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Using about As New FormAbout
+                about.Show()
+                Application.DoEvents()
+                Dim text As String = String.Join("|", about.Controls.Find("LabelApplicationName", True)(0).Text, about.Controls.Find("LabelVersion", True)(0).Text, about.Controls.Find("LabelCopyright", True)(0).Text)
+                Assert.Matches("^Math Resource Studio\r\n .+\|Version 6\.\d+\.\d+\.\d+\|© \d{4} ", text)
+                about.Close()
+            End Using
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
