@@ -56,7 +56,9 @@ Namespace VisualHint.SmartPropertyGrid
             _textBox.Dock = DockStyle.Fill
             _textBox.BackColor = grid.BackColor
             Controls.Add(_textBox)
-            AddHandler _textBox.Validating, Sub(sender, e) e.Cancel = Not grid.CommitText(row, _textBox.Text)
+            ' Lines are kept apart by CR LF, as on Windows: Mono's text box gives LF alone, which the
+            ' program's line splitting (Utilities.GetTextLines) does not see, so a line was lost.
+            AddHandler _textBox.Validating, Sub(sender, e) e.Cancel = Not grid.CommitText(row, If(multiline, _textBox.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf), _textBox.Text))
             AddHandler _textBox.KeyDown, AddressOf TextBoxKeyDown
             ShowValue()
         End Sub

@@ -46,7 +46,9 @@ Public Class EditorMultiLineText
             form.Controls.Add(buttons)
             form.CancelButton = cancel
             Dim result As DialogResult = If(service IsNot Nothing, service.ShowDialog(form), form.ShowDialog())
-            If result = DialogResult.OK Then Return box.Text
+            ' Lines are returned apart by CR LF, as on Windows, where Mono's text box gives LF alone
+            ' and the program's line splitting (Utilities.GetTextLines) dropped all but the last line.
+            If result = DialogResult.OK Then Return box.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
         End Using
         Return value
     End Function
