@@ -158,4 +158,19 @@ Public Class PropertyGridTests
                  End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Two lines typed in the title's multi-line row reach the page as two lines (Mono's text box
+    ''' separates them by LF alone, which the program's line splitting does not break at).
+    ''' </summary>
+    <Fact>
+    Public Sub TwoLinesTypedInTheTitleRowStayTwoLines()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        WithGrid(New TitleElement, Sub(grid, title)
+                                       Dim box As TextBox = Editor(Of VisualHint.SmartPropertyGrid.PropInPlaceTextbox)(grid, "Title").TextBox
+                                       box.Text = "Unit 3" & vbLf & "Fractions"
+                                       GetType(Control).GetMethod("OnValidating", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Invoke(box, {New System.ComponentModel.CancelEventArgs})
+                                       Assert.Equal({"Unit 3", "Fractions"}, ZallaLor.MathResourceStudio6.MyMath.Utilities.GetTextLines(title.Text, 1000, title.MyFont).Cast(Of String)())
+                                   End Sub)
+    End Sub
+
 End Class
