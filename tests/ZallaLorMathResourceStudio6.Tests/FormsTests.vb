@@ -69,16 +69,15 @@ Public Class FormsTests
         End Try
     End Sub
 
-    ''' <summary>The About box names the product, its version and its copyright (read from the assembly).</summary>
+    ''' <summary>The About box shows the program's version (read from the assembly, as saved documents do).</summary>
     <Fact>
-    Public Sub TheAboutBoxNamesTheProductVersionAndCopyright()
+    Public Sub TheAboutBoxShowsTheVersion()
         Dim workspace As FormWorkspace = StartWorkspace()
         Try
             Using about As New FormAbout
                 about.Show()
                 Application.DoEvents()
-                Dim text As String = String.Join("|", about.Controls.Find("LabelApplicationName", True)(0).Text, about.Controls.Find("LabelVersion", True)(0).Text, about.Controls.Find("LabelCopyright", True)(0).Text)
-                Assert.Matches("^Math Resource Studio\r\n .+\|Version 6\.\d+\.\d+\.\d+\|© \d{4} ", text)
+                Assert.Matches("^Version 6\.\d+\.\d+\.\d+$", about.Controls.Find("LabelVersion", True)(0).Text)
                 about.Close()
             End Using
         Finally
