@@ -245,7 +245,7 @@ Public Class EpigraphElement
   End Sub
 
   Private Sub GetDefaultEpigraph()
-    Me.Text = "The reward of a thing well done is to have done it. - Ralph Waldo Emerson (1803-1938)"
+    Me.Text = "The reward of a thing well done is to have done it. - Ralph Waldo Emerson (1803-1882)"
   End Sub
 
   ''' <summary>

@@ -383,7 +383,7 @@ Public Class TitleGroupElement
         Return text
     End Function
     Private Shared Function GetDefaultEpigraph() As String
-        Return "The reward of a thing well done is to have done it. - Ralph Waldo Emerson (1803-1938)"
+        Return "The reward of a thing well done is to have done it. - Ralph Waldo Emerson (1803-1882)"
     End Function
 #End Region
     Private Shared Function InsertDate(ByVal dateFormat As String, ByVal dateTag As String, ByVal fieldText As String) As String
