@@ -170,8 +170,8 @@ Public Class ProblemsAdditionValueSet
     ''' The setters do not update ProblemText or Solution, so call this after changing any input.
     ''' </summary>
     Public Sub CreateQuestion()
-        Solution = GetSolution(ProblemTemplate, Value1, Value2, Result)
-        ProblemText = GetProblemText(Value1, Value2, Result, ProblemTemplate, Name1, Name2, NameMale1, NameMale2, NameFemale1, NameFemale2, SingularObject, PluralObject, NumberFormat)
+        Solution = ProblemsAdditionUtilities.GetSolution(ProblemTemplate, Value1, Value2, Result)
+        ProblemText = ProblemsAdditionUtilities.GetProblemText(Value1, Value2, Result, ProblemTemplate, Name1, Name2, NameMale1, NameMale2, NameFemale1, NameFemale2, SingularObject, PluralObject, NumberFormat)
     End Sub
 
     ''' <summary>
