@@ -11,6 +11,10 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Word Problems - Addition", "WordProblems.ProblemsAddition")>
+    <InlineData("Word Problems - Subtraction", "WordProblems.ProblemsSubtraction")>
+    <InlineData("Word Problems - Multiplication", "WordProblems.ProblemsMultiplication")>
+    <InlineData("Word Problems - Division", "WordProblems.ProblemsDivision")>
     <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
     <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
     <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
@@ -139,6 +143,54 @@ Public Class ExerciseFamiliesEndTests
             Next
             Assert.Equal(FormatCurrency(added.ValueSets(0).Interest, 2), added.ValueSets(0).Solution)
             Assert.Equal(added.ValueSets(3).Rate & "%", added.ValueSets(3).Solution)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A division problem's dividend is its divisor times its quotient, even when the quotient's
+    ''' minimum is above its maximum.
+    ''' </summary>
+    <Fact>
+    Public Sub DivisionProblemsDivideExactly()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim division As WordProblems.ProblemsDivision = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Word Problems - Division"), WordProblems.ProblemsDivision)
+            division.FirstValueMin = 12
+            division.FirstValueMax = 9
+            division.NumberOfExercises = 20
+            division.ExerciseSetGenerate()
+            For Each valueSet As WordProblems.ProblemsDivisionValueSet In division.ValueSets
+                Assert.Equal(valueSet.Value2, valueSet.Value1 * valueSet.Result)
+                Assert.Equal(9, valueSet.Result)
+                Assert.NotEqual(String.Empty, valueSet.Solution)
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A subtraction problem never goes below zero, even when the subtrahends are the larger
+    ''' numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub SubtractionProblemsStayPositive()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim subtraction As WordProblems.ProblemsSubtraction = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Word Problems - Subtraction"), WordProblems.ProblemsSubtraction)
+            subtraction.FirstValueMin = 1
+            subtraction.FirstValueMax = 5
+            subtraction.SecondValueMin = 6
+            subtraction.SecondValueMax = 10
+            subtraction.NumberOfExercises = 20
+            subtraction.ExerciseSetGenerate()
+            For Each valueSet As WordProblems.ProblemsSubtractionValueSet In subtraction.ValueSets
+                Assert.Equal(valueSet.Value1 - valueSet.Value2, valueSet.Result)
+                Assert.True(valueSet.Result >= 0)
+            Next
         Finally
             workspace.Dispose()
         End Try
