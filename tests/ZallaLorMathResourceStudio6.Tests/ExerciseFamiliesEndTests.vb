@@ -17,6 +17,7 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Word Problems - Division", "WordProblems.ProblemsDivision")>
     <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
     <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
+    <InlineData("Wages", "ConsumerMath.Wages")>
     <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
     <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
@@ -191,6 +192,31 @@ Public Class ExerciseFamiliesEndTests
                 Assert.Equal(valueSet.Value1 - valueSet.Value2, valueSet.Result)
                 Assert.True(valueSet.Result >= 0)
             Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Each wages problem answers the value its template leaves out: gross pay is hours times
+    ''' rate, and the deduction comes off it.
+    ''' </summary>
+    <Fact>
+    Public Sub WagesAnswerTheValueTheirProblemLeavesOut()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ConsumerMath.Wages = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Wages"), ConsumerMath.Wages)
+            added.NumberOfExercises = 6
+            added.ExerciseSetGenerate()
+            Assert.Equal({0, 1, 2, 3, 4, 5}, added.ValueSets.Select(Function(v) v.SolveFor).ToArray())
+            For Each valueSet As ConsumerMath.WagesValueSet In added.ValueSets
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+                Assert.DoesNotContain(valueSet.Solution, valueSet.ProblemText)
+            Next
+            Dim gross As Decimal = added.ValueSets(0).HourlyRate * added.ValueSets(0).HoursWorked
+            Assert.Equal(FormatCurrency(gross, 2), added.ValueSets(0).Solution)
+            Dim net As ConsumerMath.WagesValueSet = added.ValueSets(1)
+            Assert.Equal(FormatCurrency(net.HourlyRate * net.HoursWorked * (1 - net.DeductionRate / 100), 2), net.Solution)
         Finally
             workspace.Dispose()
         End Try

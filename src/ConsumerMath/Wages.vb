@@ -1,0 +1,254 @@
+Imports System.ComponentModel
+Imports System.Xml
+Imports System.Xml.XPath
+Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.Items
+Imports ZallaLor.MathResourceStudio6.MyCollections
+Imports ZallaLor.MathResourceStudio6.MyMath
+Imports VisualHint.SmartPropertyGrid
+
+Namespace ConsumerMath
+    ''' <summary>
+    ''' Worksheet of wages word problems: each asks for the gross pay, the net pay, the hourly
+    ''' rate, the hours worked, the deduction rate or the amount deducted.
+    ''' </summary>
+    Public Class Wages
+        Inherits ExerciseSet
+
+        ''' <summary>
+        ''' One template per unknown, indexed by the value set's SolveFor (0 gross pay, 1 net pay,
+        ''' 2 hourly rate, 3 hours worked, 4 deduction rate, 5 deduction amount).
+        ''' </summary>
+        Private Shared ReadOnly Templates As String() = {
+            "<nm1> works <hw> at <hr> an hour. What is his gross pay?",
+            "<nf1> works <hw> at <hr> an hour, and <dr> of her pay is deducted. What is her net pay?",
+            "<n1> earns <gp> for working <hw>. What is the hourly rate?",
+            "<nf1> earns <hr> an hour. How long does she have to work to earn <gp>?",
+            "<nm1> earns <gp>, and his net pay is <np>. What percent of his pay is deducted?",
+            "<nf1> earns <gp>, and <dr> of her pay is deducted. How much is deducted?"}
+
+        Private _valueSets As New TCollection(Of WagesValueSet)
+
+        Public ReadOnly Property ValueSets() As TCollection(Of WagesValueSet)
+            Get
+                Return _valueSets
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Hours worked, in whole hours.
+        ''' </summary>
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 80)>
+        Public Property MinHours As Integer = 10
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 80)>
+        Public Property MaxHours As Integer = 40
+
+        ''' <summary>
+        ''' Hourly rates in whole currency units.
+        ''' </summary>
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 200)>
+        Public Property MinHourlyRate As Integer = 8
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 200)>
+        Public Property MaxHourlyRate As Integer = 20
+
+        ''' <summary>
+        ''' Deduction rates in whole percents.
+        ''' </summary>
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 90)>
+        Public Property MinDeductionRate As Integer = 10
+
+        <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 90)>
+        Public Property MaxDeductionRate As Integer = 30
+
+        Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
+            If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
+            Dim initialProperty As PropertyEnumerator = GetInitialProperties(propGrid)
+            AppendRange(propGrid, initialProperty, "Hours Worked", "MinHours", "MaxHours", "the hours worked. Valid values: 1 to 80")
+            AppendRange(propGrid, initialProperty, "Hourly Rate", "MinHourlyRate", "MaxHourlyRate", "the hourly rate, in whole currency units. Valid values: 1 to 200")
+            AppendRange(propGrid, initialProperty, "Deduction Rate", "MinDeductionRate", "MaxDeductionRate", "the part of the pay deducted, in percent. Valid values: 1 to 90")
+            GetFinalProperties(propGrid)
+        End Sub
+
+        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String, comment As String)
+            Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
+            Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
+            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            currentProperty.Property.Comment = "Sets the smallest value of " & comment
+            currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
+            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            currentProperty.Property.Comment = "Sets the largest value of " & comment
+        End Sub
+
+        Public Sub New()
+            ElementName = "ConsumerMath.Wages"
+            Name = "Wages"
+            Instructions.Text = "Solve each problem."
+            HasAnswerBank = True
+            NumberOfExercises = 5
+        End Sub
+
+        Public Overrides Sub ExerciseSetGenerate()
+            GenerateNewData()
+            CreateExercises()
+            CreateStructure()
+            MyBase.ExerciseSetGenerate()
+        End Sub
+
+        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
+            CreateExercises()
+            CreateStructure()
+            RefreshStructure()
+            MyBase.SetupAfterOpen(width)
+        End Sub
+
+        Public Overrides Sub Refresh()
+            MyBase.Refresh()
+            RefreshStructure()
+        End Sub
+
+        ''' <summary>
+        ''' The templates are taken in turn, so every unknown comes up; hours, rate and deduction
+        ''' are drawn from their ranges (a minimum above its maximum comes down to it), and the
+        ''' names from the default word-problem names.
+        ''' </summary>
+        Public Overrides Sub GenerateNewData()
+            Dim minHours As Integer = CheckMinValue(Me.MinHours, Me.MaxHours)
+            Dim minHourlyRate As Integer = CheckMinValue(Me.MinHourlyRate, Me.MaxHourlyRate)
+            Dim minDeductionRate As Integer = CheckMinValue(Me.MinDeductionRate, Me.MaxDeductionRate)
+            Dim defaultNames As TCollection(Of WordProblems.ProblemName) = WordProblems.ProblemUtilities.GetDefaultNames()
+            Dim names As TCollection(Of WordProblems.ProblemName) = WordProblems.ProblemUtilities.GetActiveNamesCollection(defaultNames, "mixed")
+            Dim maleNames As TCollection(Of WordProblems.ProblemName) = WordProblems.ProblemUtilities.GetActiveNamesCollection(defaultNames, "male")
+            Dim femaleNames As TCollection(Of WordProblems.ProblemName) = WordProblems.ProblemUtilities.GetActiveNamesCollection(defaultNames, "female")
+            Me.ValueSets.Clear()
+            For i As Integer = 0 To Me.NumberOfExercises - 1
+                Dim valueSet As New WagesValueSet
+                valueSet.ItemIndex = i
+                valueSet.SolveFor = i Mod Templates.Length
+                valueSet.ProblemTemplate = Templates(valueSet.SolveFor)
+                valueSet.HoursWorked = MyRandom.Next(minHours, Me.MaxHours + 1)
+                valueSet.HourlyRate = MyRandom.Next(minHourlyRate, Me.MaxHourlyRate + 1)
+                valueSet.DeductionRate = MyRandom.Next(minDeductionRate, Me.MaxDeductionRate + 1)
+                valueSet.Name1 = names(MyRandom.Next(names.Count)).Name
+                valueSet.NameMale1 = maleNames(MyRandom.Next(maleNames.Count)).Name
+                valueSet.NameFemale1 = femaleNames(MyRandom.Next(femaleNames.Count)).Name
+                valueSet.CreateQuestion()
+                Me.ValueSets.Add(valueSet)
+            Next
+        End Sub
+
+        Public Sub CreateExercises()
+            Me.Items.Clear()
+            For i As Integer = 0 To Me.ValueSets.Count - 1
+                Dim exercise As New WagesExercise(Me.ValueSets(i))
+                exercise.ExerciseIndex = i
+                Me.Items.Add(exercise)
+            Next
+        End Sub
+
+        Public Sub CreateStructure()
+            For Each exercise As Exercise In Items
+                exercise.CreateStructure()
+            Next
+        End Sub
+
+        Public Sub RefreshStructure()
+            For Each exercise As WagesExercise In Items
+                exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
+                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
+            Next
+            For Each exercise As WagesExercise In Items
+                exercise.CalculateDimensions()
+                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Each problem's text wraps to the width of its column.
+        ''' </summary>
+        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
+            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
+            For Each exercise As WagesExercise In Items
+                exercise.ReCalculateDimensions(itemColumnWidth)
+                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            Next
+        End Sub
+
+        Public Overrides Sub Shuffle()
+            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
+            Dim scrambledValueSets As New TCollection(Of WagesValueSet)
+            For i As Integer = 0 To Me.ValueSets.Count - 1
+                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
+            Next
+            _valueSets = scrambledValueSets
+            CreateExercises()
+            CreateStructure()
+        End Sub
+
+        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
+            If writer Is Nothing Then Throw New ArgumentNullException("writer")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
+            writer = XmlUtilities.WriteProperties(writer, Me, "General")
+            writer = MyBase.WriteElement(writer)
+            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
+            For Each valueSet As WagesValueSet In Me.ValueSets
+                writer = valueSet.WriteXml(writer)
+            Next
+            writer.WriteEndElement()
+            writer.WriteEndElement()
+            Return writer
+        End Function
+
+        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+            If writer Is Nothing Then Throw New ArgumentNullException("writer")
+            writer = XmlUtilities.WriteProperties(writer, Me, "General")
+            writer = MyBase.WriteOptions(writer)
+            Return writer
+        End Function
+
+        ''' <summary>
+        ''' Every child element of ValueSets is one value set: its problem text and solution.
+        ''' </summary>
+        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
+            If iterator Is Nothing Then Exit Sub
+            XmlUtilities.ReadProperties(iterator, Me, "General")
+            MyBase.ReadElement(iterator)
+            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
+            If Not valueSetsIterator.MoveNext() Then Exit Sub
+            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
+            Me.ValueSets.Clear()
+            Do While childIterator.MoveNext()
+                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
+                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
+                valueSetIterator.MoveNext()
+                Dim valueSet As New WagesValueSet
+                valueSet.ReadXml(valueSetIterator)
+                Me.ValueSets.Add(valueSet)
+            Loop
+        End Sub
+
+        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
+            If iterator Is Nothing Then Exit Sub
+            XmlUtilities.ReadProperties(iterator, Me, "General")
+            MyBase.ReadOptions(iterator)
+        End Sub
+
+        Public Overrides Function EditItem(ByVal item As Item) As Boolean
+            Dim exercise As WagesExercise = TryCast(item, WagesExercise)
+            If exercise IsNot Nothing Then Return exercise.Edit()
+            Return False
+        End Function
+
+        Public Overrides Function Clone() As Object
+            Dim activity As Wages = CType(Me.MemberwiseClone, Wages)
+            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of WagesValueSet))
+            activity = CType(MyBase.Clone(activity), Wages)
+            Return activity
+        End Function
+
+    End Class
+End Namespace
