@@ -18,6 +18,7 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
     <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
     <InlineData("Wages", "ConsumerMath.Wages")>
+    <InlineData("Shopping Problems", "Money.ShoppingProblems")>
     <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
     <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
