@@ -159,15 +159,23 @@ Namespace Money
         End Sub
 
         ''' <summary>
-        ''' The price list takes the column's width and each problem's text wraps to it.
+        ''' The price list takes the column's width. The answers stand left of the problems, on
+        ''' lines as wide as the widest answer (never narrower than "99"), and each problem's text
+        ''' wraps to the width left beside them.
         ''' </summary>
         Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
             Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
             m_priceList.Width = itemColumnWidth
             m_priceList.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, itemColumnWidth)
             m_priceList.CalculateDimensions()
-            For Each exercise As ShoppingProblemsExercise In Items.OfType(Of ShoppingProblemsExercise)()
-                exercise.ReCalculateDimensions(itemColumnWidth)
+            Dim exercises As List(Of ShoppingProblemsExercise) = Items.OfType(Of ShoppingProblemsExercise)().ToList()
+            Dim answerLineWidth As Integer = Utilities.GetStringWidth("99", Appearance.MyFont)
+            For Each exercise As ShoppingProblemsExercise In exercises
+                answerLineWidth = Math.Max(answerLineWidth, exercise.AcquireAnswerLabelWidth())
+            Next
+            For Each exercise As ShoppingProblemsExercise In exercises
+                exercise.AnswerLineWidth = answerLineWidth
+                exercise.ReCalculateDimensions(itemColumnWidth - answerLineWidth - 4)
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
