@@ -223,4 +223,42 @@ Public Class ExerciseFamiliesEndTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Counting Money shows units of the current currency collection file, only active ones, and
+    ''' its answer is their total; the saved document opens with the same coins.
+    ''' </summary>
+    <Fact>
+    Public Sub CountingMoneyCountsTheActiveUnitsOfTheCurrencyCollection()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act13b-currency.xml")
+        Dim units As New MyCollections.TCollection(Of Money.CurrencyUnit)
+        For Each value As Decimal In {0.05D, 0.25D, 1D}
+            Dim unit As New Money.CurrencyUnit With {.Value = value, .IsActive = value <> 1D}
+            units.Add(unit)
+        Next
+        Using writer As New XmlTextWriter(filePath, Text.Encoding.UTF8)
+            units.WriteXml(writer, "CurrencyUnits")
+        End Using
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim previous As String = FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath
+        Try
+            FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath = filePath
+            Dim added As Money.CountingMoney = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Counting Money"), Money.CountingMoney)
+            Assert.True(added.Items.Count > 0)
+            Dim document As New XmlDocument()
+            document.LoadXml(ExerciseFamiliesTests.Written(added))
+            For Each valueSet As XmlNode In document.SelectNodes("//*[local-name()='valueSet']")
+                Dim values As List(Of Decimal) = valueSet.SelectNodes(".//*[local-name()='Value']").Cast(Of XmlNode)().Select(Function(v) CDec(v.InnerText)).ToList()
+                Assert.InRange(values.Count, added.MinUnits, added.MaxUnits)
+                Assert.DoesNotContain(1D, values)
+                Assert.Equal("$" & values.Sum().ToString("N2"), valueSet.Attributes("solution").Value)
+            Next
+            Dim saved As String = ExerciseFamiliesTests.Written(added)
+            Assert.Equal(saved, ExerciseFamiliesTests.Written(ExerciseFamiliesTests.ReadBack(added, saved)))
+        Finally
+            FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath = previous
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
 End Class
