@@ -206,6 +206,7 @@ Namespace Money
             For Each exercise As CountingMoneyExercise In Items
                 exercise.CalculateDimensions()
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+                exercise.SetUnitLineVisibility(ShowUnitLines)
             Next
         End Sub
 
