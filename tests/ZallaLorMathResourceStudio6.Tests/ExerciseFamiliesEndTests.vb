@@ -11,8 +11,14 @@ Public Class ExerciseFamiliesEndTests
     <InlineData("Rectangular Coordinates", "Coordinates.RectangularCoordinates")>
     <InlineData("Single Rectangular Coordinates", "Coordinates.SingleRectangularCoordinates")>
     <InlineData("Volume", "Geometry.Volume")>
+    <InlineData("Word Problems - Addition", "WordProblems.ProblemsAddition")>
+    <InlineData("Word Problems - Subtraction", "WordProblems.ProblemsSubtraction")>
+    <InlineData("Word Problems - Multiplication", "WordProblems.ProblemsMultiplication")>
+    <InlineData("Word Problems - Division", "WordProblems.ProblemsDivision")>
     <InlineData("Simple Interest", "ConsumerMath.SimpleInterest")>
     <InlineData("Compound Interest", "ConsumerMath.CompoundInterest")>
+    <InlineData("Wages", "ConsumerMath.Wages")>
+    <InlineData("Shopping Problems", "Money.ShoppingProblems")>
     <InlineData("Measuring Rectangles", "Geometry.MeasuringRectangles")>
     <InlineData("Pythagorean Theorem", "Geometry.Pythagorean.PythagoreanTheorem")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
@@ -141,6 +147,117 @@ Public Class ExerciseFamiliesEndTests
             Assert.Equal(added.ValueSets(3).Rate & "%", added.ValueSets(3).Solution)
         Finally
             workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A division problem's dividend is its divisor times its quotient, even when the quotient's
+    ''' minimum is above its maximum.
+    ''' </summary>
+    <Fact>
+    Public Sub DivisionProblemsDivideExactly()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim division As WordProblems.ProblemsDivision = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Word Problems - Division"), WordProblems.ProblemsDivision)
+            division.FirstValueMin = 12
+            division.FirstValueMax = 9
+            division.NumberOfExercises = 20
+            division.ExerciseSetGenerate()
+            For Each valueSet As WordProblems.ProblemsDivisionValueSet In division.ValueSets
+                Assert.Equal(valueSet.Value2, valueSet.Value1 * valueSet.Result)
+                Assert.Equal(9, valueSet.Result)
+                Assert.NotEqual(String.Empty, valueSet.Solution)
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A subtraction problem never goes below zero, even when the subtrahends are the larger
+    ''' numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub SubtractionProblemsStayPositive()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim subtraction As WordProblems.ProblemsSubtraction = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Word Problems - Subtraction"), WordProblems.ProblemsSubtraction)
+            subtraction.FirstValueMin = 1
+            subtraction.FirstValueMax = 5
+            subtraction.SecondValueMin = 6
+            subtraction.SecondValueMax = 10
+            subtraction.NumberOfExercises = 20
+            subtraction.ExerciseSetGenerate()
+            For Each valueSet As WordProblems.ProblemsSubtractionValueSet In subtraction.ValueSets
+                Assert.Equal(valueSet.Value1 - valueSet.Value2, valueSet.Result)
+                Assert.True(valueSet.Result >= 0)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Each wages problem answers the value its template leaves out: gross pay is hours times
+    ''' rate, and the deduction comes off it.
+    ''' </summary>
+    <Fact>
+    Public Sub WagesAnswerTheValueTheirProblemLeavesOut()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ConsumerMath.Wages = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Wages"), ConsumerMath.Wages)
+            added.NumberOfExercises = 6
+            added.ExerciseSetGenerate()
+            Assert.Equal({0, 1, 2, 3, 4, 5}, added.ValueSets.Select(Function(v) v.SolveFor).ToArray())
+            For Each valueSet As ConsumerMath.WagesValueSet In added.ValueSets
+                Assert.DoesNotContain("<", valueSet.ProblemText)
+                Assert.DoesNotContain(valueSet.Solution, valueSet.ProblemText)
+            Next
+            Dim gross As Decimal = added.ValueSets(0).HourlyRate * added.ValueSets(0).HoursWorked
+            Assert.Equal(FormatCurrency(gross, 2), added.ValueSets(0).Solution)
+            Dim net As ConsumerMath.WagesValueSet = added.ValueSets(1)
+            Assert.Equal(FormatCurrency(net.HourlyRate * net.HoursWorked * (1 - net.DeductionRate / 100), 2), net.Solution)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Counting Money shows units of the current currency collection file, only active ones, and
+    ''' its answer is their total; the saved document opens with the same coins.
+    ''' </summary>
+    <Fact>
+    Public Sub CountingMoneyCountsTheActiveUnitsOfTheCurrencyCollection()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act13b-currency.xml")
+        Dim units As New MyCollections.TCollection(Of Money.CurrencyUnit)
+        For Each value As Decimal In {0.05D, 0.25D, 1D}
+            Dim unit As New Money.CurrencyUnit With {.Value = value, .IsActive = value <> 1D}
+            units.Add(unit)
+        Next
+        Using writer As New XmlTextWriter(filePath, Text.Encoding.UTF8)
+            units.WriteXml(writer, "CurrencyUnits")
+        End Using
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim previous As String = FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath
+        Try
+            FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath = filePath
+            Dim added As Money.CountingMoney = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Counting Money"), Money.CountingMoney)
+            Assert.True(added.Items.Count > 0)
+            Dim document As New XmlDocument()
+            document.LoadXml(ExerciseFamiliesTests.Written(added))
+            For Each valueSet As XmlNode In document.SelectNodes("//*[local-name()='valueSet']")
+                Dim values As List(Of Decimal) = valueSet.SelectNodes(".//*[local-name()='Value']").Cast(Of XmlNode)().Select(Function(v) CDec(v.InnerText)).ToList()
+                Assert.InRange(values.Count, added.MinUnits, added.MaxUnits)
+                Assert.DoesNotContain(1D, values)
+                Assert.Equal("$" & values.Sum().ToString("N2"), valueSet.Attributes("solution").Value)
+            Next
+            Dim saved As String = ExerciseFamiliesTests.Written(added)
+            Assert.Equal(saved, ExerciseFamiliesTests.Written(ExerciseFamiliesTests.ReadBack(added, saved)))
+        Finally
+            FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath = previous
+            workspace.Dispose()
+            File.Delete(filePath)
         End Try
     End Sub
 
