@@ -339,10 +339,10 @@ Public Class MultiplicationXWholeNumbers : Inherits DocData.ExerciseSet
         Dim selected = Utilities.GetRandomInteger(0, arrayRounding.Count)
 
         Select Case CInt(arrayRounding.Item(selected))
-            Case 1 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -2))
-            Case 2 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -3))
-            Case 3 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -4))
-            Case 4 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -5))
+            Case 1 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -1))
+            Case 2 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -2))
+            Case 3 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -3))
+            Case 4 : value1 = Convert.ToInt32(Utilities.RoundMidPointAwayFromZero(CDec(value), -4))
         End Select
 
         GetRoundedValue = value1

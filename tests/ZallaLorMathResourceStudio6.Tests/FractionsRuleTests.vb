@@ -1,0 +1,152 @@
+Imports System.Windows.Forms
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.Fractions
+
+''' <summary>
+''' The rules the fraction, percent and ratio activities keep when they make exercises (issue 10).
+''' </summary>
+Public Class FractionsRuleTests
+
+    Public Sub New()
+        NumberFactsRuleTests.StartWorkspace()
+    End Sub
+
+    ''' <summary>The value as an improper fraction {numerator, denominator}; a whole number has denominator 1.</summary>
+    Private Shared Function Improper(f As Fraction) As Long()
+        Dim d As Long = If(f.Denominator = 0, 1, f.Denominator)
+        Return {f.CardinalNumber * d + f.Numerator, d}
+    End Function
+
+    ''' <summary>The answer has the value n/d and is a mixed number in lowest terms.</summary>
+    Private Shared Sub AssertAnswer(answer As Fraction, n As Long, d As Long)
+        Dim a As Long() = Improper(answer)
+        Assert.Equal(n * a(1), a(0) * d)
+        If answer.Numerator <> 0 Then
+            Assert.InRange(answer.Numerator, 1, answer.Denominator - 1)
+            Assert.Equal(0, CInt(Enumerable.Range(2, answer.Denominator).Count(Function(k) answer.Numerator Mod k = 0 AndAlso answer.Denominator Mod k = 0)))
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub DivisionWithWholeNumbersKeepsItsRangesAndOrderAndDivides()
+        Dim division As New DivisionWholeNumbers With {.NumberOfExercises = 20, .Task = TaskEnumeration.FractionsByWholeNumbers,
+            .Denominators = "5|8", .RangeLow = 2, .RangeHigh = 4}
+        division.ExerciseSetGenerate()
+        Assert.Equal(20, division.Items.Count)
+        For Each vs As DivisionWholeNumbersValueSet In division.ValueSets
+            Assert.Contains(vs.Fraction1.Denominator, {5, 8})
+            Assert.InRange(vs.Fraction1.Numerator, 1, vs.Fraction1.Denominator - 1)
+            Assert.Equal(0, vs.Fraction2.Numerator)
+            Assert.InRange(vs.Fraction2.CardinalNumber, 2, 4)
+            AssertAnswer(vs.Solution, vs.Fraction1.Numerator, vs.Fraction1.Denominator * vs.Fraction2.CardinalNumber)
+        Next
+        division.Task = TaskEnumeration.WholeNumbersByFractions
+        division.ExerciseSetGenerate()
+        For Each vs As DivisionWholeNumbersValueSet In division.ValueSets
+            Assert.Equal(0, vs.Fraction1.Numerator)
+            AssertAnswer(vs.Solution, vs.Fraction1.CardinalNumber * vs.Fraction2.Denominator, vs.Fraction2.Numerator)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MixedOperationsSubtractTheSmallerNumberAndDefaultToAddition()
+        Dim mixed As New MixedOperations With {.NumberOfExercises = 20, .Operations = OperationEnumerations.Subtraction,
+            .Denominators = "3|4|6", .RangeLow = 1, .RangeHigh = 5}
+        mixed.ExerciseSetGenerate()
+        For Each vs As MixedOperationsValueSet In mixed.ValueSets
+            Assert.Equal("subtraction", vs.Operation)
+            Assert.Equal(vs.Fraction1.Denominator, vs.Fraction2.Denominator)
+            Dim a As Long() = Improper(vs.Fraction1), b As Long() = Improper(vs.Fraction2)
+            Assert.True(a(0) * b(1) > b(0) * a(1))
+            AssertAnswer(vs.Solution, a(0) * b(1) - b(0) * a(1), a(1) * b(1))
+        Next
+        mixed.Operations = OperationEnumerations.Multiplication Or OperationEnumerations.Division
+        mixed.CommonDenominators = False
+        mixed.ExerciseSetGenerate()
+        For Each vs As MixedOperationsValueSet In mixed.ValueSets
+            Dim a As Long() = Improper(vs.Fraction1), b As Long() = Improper(vs.Fraction2)
+            If vs.Operation = "multiplication" Then AssertAnswer(vs.Solution, a(0) * b(0), a(1) * b(1)) Else AssertAnswer(vs.Solution, a(0) * b(1), a(1) * b(0))
+        Next
+        mixed.Operations = 0
+        mixed.ExerciseSetGenerate()
+        Assert.All(mixed.ValueSets, Sub(vs) Assert.Equal("addition", vs.Operation))
+    End Sub
+
+    <Fact>
+    Public Sub MultiplicationWithWholeNumbersRoundsAndLeavesNoRemainders()
+        Dim multiplication As New MultiplicationXWholeNumbers With {.NumberOfExercises = 20, .Denominators = "3|4",
+            .RangeLow = 10, .RangeHigh = 94, .Rounding = RoundingEnumerations.Tens}
+        multiplication.ExerciseSetGenerate()
+        For Each vs As MultiplicationXWholeNumbersValueSet In multiplication.ValueSets
+            Assert.Equal(0, vs.Task)
+            Assert.Equal(0, vs.Fraction2.CardinalNumber Mod 10)
+            Assert.InRange(vs.Fraction2.CardinalNumber, 10, 90)
+            AssertAnswer(vs.Solution, vs.Fraction1.Numerator * vs.Fraction2.CardinalNumber, vs.Fraction1.Denominator)
+        Next
+        multiplication.NoRemainders = True
+        multiplication.Task = MultiplicationTaskEnumeration.WholeNumbersXFractions
+        multiplication.ExerciseSetGenerate()
+        For Each vs As MultiplicationXWholeNumbersValueSet In multiplication.ValueSets
+            Assert.Equal(1, vs.Task)
+            Assert.Equal(0, vs.Solution.Numerator)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ComparingFractionsAnswersWithTheSignOfTheirValues()
+        Dim comparing As New ComparingFractions With {.NumberOfExercises = 30, .IncludeOptions = CType(15, IncludeEnumerations)}
+        comparing.ExerciseSetGenerate()
+        For Each exercise As ComparingFractionsExercise In comparing.Items
+            Dim a As Long() = Improper(exercise.FractionValueGroup.Fractions(0)), b As Long() = Improper(exercise.FractionValueGroup.Fractions(1))
+            Assert.Equal({"<", "=", ">"}(Math.Sign(a(0) * b(1) - b(0) * a(1)) + 1), exercise.AcquireFormattedSolution())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FractionGridsGiveLowestTermsOnlyWhenAsked()
+        Dim grids As New FractionGrids With {.NumberOfExercises = 20, .Denominators = "100"}
+        grids.ExerciseSetGenerate()
+        For Each vs As FractionGridsValueSet In grids.ValueSets
+            AssertAnswer(vs.Fraction, vs.Fraction.Numerator, vs.Fraction.Denominator)
+            Assert.Equal(vs.Fraction.ToString(), vs.AcquireFormattedSolution())
+        Next
+        grids.LowestTerms = False
+        grids.ExerciseSetGenerate()
+        Assert.All(grids.ValueSets, Sub(vs) Assert.Equal(100, vs.Fraction.Denominator))
+    End Sub
+
+    <Fact>
+    Public Sub TooFewDistinctExercisesAreFilledWithCountedDuplicates()
+        Dim division As New DivisionWholeNumbers With {.NumberOfExercises = 3, .Denominators = "2", .RangeLow = 7, .RangeHigh = 3}
+        division.GenerateNewData()
+        Assert.Equal(3, division.ValueSets.Count)
+        Assert.Equal(2, division.DuplicateCount)
+        For Each vs As DivisionWholeNumbersValueSet In division.ValueSets
+            vs.CalculateSolution()
+            Assert.Equal("6", vs.AcquireFormattedSolution())
+        Next
+    End Sub
+
+    ''' <summary>What the answer key shows after a document is opened comes from what was written.</summary>
+    <Fact>
+    Public Sub AnswersReadBackAsWritten()
+        Dim rectangle As New FractionRectanglesValueSet With {.Fraction = New Fraction(2, 6, 0), .LowestTerms = True}
+        Dim percent As New PercentBasicValueSet With {.NumericValue = 46, .Percent = 20}
+        percent.CalculateSolution()
+        Dim readRectangle As New FractionRectanglesValueSet, readPercent As New PercentBasicValueSet
+        readRectangle.ReadXml(RoundTrip(AddressOf rectangle.WriteXml))
+        readPercent.ReadXml(RoundTrip(AddressOf percent.WriteXml))
+        Assert.Equal("1/3", readRectangle.AcquireFormattedSolution())
+        Assert.Equal(9.2, readPercent.Solution, 6)
+    End Sub
+
+    Private Shared Function RoundTrip(write As Func(Of XmlTextWriter, XmlTextWriter)) As Xml.XPath.XPathNodeIterator
+        Dim sw As New StringWriter()
+        write(New XmlTextWriter(sw)).Flush()
+        Dim iterator = New Xml.XPath.XPathDocument(New StringReader(sw.ToString())).CreateNavigator().SelectChildren(Xml.XPath.XPathNodeType.Element)
+        iterator.MoveNext()
+        Return iterator.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
+    End Function
+
+End Class
