@@ -43,6 +43,13 @@ Public Class ExerciseFamiliesTests
     <InlineData("Greatest Common Factor", "Numeration.GreatestCommonFactor")>
     <InlineData("Lowest Common Multiple", "Numeration.LowestCommonMultiple")>
     <InlineData("Match-Up", "BasicNumberOperations.MatchUp")>
+    <InlineData("Pre-Algebra Equations (One Side)", "Algebra.PreAlgebraEquations1Side")>
+    <InlineData("Counting Tables", "CountingTable")>
+    <InlineData("Make a Sum", "MakeSum")>
+    <InlineData("Basic Addition with Regrouping", "BasicAdditionRegrouping")>
+    <InlineData("Mixed Numbers and Improper Fractions", "Fractions.MixedToImproper")>
+    <InlineData("Number Patterns", "NumberPatterns")>
+    <InlineData("Custom Questions", "CustomQuestions.Custom1")>
     <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
@@ -92,6 +99,56 @@ Public Class ExerciseFamiliesTests
                 For column As Integer = 1 To table.Columns - 1
                     Assert.Equal(table.Cells(column).Value - table.Cells(row * table.Columns).Value, table.Cells(row * table.Columns + column).Value)
                 Next
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Ones set to regroup and tens set not to: every sum carries from the ones and not from the tens.</summary>
+    <Fact>
+    Public Sub RegroupingFollowsTheColumnSettings()
+        NumberFactsRuleTests.StartWorkspace().Dispose()
+        Dim regrouping As New BasicAdditionRegrouping
+        regrouping.Regrouping.Regrouping1 = Enumerations.RegroupingEnumeration.Yes
+        regrouping.Regrouping.Regrouping10 = Enumerations.RegroupingEnumeration.No
+        For Each pair As Long() In {New Long() {21, 13}, New Long() {99, 99}, New Long() {10, 10}, New Long() {45, 50}}
+            Dim values() As Long = regrouping.SetRegrouping(pair(0), pair(1))
+            Assert.True(values(0) Mod 10 + values(1) Mod 10 >= 10)
+            Assert.True((values(0) \ 10) Mod 10 + (values(1) \ 10) Mod 10 + 1 <= 9)
+        Next
+    End Sub
+
+    ''' <summary>Each match-up answer sits on its own row, and division answers come out whole.</summary>
+    <Fact>
+    Public Sub MatchUpAnswersTakeDistinctRowsAndDivideEvenly()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim matchUp As BasicNumberOperations.MatchUp = CType(AddFromMenu(workspace, "Match-Up"), BasicNumberOperations.MatchUp)
+            matchUp.Operations = Enumerations.OperationEnumerations.Division
+            matchUp.GenerateNewData()
+            For Each valueSet As BasicNumberOperations.MatchUpValueSet In matchUp.ValueSets
+                Dim rows = valueSet.OperationValuesCollection.Select(Function(values) values.MatchIndex).ToList()
+                Assert.Equal(rows.Count, rows.Distinct().Count())
+                For Each values As BasicNumberOperations.OperationValues In valueSet.OperationValuesCollection
+                    Assert.Equal(values.Value1, values.Solution * values.Value2)
+                Next
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>The answer to a number pattern is the term after the last one shown.</summary>
+    <Fact>
+    Public Sub NumberPatternAnswerIsTheNextTerm()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim patterns As NumberPatterns = CType(AddFromMenu(workspace, "Number Patterns"), NumberPatterns)
+            For Each valueSet As NumberPatternsValueSet In patterns.ValueSets
+                Dim terms() As Integer = valueSet.Pattern.TrimEnd(","c).Split(","c).Select(Function(term) Integer.Parse(term.Trim(), Globalization.NumberStyles.AllowThousands)).ToArray()
+                Assert.Equal(patterns.NumberOfTerms, terms.Length)
+                Assert.Equal(terms(terms.Length - 1) * 2 - terms(terms.Length - 2), Integer.Parse(valueSet.Solution, Globalization.NumberStyles.AllowThousands))
             Next
         Finally
             workspace.Dispose()
