@@ -141,6 +141,44 @@ Public Class FractionsRuleTests
         Assert.Equal(9.2, readPercent.Solution, 6)
     End Sub
 
+    ''' <summary>
+    ''' Runs EditItem on the first exercise while a timer types the values into the editor's boxes
+    ''' (in the order they sit in its group box) and presses OK, as a person would.
+    ''' </summary>
+    Private Shared Function EditFirst(exerciseSet As DocData.ExerciseSet, values As String()) As Boolean
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim editor As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                   If editor Is Nothing Then Exit Sub
+                                   timer.Stop()
+                                   Dim boxes As List(Of TextBox) = editor.Controls.OfType(Of GroupBox)().First().Controls.OfType(Of TextBox)().ToList()
+                                   For i As Integer = 0 To values.Length - 1
+                                       boxes(i).Text = values(i)
+                                   Next
+                                   CType(editor.AcceptButton, Button).PerformClick()
+                               End Sub
+        timer.Start()
+        Try
+            Return exerciseSet.EditItem(exerciseSet.Items(0))
+        Finally
+            timer.Dispose()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub EditingAnExerciseChangesItsNumbersAndAnswer()
+        Dim division As New DivisionWholeNumbers With {.NumberOfExercises = 4, .Task = TaskEnumeration.FractionsByWholeNumbers}
+        division.ExerciseSetGenerate()
+        Assert.True(EditFirst(division, {"2", "4", "3"}))
+        Assert.Equal("3/8", CType(division.Items(0), Items.Exercise).AcquireFormattedSolution())
+        Assert.Equal(2, division.ValueSets(0).Fraction2.CardinalNumber)
+
+        Dim mixed As New MixedOperations With {.NumberOfExercises = 4}
+        mixed.ExerciseSetGenerate()
+        Assert.True(EditFirst(mixed, {"1", "1", "2", "2", "1", "4"}))
+        Assert.Equal("3 3/4", CType(mixed.Items(0), Items.Exercise).AcquireFormattedSolution())
+    End Sub
+
     Private Shared Function RoundTrip(write As Func(Of XmlTextWriter, XmlTextWriter)) As Xml.XPath.XPathNodeIterator
         Dim sw As New StringWriter()
         write(New XmlTextWriter(sw)).Flush()
