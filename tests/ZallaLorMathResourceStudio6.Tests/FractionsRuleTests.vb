@@ -177,6 +177,11 @@ Public Class FractionsRuleTests
         mixed.ExerciseSetGenerate()
         Assert.True(EditFirst(mixed, {"1", "1", "2", "2", "1", "4"}))
         Assert.Equal("3 3/4", CType(mixed.Items(0), Items.Exercise).AcquireFormattedSolution())
+
+        Dim comparing As New ComparingFractions With {.NumberOfExercises = 4}
+        comparing.ExerciseSetGenerate()
+        Assert.True(EditFirst(comparing, {"", "1", "2", "", "2", "3"}))
+        Assert.Equal("<", CType(comparing.Items(0), Items.Exercise).AcquireFormattedSolution())
     End Sub
 
     Private Shared Function RoundTrip(write As Func(Of XmlTextWriter, XmlTextWriter)) As Xml.XPath.XPathNodeIterator
