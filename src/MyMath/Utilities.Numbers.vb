@@ -330,10 +330,10 @@ Namespace MyMath
         <Runtime.CompilerServices.Extension()>
         Public Function DecimalStringToInvariantDecimal(ByVal value As String) As Decimal
             Dim result As Decimal
-            If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then
+            If Not Decimal.TryParse(value, Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowLeadingSign, Globalization.CultureInfo.InvariantCulture, result) Then
                 ' The second try treats a single comma as the decimal point, so "2,5" gives 2.5.
                 Dim invariantValue As String = EnsureInvariantDecimalString(value)
-                If Not Decimal.TryParse(invariantValue, Globalization.NumberStyles.AllowDecimalPoint, Globalization.CultureInfo.InvariantCulture, result) Then result = Decimal.One
+                If Not Decimal.TryParse(invariantValue, Globalization.NumberStyles.AllowDecimalPoint Or Globalization.NumberStyles.AllowLeadingSign, Globalization.CultureInfo.InvariantCulture, result) Then result = Decimal.One
             End If
             Return result
         End Function

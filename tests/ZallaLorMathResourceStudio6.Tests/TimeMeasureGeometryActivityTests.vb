@@ -1,0 +1,70 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DevComponents.DotNetBar
+Imports ZallaLor.MathResourceStudio6
+Imports ZallaLor.MathResourceStudio6.DocData
+
+''' <summary>
+''' Time, measurement, money and geometry activities, as a user takes them: chosen from the
+''' Activities menu, saved and opened again.
+''' </summary>
+Public Class TimeMeasureGeometryActivityTests
+
+    Friend Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
+        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
+        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
+    End Function
+
+    ''' <summary>The Sections part of the document as the view saves it.</summary>
+    Friend Shared Function SavedSections(view As UDocumentView, filePath As String) As String
+        Using stream As FileStream = File.Create(filePath)
+            Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+        End Using
+        Dim text As String = File.ReadAllText(filePath)
+        Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
+    End Function
+
+    Friend Shared Function AddActivity(workspace As FormWorkspace, listName As String) As ExerciseSet
+        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
+        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
+        Application.DoEvents()
+        Return CType(SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
+    End Function
+
+    <Theory>
+    <InlineData("Telling Time", "TellingTime")>
+    <InlineData("Time Passages", "TimePassages")>
+    <InlineData("Time Conversions", "TimeConversions")>
+    <InlineData("Metric Weights and Measures", "MetricMeasure")>
+    <InlineData("US Weights and Measures", "USMeasure")>
+    <InlineData("Temperature Conversion", "Measurement.TemperatureConversion")>
+    <InlineData("Reading Thermometers", "Measurement.ReadingThermometers")>
+    <InlineData("Money in Words", "Money.MoneyInWords")>
+    <InlineData("Angles", "Angles")>
+    <InlineData("Circles", "Circles")>
+    <InlineData("Volume Cubes", "Geometry.Cubes")>
+    <InlineData("Perimeter and Area", "Geometry.PerimeterArea")>
+    <InlineData("Polygons", "Geometry.Polygons")>
+    Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act11-" & elementName & ".mrd")
+        Try
+            Dim added As ExerciseSet = AddActivity(workspace, listName)
+            Dim view As UDocumentView = SelectedView(workspace)
+            Assert.Equal(elementName, added.ElementName)
+            Assert.True(added.Items.Count > 0)
+            Dim saved As String = SavedSections(view, filePath)
+
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Dim opened As UDocumentView = SelectedView(workspace)
+            Assert.NotSame(view, opened)
+            Assert.Equal(added.Items.Count, opened.DocumentData.Sections(0).DataElements(0).Items.Count)
+            Assert.Equal(saved, SavedSections(opened, filePath))
+        Finally
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
+End Class
