@@ -112,7 +112,8 @@ Public MustInherit Class ShapeQuadrilateral
 
     ''' <summary>
     ''' Base label inside the bottom edge, top label inside the top edge, side labels outside the
-    ''' middles of the slanted edges and the height label beside the dashed height.
+    ''' middles of the slanted edges and the height label beside the dashed height, which drops from
+    ''' the top left corner.
     ''' </summary>
     Public Overrides Sub SetLocationLeft(ByVal left As Integer)
         Me.Left = left
@@ -120,7 +121,7 @@ Public MustInherit Class ShapeQuadrilateral
         _labelTop.SetHorizontalLeft(left + (_corners(1).X + _corners(2).X) \ 2 - _labelTop.Width \ 2)
         _labelSide1.SetHorizontalLeft(left + (_corners(0).X + _corners(1).X) \ 2 - _labelSide1.Width)
         _labelSide2.SetHorizontalLeft(left + (_corners(2).X + _corners(3).X) \ 2 + 4)
-        _labelHeight.SetHorizontalLeft(left + _corners(2).X + 2)
+        _labelHeight.SetHorizontalLeft(left + _corners(1).X + 2)
     End Sub
 
     Public Overrides Sub SetLocationTop(ByVal top As Integer)
@@ -172,7 +173,7 @@ Public MustInherit Class ShapeQuadrilateral
         If IsAreaTask AndAlso ShowHeightForArea Then
             Using dashPen As New Pen(LineColor, 1.0F * zoom)
                 dashPen.DashStyle = Drawing2D.DashStyle.Dash
-                graphics.DrawLine(dashPen, points(2).X, points(2).Y, points(2).X, points(3).Y)
+                graphics.DrawLine(dashPen, points(1).X, points(1).Y, points(1).X, points(0).Y)
             End Using
             _labelHeight.Draw(graphics, offsetLeft, offsetTop, zoom, myStringFormat, drawKey, toPrinter)
         End If
