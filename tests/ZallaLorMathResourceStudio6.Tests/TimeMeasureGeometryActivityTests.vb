@@ -31,6 +31,24 @@ Public Class TimeMeasureGeometryActivityTests
         Return CType(SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
     End Function
 
+    ''' <summary>
+    ''' Closes every message box the program shows while the test runs (the notice of repeated
+    ''' exercises, for one), so none is left waiting.
+    ''' </summary>
+    Friend Shared Function CloseMessageBoxes(shown As List(Of String)) As Timer
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If form.GetType().Name.Contains("MessageBox") Then
+                                            shown.Add(String.Join(" ", form.Controls.Cast(Of Control)().Select(Function(c) c.Text)) & form.Text)
+                                            form.Close()
+                                        End If
+                                    Next
+                                End Sub
+        closer.Start()
+        Return closer
+    End Function
+
     <Theory>
     <InlineData("Telling Time", "TellingTime")>
     <InlineData("Time Passages", "TimePassages")>
@@ -47,6 +65,7 @@ Public Class TimeMeasureGeometryActivityTests
     <InlineData("Polygons", "Geometry.Polygons")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim closer As Timer = CloseMessageBoxes(New List(Of String))
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "act11-" & elementName & ".mrd")
         Try
             Dim added As ExerciseSet = AddActivity(workspace, listName)
@@ -62,6 +81,7 @@ Public Class TimeMeasureGeometryActivityTests
             Assert.Equal(added.Items.Count, opened.DocumentData.Sections(0).DataElements(0).Items.Count)
             Assert.Equal(saved, SavedSections(opened, filePath))
         Finally
+            closer.Dispose()
             workspace.Dispose()
             File.Delete(filePath)
         End Try
