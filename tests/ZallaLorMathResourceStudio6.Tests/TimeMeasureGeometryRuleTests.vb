@@ -80,6 +80,19 @@ Public Class TimeMeasureGeometryRuleTests
     End Sub
 
     <Fact>
+    Public Sub MetricConversionGoesEitherWayRoundedToHundredths()
+        Dim valueSet As New MetricConversion.MetricConversionValueSet With {.ValueConvert = 5, .UnitMetric = "kilometers", .UnitUS = "miles"}
+        valueSet.CalculateSolution()
+        Assert.Equal("5 kilometers", valueSet.FormattedQuestion)
+        Assert.Equal("3.11", valueSet.FormattedSolution)
+
+        valueSet = New MetricConversion.MetricConversionValueSet With {.ValueConvert = 2, .UnitMetric = "grams", .UnitUS = "pounds", .ConversionDirection = 1}
+        valueSet.CalculateSolution()
+        Assert.Equal("2 pounds", valueSet.FormattedQuestion)
+        Assert.Equal("907.18", valueSet.FormattedSolution)
+    End Sub
+
+    <Fact>
     Public Sub MoneyInWordsSaysTheAmountWithTheChosenConjunctions()
         Dim valueSet As New MoneyInWordsValueSet With {.Number = 1234.05D, .Currency = MoneyInWordsCurrencyEnumeration.Dollar, .ConjunctionDecimals = True}
         valueSet.CalculateSolution()
