@@ -87,4 +87,30 @@ Public Class TimeMeasureGeometryActivityTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Edit on one money exercise takes the new amount from its editor and changes that exercise's
+    ''' answer.
+    ''' </summary>
+    <Fact>
+    Public Sub EditingAMoneyExerciseChangesItsAnswer()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As Money.MoneyInWordsEditor In Application.OpenForms.OfType(Of Money.MoneyInWordsEditor)().ToList()
+                                            editor.Controls.Find("TextBox1", True)(0).Text = "12.5"
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
+            Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
+            editorFill.Start()
+            Assert.True(added.EditItem(exercise))
+            Assert.Equal("twelve dollars fifty cents", exercise.AcquireFormattedSolution())
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
