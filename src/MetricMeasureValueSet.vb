@@ -152,9 +152,10 @@ Public Class MetricMeasureValueSet : Implements ICloneable
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim copy As MetricMeasureValueSet
-        ' Shallow copy: if MetricMeasuresUnit is a class, the copy shares both unit objects
-        ' with this instance.
+        ' The units are copied too, so editing the copy leaves this instance as it is.
         copy = CType(MemberwiseClone(), MetricMeasureValueSet)
+        copy._originalUnit = New MetricMeasuresUnit With {.Name = OriginalUnit.Name, .Abbreviation = OriginalUnit.Abbreviation, .Checked = OriginalUnit.Checked, .Level = OriginalUnit.Level, .Value = OriginalUnit.Value}
+        copy._convertedUnit = New MetricMeasuresUnit With {.Name = ConvertedUnit.Name, .Abbreviation = ConvertedUnit.Abbreviation, .Checked = ConvertedUnit.Checked, .Level = ConvertedUnit.Level, .Value = ConvertedUnit.Value}
         Return copy
     End Function
 End Class
