@@ -22,6 +22,9 @@ Public Class TimeConversionSelector
         Dim ff As Font = SystemFonts.MessageBoxFont
         Font = New Font(ff.Name, 9, ff.Style)
 
+        CheckedListBoxPairs.Name = "CheckedListBoxPairs"
+        ButtonOk.Name = "ButtonOk"
+        ButtonCancel.Name = "ButtonCancel"
         CheckedListBoxPairs.SetBounds(12, 12, 236, 360)
         CheckedListBoxPairs.CheckOnClick = True
         ButtonOk.SetBounds(68, 382, 87, 27)

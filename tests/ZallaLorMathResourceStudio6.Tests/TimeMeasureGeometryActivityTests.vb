@@ -113,4 +113,32 @@ Public Class TimeMeasureGeometryActivityTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The time conversions chosen in the selector are the only ones the new exercises use.
+    ''' </summary>
+    <Fact>
+    Public Sub ChosenTimeConversionsAreTheOnesGenerated()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim choose As New Timer With {.Interval = 200}
+        AddHandler choose.Tick, Sub()
+                                    For Each selector As TimeConversionSelector In Application.OpenForms.OfType(Of TimeConversionSelector)().ToList()
+                                        Dim pairs As CheckedListBox = CType(selector.Controls.Find("CheckedListBoxPairs", True)(0), CheckedListBox)
+                                        For i As Integer = 0 To pairs.Items.Count - 1
+                                            pairs.SetItemChecked(i, CStr(pairs.Items(i)) = "Days to Weeks")
+                                        Next
+                                        CType(selector.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                    Next
+                                End Sub
+        Try
+            Dim added As TimeConversions = CType(AddActivity(workspace, "Time Conversions"), TimeConversions)
+            choose.Start()
+            Assert.True(added.EditElement1())
+            Assert.Equal({"Days to Weeks"}, added.TimeConversionUnits.Cast(Of TimeConversionUnit)().Select(Function(u) u.Name).ToArray())
+            Assert.All(added.ValueSets.Cast(Of TimeConversionValueSet)(), Sub(v) Assert.Equal("Days to Weeks", v.UnitPairName))
+        Finally
+            choose.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
