@@ -138,4 +138,20 @@ Public Class TimeMeasureGeometryRuleTests
         Assert.Equal("72", trapezoid.AcquireArea().CardinalNumber.Text)
     End Sub
 
+    <Fact>
+    Public Sub PolygonsUseEveryActiveShapeOnceBeforeRepeatingAndKeepTheirExercisesWithNoShapeChosen()
+        Dim activity As New Polygons With {.NumberOfExercises = 20}
+        activity.GenerateNewData()
+        Dim names As String() = activity.ValueSets.Cast(Of PolygonsValueSet)().Select(Function(v) v.Name).ToArray()
+        Dim active As Integer = activity.PolygonItems.Cast(Of PolygonItem)().Count(Function(p) p.Active)
+        Assert.Equal(active, names.Take(active).Distinct().Count())
+        Assert.Equal(20 - active, activity.DuplicateCount)
+
+        For Each item As PolygonItem In activity.PolygonItems
+            item.Active = False
+        Next
+        activity.GenerateNewData()
+        Assert.Equal(names, activity.ValueSets.Cast(Of PolygonsValueSet)().Select(Function(v) v.Name).ToArray())
+    End Sub
+
 End Class
