@@ -100,7 +100,7 @@ Partial Class FormPrintDialog
         '
         'NumericUpDownDocumentCopies
         '
-        Me.NumericUpDownDocumentCopies.Location = New System.Drawing.Point(130, 115)
+        Me.NumericUpDownDocumentCopies.Location = New System.Drawing.Point(160, 115)
         Me.NumericUpDownDocumentCopies.Maximum = New Decimal(New Integer() {999, 0, 0, 0})
         Me.NumericUpDownDocumentCopies.Name = "NumericUpDownDocumentCopies"
         Me.NumericUpDownDocumentCopies.Size = New System.Drawing.Size(60, 23)
@@ -116,7 +116,7 @@ Partial Class FormPrintDialog
         '
         'NumericUpDownAnswerKeyCopies
         '
-        Me.NumericUpDownAnswerKeyCopies.Location = New System.Drawing.Point(130, 147)
+        Me.NumericUpDownAnswerKeyCopies.Location = New System.Drawing.Point(160, 147)
         Me.NumericUpDownAnswerKeyCopies.Maximum = New Decimal(New Integer() {999, 0, 0, 0})
         Me.NumericUpDownAnswerKeyCopies.Name = "NumericUpDownAnswerKeyCopies"
         Me.NumericUpDownAnswerKeyCopies.Size = New System.Drawing.Size(60, 23)

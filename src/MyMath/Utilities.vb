@@ -714,7 +714,8 @@ Partial Module Utilities
     ''' </summary>
     Public Function DeepClone(ByVal value As Object) As Object
         ' Every caught failure in either step is swallowed. Whenever deserialization does not
-        ' complete, Nothing is returned, so callers must check for it.
+        ' complete, an ICloneable value gives its own Clone (Mono's printer and page settings
+        ' cannot be serialized) and any other value gives Nothing, so callers must check for it.
         Dim clone As Object = Nothing
         Using ms As New MemoryStream()
             Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
@@ -740,6 +741,7 @@ Partial Module Utilities
             Catch ex As OutOfMemoryException
             End Try
         End Using
+        If clone Is Nothing AndAlso TypeOf value Is ICloneable Then clone = DirectCast(value, ICloneable).Clone()
         Return clone
     End Function
 

@@ -213,4 +213,39 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Print through the print dialog (a timer presses its Print button) reaches the PDF printer
+    ''' with the document's page.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintDialogSendsTheDocumentToThePrinter()
+        Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            Run(view, "AddDesignElement", "Text Block")
+            Dim presser As New Timer With {.Interval = 1000}
+            AddHandler presser.Tick, Sub()
+                                         presser.Stop()
+                                         CType(Application.OpenForms.OfType(Of FormPrintDialog)().First().Controls("ButtonOK"), Button).PerformClick()
+                                     End Sub
+            presser.Start()
+            view.Print()
+
+            Dim printed As String() = {}
+            For wait As Integer = 1 To 60
+                printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
+                If printed.Length = 1 Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.Equal(1, printed.Length)
+            Threading.Thread.Sleep(500)
+            Assert.Equal(1, Regex.Matches(File.ReadAllText(printed(0), Text.Encoding.GetEncoding(28591)), "/Type\s*/Page[^s]").Count)
+            File.Delete(printed(0))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
