@@ -216,6 +216,8 @@ Public Class GraphsPuzzlesAlgebraTests
             equations.RangeHigh = 9
             equations.LimitNegativeSolutions = True
             equations.LimitFractionalSolutions = True
+            ' Few whole solutions fit this pattern, so repeats are likely: no message box may wait.
+            equations.BlockMessages = True
             equations.ExerciseSetGenerate()
             Dim solutions = equations.Items.Cast(Of Items.Exercise)().Select(Function(exercise) Decimal.Parse(exercise.AcquireFormattedSolution())).ToList()
             Assert.Equal(equations.NumberOfExercises, solutions.Count)
