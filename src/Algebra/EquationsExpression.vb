@@ -8,12 +8,12 @@ Imports ZallaLor.MathResourceStudio6.MyCollections
 Namespace Algebra
 
     ''' <summary>
-    ''' One expression to evaluate for a given value of the variable, such as 3 × n + 4 when n = 2.
-    ''' ParseComponents hold its parts (the variable's component holds its value); ParseValue is
-    ''' the text the parser calculates; the display shows the variable's letter, then "=" and the
-    ''' answer line, with the answer on the key.
+    ''' One expression to evaluate, such as 3 × 4 + 2, or 3 × n + 4 when n = 2. ParseComponents
+    ''' hold its parts (a variable's component holds its value); ParseValue is the text the parser
+    ''' calculates; the display shows the variable's letter, then "=" and the answer line, with the
+    ''' answer on the key.
     ''' </summary>
-    Public Class EquationsDefinedVariableExpression
+    Public Class EquationsExpression
         Implements ICloneable
 
 #Region "Properties"
@@ -265,13 +265,20 @@ Namespace Algebra
 #End Region
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim copy As EquationsDefinedVariableExpression = DirectCast(Me.MemberwiseClone(), EquationsDefinedVariableExpression)
+            Dim copy As EquationsExpression = DirectCast(Me.MemberwiseClone(), EquationsExpression)
             copy._parseComponents = DirectCast(_parseComponents.Clone(), TCollection(Of ParseComponent))
             copy._displayComponents = DirectCast(_displayComponents.Clone(), TCollection(Of DisplayComponent))
             copy._answerLabel = DirectCast(_answerLabel.Clone(), XLabel)
             Return copy
         End Function
 
+    End Class
+
+    ''' <summary>
+    ''' The expression of Equations - Defined Variable: an EquationsExpression holding the variable.
+    ''' </summary>
+    Public Class EquationsDefinedVariableExpression
+        Inherits EquationsExpression
     End Class
 
 End Namespace
