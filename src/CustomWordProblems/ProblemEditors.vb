@@ -96,7 +96,8 @@ End Class
 ''' <summary>
 ''' Edits the problem templates: the list on the left (checked = active), and for the selected one
 ''' its question template, formula and answer template. Check shows the template filled with
-''' names, objects and numbers. ProblemTemplates is the edited collection.
+''' names, objects and numbers; Number and Answer put in a number tag or an answer tag chosen in
+''' their editors. ProblemTemplates is the edited collection.
 ''' </summary>
 Public Class WordProblemsTemplateEditor
     Inherits Form
@@ -114,6 +115,8 @@ Public Class WordProblemsTemplateEditor
     Friend WithEvents ButtonAdd As New Button With {.Text = "&Add", .Location = New Point(12, 320), .Size = New Size(70, 26)}
     Friend WithEvents ButtonRemove As New Button With {.Text = "&Remove", .Location = New Point(88, 320), .Size = New Size(70, 26)}
     Friend WithEvents ButtonCheck As New Button With {.Text = "C&heck", .Location = New Point(244, 284), .Size = New Size(80, 26)}
+    Friend WithEvents ButtonNumber As New Button With {.Text = "&Number...", .Location = New Point(332, 284), .Size = New Size(80, 26)}
+    Friend WithEvents ButtonAnswer As New Button With {.Text = "A&nswer...", .Location = New Point(420, 284), .Size = New Size(80, 26)}
 
     Public Sub New(ByVal templates As TCollection(Of WordProblemTemplate), ByVal numberFormat As NumberFormatType, ByVal names As TCollection(Of ProblemName), ByVal objects As TCollection(Of ProblemObject))
         _templates = templates
@@ -123,7 +126,7 @@ Public Class WordProblemsTemplateEditor
         Text = "Problem Templates"
         ClientSize = New Size(590, 390)
         StartPosition = FormStartPosition.CenterParent
-        Controls.AddRange(New Control() {ListTemplates, TextBoxQuestion, TextBoxFormula, TextBoxAnswer, ButtonAdd, ButtonRemove, ButtonCheck,
+        Controls.AddRange(New Control() {ListTemplates, TextBoxQuestion, TextBoxFormula, TextBoxAnswer, ButtonAdd, ButtonRemove, ButtonCheck, ButtonNumber, ButtonAnswer,
             New Label With {.Text = "Question template", .Location = New Point(244, 12), .AutoSize = True},
             New Label With {.Text = "Formula", .Location = New Point(244, 186), .AutoSize = True},
             New Label With {.Text = "Answer template", .Location = New Point(244, 232), .AutoSize = True}})
@@ -197,6 +200,34 @@ Public Class WordProblemsTemplateEditor
             checker.FormulaText = Selected.Formula
             checker.AnswerText = Selected.AnswerTemplate
             checker.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Puts a number tag with the range chosen in the number editor, "&lt;num2(3:15)&gt;", at
+    ''' the cursor of the question; its number is the next one the question does not use.
+    ''' </summary>
+    Private Sub ButtonNumber_Click(sender As Object, e As EventArgs) Handles ButtonNumber.Click
+        If Selected Is Nothing Then Exit Sub
+        Using editor As New WordProblemsNumberEditor
+            If editor.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            Dim number As Integer = 1
+            While TextBoxQuestion.Text.Contains("<num" & number)
+                number += 1
+            End While
+            TextBoxQuestion.SelectedText = "<num" & number & "(" & editor.TextBoxLowRange.Text.Trim() & ":" & editor.TextBoxHighRange.Text.Trim() & ")>"
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Puts an answer tag with the decimal places chosen in the answer editor, "&lt;ans(0:2)&gt;",
+    ''' at the cursor of the answer template.
+    ''' </summary>
+    Private Sub ButtonAnswer_Click(sender As Object, e As EventArgs) Handles ButtonAnswer.Click
+        If Selected Is Nothing Then Exit Sub
+        Using editor As New WordProblemsAnswerEditor
+            If editor.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            TextBoxAnswer.SelectedText = "<ans(" & editor.IntegerInputMinDecimals.Value & ":" & editor.IntegerInputMaxDecimals.Value & ")>"
         End Using
     End Sub
 
