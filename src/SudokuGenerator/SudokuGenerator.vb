@@ -96,7 +96,7 @@ Namespace SudokuGenerator
                 Dim r As Integer = position \ 9 + 1
                 Dim c As Integer = position Mod 9 + 1
                 grid(r, c) = 0
-                If CountSolutions(grid, 0, 2) = 1 Then
+                If CountSolutions(grid, 2) = 1 Then
                     cells(r, c).CellState = CellStateEnum.Blank
                     removed += 1
                 Else
@@ -108,23 +108,30 @@ Namespace SudokuGenerator
         End Sub
 
         ''' <summary>
-        ''' The number of solutions of grid (0 = empty cell), counting no further than limit.
+        ''' The number of solutions of grid (0 = empty cell), counting no further than limit. The
+        ''' empty cell with the fewest possible digits is tried first, which keeps sparse grids fast.
         ''' </summary>
-        Friend Shared Function CountSolutions(ByVal grid(,) As Integer, ByVal position As Integer, ByVal limit As Integer) As Integer
-            Do While position < 81 AndAlso grid(position \ 9 + 1, position Mod 9 + 1) <> 0
-                position += 1
-            Loop
-            If position = 81 Then Return 1
-            Dim r As Integer = position \ 9 + 1
-            Dim c As Integer = position Mod 9 + 1
+        Friend Shared Function CountSolutions(ByVal grid(,) As Integer, ByVal limit As Integer) As Integer
+            Dim bestRow As Integer = 0, bestColumn As Integer = 0
+            Dim bestDigits As List(Of Integer) = Nothing
+            For r As Integer = 1 To 9
+                For c As Integer = 1 To 9
+                    If grid(r, c) <> 0 Then Continue For
+                    Dim row As Integer = r, column As Integer = c
+                    Dim digits As List(Of Integer) = Enumerable.Range(1, 9).Where(Function(d) PopulateCells.CanPlace(grid, row, column, d)).ToList()
+                    If digits.Count = 0 Then Return 0
+                    If bestDigits Is Nothing OrElse digits.Count < bestDigits.Count Then
+                        bestRow = r : bestColumn = c : bestDigits = digits
+                    End If
+                Next
+            Next
+            If bestDigits Is Nothing Then Return 1
             Dim count As Integer = 0
-            For digit As Integer = 1 To 9
-                If PopulateCells.CanPlace(grid, r, c, digit) Then
-                    grid(r, c) = digit
-                    count += CountSolutions(grid, position + 1, limit - count)
-                    grid(r, c) = 0
-                    If count >= limit Then Exit For
-                End If
+            For Each digit As Integer In bestDigits
+                grid(bestRow, bestColumn) = digit
+                count += CountSolutions(grid, limit - count)
+                grid(bestRow, bestColumn) = 0
+                If count >= limit Then Exit For
             Next
             Return count
         End Function

@@ -102,23 +102,26 @@ Public Class GraphsPuzzlesAlgebraTests
     End Function
 
     ''' <summary>
-    ''' The number of ways to fill the blanks (0) of a 9 x 9 grid, counting no further than 2.
+    ''' The number of ways to fill the blanks (0) of a 9 x 9 grid, counting no further than 2; the
+    ''' blank with the fewest possible digits is tried first.
     ''' </summary>
-    Private Shared Function Solutions(grid As Integer(), position As Integer) As Integer
-        If position = 81 Then Return 1
-        If grid(position) <> 0 Then Return Solutions(grid, position + 1)
+    Private Shared Function Solutions(grid As Integer()) As Integer
+        Dim best As Integer = -1
+        Dim bestDigits As Integer() = Nothing
+        For position As Integer = 0 To 80
+            If grid(position) <> 0 Then Continue For
+            Dim r As Integer = position \ 9, c As Integer = position Mod 9
+            Dim digits As Integer() = Enumerable.Range(1, 9).Where(Function(d) Enumerable.Range(0, 9).All(Function(i) grid(r * 9 + i) <> d AndAlso
+                grid(i * 9 + c) <> d AndAlso grid(((r \ 3) * 3 + i \ 3) * 9 + (c \ 3) * 3 + i Mod 3) <> d)).ToArray()
+            If bestDigits Is Nothing OrElse digits.Length < bestDigits.Length Then best = position : bestDigits = digits
+        Next
+        If best < 0 Then Return 1
         Dim count As Integer = 0
-        Dim r As Integer = position \ 9, c As Integer = position Mod 9
-        For digit As Integer = 1 To 9
-            Dim d As Integer = digit
-            Dim fits As Boolean = Enumerable.Range(0, 9).All(Function(i) grid(r * 9 + i) <> d AndAlso grid(i * 9 + c) <> d AndAlso
-                grid(((r \ 3) * 3 + i \ 3) * 9 + (c \ 3) * 3 + i Mod 3) <> d)
-            If fits Then
-                grid(position) = digit
-                count += Solutions(grid, position + 1)
-                grid(position) = 0
-                If count > 1 Then Exit For
-            End If
+        For Each digit As Integer In bestDigits
+            grid(best) = digit
+            count += Solutions(grid)
+            grid(best) = 0
+            If count > 1 Then Exit For
         Next
         Return count
     End Function
@@ -143,7 +146,7 @@ Public Class GraphsPuzzlesAlgebraTests
                 Dim hidden As Boolean() = cells.Select(Function(cell) CBool(cell.Attribute("isAnswer").Value)).ToArray()
                 Assert.Equal(If(level = GameLevelEnum.VeryEasy, 35, 54), hidden.Count(Function(h) h))
                 Dim puzzle As Integer() = Enumerable.Range(0, 81).Select(Function(i) If(hidden(i), 0, answers(i))).ToArray()
-                Assert.Equal(1, Solutions(puzzle, 0))
+                Assert.Equal(1, Solutions(puzzle))
             Next
         Finally
             workspace.Dispose()
@@ -236,6 +239,32 @@ Public Class GraphsPuzzlesAlgebraTests
         template.ParseFormulaTags()
         template.CalculateAnswer()
         Assert.Equal("84", template.Solution)
+    End Sub
+
+    <Fact>
+    Public Sub BarGraphValuesFollowTheRangeAndTheChosenPattern()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim bars As MakeABarGraph.BarGraphs = CType(AddActivity(workspace, "Bar Graphs"), MakeABarGraph.BarGraphs)
+            bars.RangeLow = 20
+            bars.RangeHigh = 60
+            For Each pattern As String In {"Ascending", "Descending"}
+                bars.GraphProgressions.Random = False
+                bars.GraphProgressions.Arc = False
+                bars.GraphProgressions.ReverseArc = False
+                bars.GraphProgressions.Ascending = (pattern = "Ascending")
+                bars.GraphProgressions.Descending = (pattern = "Descending")
+                bars.ExerciseSetGenerate()
+                Dim values = Written(bars).Descendants().Where(Function(e) e.Name.LocalName = "value").ToList()
+                Assert.Equal(bars.DataLabels.Select(Function(label) label.Name), values.Select(Function(v) v.Attribute("x").Value))
+                Dim heights As Integer() = values.Select(Function(v) CInt(v.Attribute("y").Value)).ToArray()
+                Assert.All(heights, Sub(h) Assert.InRange(h, 20, 60))
+                Dim ordered As Integer() = If(pattern = "Ascending", heights.OrderBy(Function(h) h), heights.OrderByDescending(Function(h) h)).ToArray()
+                Assert.Equal(ordered, heights)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
     End Sub
 #End Region
 
