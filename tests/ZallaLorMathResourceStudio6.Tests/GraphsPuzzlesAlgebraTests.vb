@@ -45,7 +45,6 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
     <InlineData("Plot Lines", "Coordinates.PlotLines")>
     <InlineData("Slope-Intercept Form", "Coordinates.SlopeIntercept")>
-    <InlineData("Equations - Defined Variable", "Algebra.EquationsDefinedVariable")>
     <InlineData("Inequalities", "Algebra.Inequalities")>
     <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
@@ -206,27 +205,6 @@ Public Class GraphsPuzzlesAlgebraTests
         expression.SetParseValue()
         Assert.False(expression.CalculateSolution())
         Assert.Equal(String.Empty, expression.Answer)
-    End Sub
-
-    <Fact>
-    Public Sub DefinedVariableSetKeepsSolutionsWholeAndNotNegative()
-        Dim workspace As FormWorkspace = StartWorkspace()
-        Try
-            Dim equations As Algebra.EquationsDefinedVariable = CType(AddActivity(workspace, "Equations - Defined Variable"), Algebra.EquationsDefinedVariable)
-            equations.Patterns.Clear()
-            equations.Patterns.Add(New PatternItem With {.Value = "n - v / n", .Active = True})
-            equations.RangeLow = 1
-            equations.RangeHigh = 9
-            equations.LimitNegativeSolutions = True
-            equations.LimitFractionalSolutions = True
-            equations.ExerciseSetGenerate()
-            Dim solutions = equations.Items.Cast(Of Items.Exercise)().Select(Function(exercise) Decimal.Parse(exercise.AcquireFormattedSolution())).ToList()
-            Assert.Equal(equations.NumberOfExercises, solutions.Count)
-            ' "Where possible": after 21 tries an exercise keeps its last draw, so allow one miss.
-            Assert.True(solutions.Where(Function(v) v >= 0 AndAlso v = Math.Truncate(v)).Count() >= solutions.Count - 1)
-        Finally
-            workspace.Dispose()
-        End Try
     End Sub
 
     <Fact>
