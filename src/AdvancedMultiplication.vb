@@ -277,9 +277,7 @@ Public Class AdvancedMultiplication
 
         ' *** Assign Each Item to Exercise.WriteXML
         ' *** Cast Item
-        Dim exercise As AdvancedMultiplicationExercise
-        ' Every entry in Items is converted to AdvancedMultiplicationExercise. An item of any
-        ' other type throws InvalidCastException. CreateExercises adds only this type.
+        Dim exercise As Items.Exercise
         For Each exercise In Items
             writer = exercise.WriteXml(writer)
         Next

@@ -51,6 +51,8 @@ Public Class ExerciseFamiliesTests
     <InlineData("Number Patterns", "NumberPatterns")>
     <InlineData("Custom Questions", "CustomQuestions.Custom1")>
     <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
+    <InlineData("Advanced Multiplication - Multipliers", "AdvancedMultiplicationMultipliers")>
+    <InlineData("Advanced Multiplication - Powers", "AdvancedMultiplicationPowers")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -149,6 +151,22 @@ Public Class ExerciseFamiliesTests
                 Dim terms() As Integer = valueSet.Pattern.TrimEnd(","c).Split(","c).Select(Function(term) Integer.Parse(term.Trim(), Globalization.NumberStyles.AllowThousands)).ToArray()
                 Assert.Equal(patterns.NumberOfTerms, terms.Length)
                 Assert.Equal(terms(terms.Length - 1) * 2 - terms(terms.Length - 2), Integer.Parse(valueSet.Solution, Globalization.NumberStyles.AllowThousands))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Every multiplier of the powers sheet is a power of ten, and the answer is the product.</summary>
+    <Fact>
+    Public Sub PowersMultipliersArePowersOfTen()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Advanced Multiplication - Powers")
+            For Each exercise As AdvancedMultiplicationPowersExercise In added.Items
+                Dim multiplier As Decimal = Math.Abs(exercise.NumberGroup.Numbers(1).ModifiedValue)
+                Assert.Contains(multiplier, {1D, 10D, 100D, 1000D, 10000D})
+                Assert.Equal(exercise.NumberGroup.Numbers(0).DecimalValue * exercise.NumberGroup.Numbers(1).DecimalValue, exercise.NumberGroup.Solution.DecimalValue)
             Next
         Finally
             workspace.Dispose()

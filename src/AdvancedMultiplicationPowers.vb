@@ -1,0 +1,63 @@
+''' <summary>
+''' Advanced multiplication by powers of ten: each multiplier becomes the power of ten of its
+''' highest place (289 becomes 100). The numbers and options are those of Advanced Multiplication;
+''' the exercise saves the multiplier's modified value, so an opened sheet keeps its powers.
+''' </summary>
+Public Class AdvancedMultiplicationPowers
+    Inherits AdvancedMultiplication
+
+#Region "Constructors"
+
+    Public Sub New()
+        MyBase.New()
+        ElementName = "AdvancedMultiplicationPowers"
+        Name = "Advanced Multiplication - Powers"
+        IsActiveActivity = My.Forms.FormWorkspace.GetSetReferenceIsActive(ElementName)
+    End Sub
+
+#End Region
+
+#Region "Methods"
+
+    ''' <summary>
+    ''' After the base rounding, each multiplier is set to 10 raised to its number of digits less
+    ''' one, keeping its sign: 7 gives 1, 45 gives 10, -289 gives -100. A power of ten stays itself.
+    ''' </summary>
+    Public Overrides Sub SetRounding()
+        MyBase.SetRounding()
+        For Each numberGroup As MyMath.NumberGroup In NumberSet.Groups
+            Dim multiplier As MyMath.Number = numberGroup.Numbers(1)
+            Dim power As Long = 1
+            Dim value As Long = Math.Abs(CLng(multiplier.ModifiedValue))
+            While value >= 10
+                value \= 10
+                power *= 10
+            End While
+            multiplier.ModifiedValue = If(multiplier.ModifiedValue < 0, -power, power)
+        Next
+    End Sub
+
+    Public Overrides Sub CreateExercises()
+        Me.Items.Clear()
+        For i As Integer = 0 To NumberSet.Groups.Count - 1
+            Dim ex As New AdvancedMultiplicationPowersExercise(NumberSet.Groups(i))
+            ex.CalculateSolution()
+            ex.ExerciseIndex = i
+            Me.Items.Add(ex)
+        Next
+    End Sub
+
+    Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
+        If item IsNot Nothing AndAlso item.ItemType = Enumerations.ItemTypeEnumeration.Exercise Then
+            Dim ex As AdvancedMultiplicationPowersExercise = TryCast(item, AdvancedMultiplicationPowersExercise)
+            If ex IsNot Nothing AndAlso ex.Edit() Then
+                Me.AnswerBank.ChangeAnswerBank(ex.ExerciseIndex, ex.NumberGroup.Solution.FormattedValue)
+                Return True
+            End If
+        End If
+        Return False
+    End Function
+
+#End Region
+
+End Class
