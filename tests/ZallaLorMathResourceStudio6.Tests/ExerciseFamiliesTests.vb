@@ -53,6 +53,8 @@ Public Class ExerciseFamiliesTests
     <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
     <InlineData("Advanced Multiplication - Multipliers", "AdvancedMultiplicationMultipliers")>
     <InlineData("Advanced Multiplication - Powers", "AdvancedMultiplicationPowers")>
+    <InlineData("Pictorial Addition", "PictorialAddition")>
+    <InlineData("Count How Many", "CountHowMany")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -168,6 +170,22 @@ Public Class ExerciseFamiliesTests
                 Assert.Contains(multiplier, {1D, 10D, 100D, 1000D, 10000D})
                 Assert.Equal(exercise.NumberGroup.Numbers(0).DecimalValue * exercise.NumberGroup.Numbers(1).DecimalValue, exercise.NumberGroup.Solution.DecimalValue)
             Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>With Apply Limits, every pictorial sum lies between the minimum and maximum sums.</summary>
+    <Fact>
+    Public Sub PictorialSumsKeepToTheLimits()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As PictorialAddition = CType(AddFromMenu(workspace, "Pictorial Addition"), PictorialAddition)
+            added.LimitSums.Limit = True
+            added.LimitSums.MinimumSum = 12
+            added.LimitSums.MaximumSum = 14
+            added.GenerateNewData()
+            Assert.All(added.ValueSets, Sub(valueSet) Assert.InRange(valueSet.Solution, 12, 14))
         Finally
             workspace.Dispose()
         End Try
