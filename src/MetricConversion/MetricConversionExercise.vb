@@ -200,7 +200,7 @@ Public Class MetricConversionExercise
         ' Called to edit the exercise.
 
         ' Preset values in the editor.
-        Dim editor As New USMeasureEditor
+        Dim editor As New MetricConversionEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(ValueSet.ValueConvert)
 

@@ -55,6 +55,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Advanced Multiplication - Powers", "AdvancedMultiplicationPowers")>
     <InlineData("Pictorial Addition", "PictorialAddition")>
     <InlineData("Count How Many", "CountHowMany")>
+    <InlineData("Metric Conversion", "MetricConversion.MetricConversions")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -186,6 +187,24 @@ Public Class ExerciseFamiliesTests
             added.LimitSums.MaximumSum = 14
             added.GenerateNewData()
             Assert.All(added.ValueSets, Sub(valueSet) Assert.InRange(valueSet.Solution, 12, 14))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>US to metric multiplies by the pair's factor; imperial gallons are larger than US gallons.</summary>
+    <Fact>
+    Public Sub MetricConversionAnswersFollowDirectionAndMeasure()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As MetricConversion.MetricConversions = CType(AddFromMenu(workspace, "Metric Conversion"), MetricConversion.MetricConversions)
+            added.ConversionDirection = MetricConversion.ConversionDirectionEnumeration.UsToMetric
+            added.ConversionType = MetricConversion.ConversionTypeEnumeration.Imperial
+            added.GenerateNewData()
+            For Each valueSet As MetricConversion.MetricConversionValueSet In added.ValueSets
+                Assert.Equal(Math.Round(valueSet.ValueConvert * valueSet.Factor, 2, MidpointRounding.AwayFromZero), valueSet.Solution)
+                If valueSet.UnitUS = "gal" Then Assert.Equal(4.54609D, valueSet.Factor)
+            Next
         Finally
             workspace.Dispose()
         End Try
