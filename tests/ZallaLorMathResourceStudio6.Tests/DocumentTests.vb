@@ -174,4 +174,43 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ZoomToPageWidthFitsALandscapePage()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            view.MyPrintDocument.DefaultPageSettings.Landscape = True
+            Run(view, "UpdateAfterPagePrinterChange")
+            CType(CType(workspace.MainMenuStrip.Items("MenuItemView"), ToolStripMenuItem).DropDownItems("MenuItemZoomPageWidth"), ToolStripMenuItem).PerformClick()
+            Dim panelWidth As Integer = view.Controls.Find("PanelDocumentViewDocumentBase", True)(0).Width
+            Assert.InRange(view.DocumentPages.PageWidth * view.Zoom \ 100, panelWidth * 9 \ 10, panelWidth)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A cut text block pastes back, and a deleted one comes back on undo, both drawn with their
+    ''' own font.
+    ''' </summary>
+    <Fact>
+    Public Sub CutOrDeletedTextBlockComesBackByPasteOrUndo()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            Run(view, "AddDesignElement", "Text Block")
+            Dim cut As DocObject = CType(Run(view, "CutSelectedObject"), DocObject)
+            Run(view, "PasteObject", cut, Enumerations.PastePositionEnumeration.PasteAfter)
+            Assert.IsType(Of TextElement)(Elements(view)(0))
+
+            Run(view, "DeleteObject")
+            Assert.Equal(0, Elements(view).Count)
+            view.Undo()
+            Assert.IsType(Of TextElement)(Elements(view)(0))
+            Run(view, "DrawPageWithResize", 0)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class

@@ -69,4 +69,20 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>The About box shows the program's version (read from the assembly, as saved documents do).</summary>
+    <Fact>
+    Public Sub TheAboutBoxShowsTheVersion()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Using about As New FormAbout
+                about.Show()
+                Application.DoEvents()
+                Assert.Matches("^Version 6\.\d+\.\d+\.\d+$", about.Controls.Find("LabelVersion", True)(0).Text)
+                about.Close()
+            End Using
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
