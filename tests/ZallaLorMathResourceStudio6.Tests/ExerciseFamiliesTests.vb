@@ -56,6 +56,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Pictorial Addition", "PictorialAddition")>
     <InlineData("Count How Many", "CountHowMany")>
     <InlineData("Metric Conversion", "MetricConversion.MetricConversions")>
+    <InlineData("Number Problems", "Algebra.NumberProblems")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -204,6 +205,24 @@ Public Class ExerciseFamiliesTests
             For Each valueSet As MetricConversion.MetricConversionValueSet In added.ValueSets
                 Assert.Equal(Math.Round(valueSet.ValueConvert * valueSet.Factor, 2, MidpointRounding.AwayFromZero), valueSet.Solution)
                 If valueSet.UnitUS = "gal" Then Assert.Equal(4.54609D, valueSet.Factor)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>A number problem's answer, put back into its sentence, gives the number the sentence states.</summary>
+    <Fact>
+    Public Sub NumberProblemAnswersSolveTheirSentences()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Algebra.NumberProblems = CType(AddFromMenu(workspace, "Number Problems"), Algebra.NumberProblems)
+            For Each valueSet As Algebra.NumberProblemsValueSet In added.ValueSets
+                Dim problem As Algebra.NumberProblem = added.Problems.First(Function(form) Text.RegularExpressions.Regex.IsMatch(valueSet.ProblemText, "^" & Text.RegularExpressions.Regex.Escape(form.Value).Replace("\[a]", "([\d,]+)").Replace("\[b]", "([\d,]+)")))
+                Dim match = Text.RegularExpressions.Regex.Match(valueSet.ProblemText, "^" & Text.RegularExpressions.Regex.Escape(problem.Value).Replace("\[a]", "([\d,]+)").Replace("\[b]", "([\d,]+)"))
+                Dim given As Integer = Integer.Parse(match.Groups(1).Value, Globalization.NumberStyles.AllowThousands)
+                Dim result As Integer = Integer.Parse(match.Groups(2).Value, Globalization.NumberStyles.AllowThousands)
+                Assert.Equal(result, problem.Multiplier * Integer.Parse(valueSet.ProblemSolution, Globalization.NumberStyles.AllowThousands) + problem.Sign * given)
             Next
         Finally
             workspace.Dispose()

@@ -1,0 +1,279 @@
+Imports System.ComponentModel
+Imports System.Globalization
+Imports System.Xml
+Imports System.Xml.XPath
+Imports ZallaLor.MathResourceStudio6.DocData
+Imports ZallaLor.MathResourceStudio6.Enumerations
+Imports ZallaLor.MathResourceStudio6.Items
+Imports ZallaLor.MathResourceStudio6.MyCollections
+Imports VisualHint.SmartPropertyGrid
+
+Namespace Algebra
+
+''' <summary>
+''' Worksheet of number problems: a sentence about an unknown number ("Twice a number increased
+''' by 5 is 19.") and the number to find. Problems(i) are the forms drawn from, each on or
+''' off; ValueSets(i) backs Items(i).
+''' </summary>
+Public Class NumberProblems
+    Inherits ExerciseSet
+
+#Region " Class Variables "
+
+    Private _valueSets As New TCollection(Of NumberProblemsValueSet)
+    Private _problems As New TCollection(Of NumberProblem)
+
+#End Region
+
+#Region " Properties "
+
+    Public ReadOnly Property ValueSets() As TCollection(Of NumberProblemsValueSet)
+        Get
+            Return _valueSets
+        End Get
+    End Property
+
+    Public ReadOnly Property Problems() As TCollection(Of NumberProblem)
+        Get
+            Return _problems
+        End Get
+    End Property
+
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 999)>
+    Public Property NumberRangeHigh As Integer = 20
+
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 999)>
+    Public Property NumberRangeLow As Integer = 1
+
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 999)>
+    Public Property GivenRangeHigh As Integer = 20
+
+    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 999)>
+    Public Property GivenRangeLow As Integer = 1
+
+#End Region
+
+#Region " Properties Window Methods "
+
+    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
+        If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
+
+        Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
+        Dim current As PropertyEnumerator
+        Dim visitor As PropertyEnumerator
+
+        current = propGrid.AppendSubCategory(parent, 1, "Unknown Number")
+        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "NumberRangeHigh", "")
+        visitor.Property.Comment = "Sets the high end of the range of the number to find. Valid values: 1 to 999."
+        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "NumberRangeLow", "")
+        visitor.Property.Comment = "Sets the low end of the range of the number to find. Valid values: 1 to 999."
+        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+
+        current = propGrid.AppendSubCategory(parent, 1, "Given Number")
+        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "GivenRangeHigh", "")
+        visitor.Property.Comment = "Sets the high end of the range of the number given in each problem. Valid values: 1 to 999."
+        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "GivenRangeLow", "")
+        visitor.Property.Comment = "Sets the low end of the range of the number given in each problem. Valid values: 1 to 999."
+        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+
+        GetFinalProperties(propGrid)
+    End Sub
+
+#End Region
+
+#Region " Constructor "
+
+    Public Sub New()
+        MyBase.New()
+        ElementName = "Algebra.NumberProblems"
+        Name = "Number Problems"
+        Instructions.Text = "Find each number."
+        HasAnswerBank = True
+        NumberOfExercises = 8
+        ExercisesPerRow = "1"
+        AddProblem("The sum of a number and [a] is [b].", 1, 1, True)
+        AddProblem("A number decreased by [a] is [b].", 1, -1, True)
+        AddProblem("Twice a number increased by [a] is [b].", 2, 1, True)
+        AddProblem("[a] less than twice a number is [b].", 2, -1, True)
+        AddProblem("Three times a number increased by [a] is [b].", 3, 1, True)
+        AddProblem("[a] less than three times a number is [b].", 3, -1, True)
+    End Sub
+
+    Private Sub AddProblem(ByVal text As String, ByVal multiplier As Integer, ByVal sign As Integer, ByVal active As Boolean)
+        _problems.Add(New NumberProblem With {.Value = text, .Multiplier = multiplier, .Sign = sign, .Active = active})
+    End Sub
+
+#End Region
+
+#Region " Methods "
+
+    Public Overrides Sub ExerciseSetGenerate()
+        GenerateNewData()
+        CreateExercises()
+        CreateStructure()
+        MyBase.ExerciseSetGenerate()
+    End Sub
+
+    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
+        CreateExercises()
+        CreateStructure()
+        RefreshStructure()
+        MyBase.SetupAfterOpen(width)
+    End Sub
+
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        RefreshStructure()
+    End Sub
+
+    ''' <summary>
+    ''' Each exercise takes an active problem at random, a number x and a given number a from their
+    ''' ranges, and fills in b = Multiplier * x + Sign * a. A result below zero is drawn again (up
+    ''' to 100 times), so "A number decreased by 5 is -2." does not appear while the ranges allow.
+    ''' </summary>
+    Public Overrides Sub GenerateNewData()
+        ValueSets.Clear()
+        Dim active As List(Of NumberProblem) = Problems.Where(Function(problem) problem.Active).ToList()
+        If active.Count = 0 Then Exit Sub
+        Dim numberLow As Integer = MyMath.Utilities.CheckMinValue(NumberRangeLow, NumberRangeHigh)
+        Dim givenLow As Integer = MyMath.Utilities.CheckMinValue(GivenRangeLow, GivenRangeHigh)
+        For i As Integer = 0 To NumberOfExercises - 1
+            Dim problem As NumberProblem = active(MyRandom.Next(active.Count))
+            Dim x, a, b As Integer
+            For tries As Integer = 0 To 100
+                x = MyRandom.Next(numberLow, NumberRangeHigh + 1)
+                a = MyRandom.Next(givenLow, GivenRangeHigh + 1)
+                b = problem.Multiplier * x + problem.Sign * a
+                If b >= 0 Then Exit For
+            Next
+            Dim valueSet As New NumberProblemsValueSet
+            valueSet.ProblemText = problem.Value.Replace("[a]", a.ToString("N0", CultureInfo.CurrentCulture)).Replace("[b]", b.ToString("N0", CultureInfo.CurrentCulture)) & " Find the number."
+            valueSet.ProblemSolution = x.ToString("N0", CultureInfo.CurrentCulture)
+            ValueSets.Add(valueSet)
+        Next
+    End Sub
+
+    Public Sub CreateExercises()
+        Items.Clear()
+        For i As Integer = 0 To ValueSets.Count - 1
+            Dim exercise As New NumberProblemsExercise(ValueSets(i))
+            exercise.ExerciseIndex = i
+            Items.Add(exercise)
+        Next
+    End Sub
+
+    Public Sub CreateStructure()
+        For Each exercise As Exercise In Items
+            exercise.CreateStructure()
+        Next
+    End Sub
+
+    Public Sub RefreshStructure()
+        For Each exercise As NumberProblemsExercise In Items
+            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
+            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
+        Next
+        Dim maxWidth As Integer
+        For Each exercise As NumberProblemsExercise In Items
+            maxWidth = Math.Max(maxWidth, exercise.AcquireAnswerLabelWidth())
+        Next
+        For Each exercise As NumberProblemsExercise In Items
+            exercise.AnswerLineWidth = maxWidth
+            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            exercise.CalculateDimensions()
+        Next
+    End Sub
+
+#End Region
+
+#Region " Xml "
+
+    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
+        If writer Is Nothing Then Throw New ArgumentNullException("writer")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
+        writer = WriteOptions(writer)
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
+        For Each valueSet As NumberProblemsValueSet In ValueSets
+            writer.WriteStartElement("valueSet")
+            writer.WriteAttributeString("problem", valueSet.ProblemText)
+            writer.WriteAttributeString("solution", valueSet.ProblemSolution)
+            writer.WriteEndElement()
+        Next
+        writer.WriteEndElement() 'ValueSets
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        If writer Is Nothing Then Throw New ArgumentNullException("writer")
+        writer = XmlUtilities.WriteProperties(writer, Me, "General")
+        writer.WriteStartElement("Problems", "http://www.zallalor.com")
+        For Each problem As NumberProblem In Problems
+            writer.WriteStartElement("problem")
+            writer.WriteAttributeString("active", problem.Active.ToString(CultureInfo.InvariantCulture))
+            writer.WriteEndElement()
+        Next
+        writer.WriteEndElement() 'Problems
+        Return MyBase.WriteOptions(writer)
+    End Function
+
+    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
+        If iterator Is Nothing Then Exit Sub
+        ReadOptions(iterator)
+        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
+        iter.MoveNext()
+        iter = iter.Current.SelectChildren(XPathNodeType.Element)
+        Do While iter.MoveNext
+            Dim valueSet As New NumberProblemsValueSet
+            valueSet.ProblemText = iter.Current.GetAttribute("problem", String.Empty)
+            valueSet.ProblemSolution = iter.Current.GetAttribute("solution", String.Empty)
+            ValueSets.Add(valueSet)
+        Loop
+    End Sub
+
+    ''' <summary>The forms are read back in order; each saved flag turns its form on or off.</summary>
+    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
+        If iterator Is Nothing Then Exit Sub
+        XmlUtilities.ReadProperties(iterator, Me, "General")
+        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("Problems", "http://www.zallalor.com", True)
+        If iter.MoveNext() Then
+            iter = iter.Current.SelectChildren(XPathNodeType.Element)
+            Dim index As Integer = 0
+            Do While iter.MoveNext AndAlso index < Problems.Count
+                Problems(index).Active = Boolean.Parse(iter.Current.GetAttribute("active", String.Empty))
+                index += 1
+            Loop
+        End If
+        MyBase.ReadOptions(iterator)
+    End Sub
+
+    Public Overrides Function EditItem(ByVal item As Item) As Boolean
+        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
+            Dim exercise As NumberProblemsExercise = TryCast(item, NumberProblemsExercise)
+            If exercise IsNot Nothing AndAlso exercise.Edit() Then
+                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
+                Return True
+            End If
+        End If
+        Return False
+    End Function
+
+#End Region
+
+#Region " Clone "
+
+    Public Overrides Function Clone() As Object
+        Dim cln As NumberProblems = CType(MemberwiseClone(), NumberProblems)
+        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of NumberProblemsValueSet))
+        cln._problems = CType(Problems.Clone(), TCollection(Of NumberProblem))
+        cln = CType(MyBase.Clone(cln), NumberProblems)
+        Return cln
+    End Function
+
+#End Region
+
+End Class
+
+End Namespace
