@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Advanced multiplication by powers of ten: each multiplier becomes the power of ten of its
-''' highest place (289 becomes 100). The numbers and options are those of Advanced Multiplication;
+''' highest place (289 becomes 100). The numbers and options are those of Advanced Multiplication,
+''' with multipliers from 10 to 9,999 spread evenly over their digit counts at the start;
 ''' the exercise saves the multiplier's modified value, so an opened sheet keeps its powers.
 ''' </summary>
 Public Class AdvancedMultiplicationPowers
@@ -13,6 +14,8 @@ Public Class AdvancedMultiplicationPowers
         ElementName = "AdvancedMultiplicationPowers"
         Name = "Advanced Multiplication - Powers"
         IsActiveActivity = My.Forms.FormWorkspace.GetSetReferenceIsActive(ElementName)
+        Multiplier.RangeHigh = 9999
+        Multiplier.Distribution = Enumerations.DistributionEnumeration.Balanced
     End Sub
 
 #End Region
