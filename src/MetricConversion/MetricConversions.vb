@@ -10,7 +10,7 @@ Imports VisualHint.SmartPropertyGrid
 Namespace MetricConversion
 
 ''' <summary>
-''' Worksheet of conversions between metric and US customary (or imperial) units: each exercise
+''' Worksheet of conversions between metric and US customary units: each exercise
 ''' gives a value in one unit and the student writes it in the paired unit. ConversionItems are
 ''' the unit pairs the exercises draw from; ValueSets(i) backs Items(i).
 ''' </summary>
@@ -41,40 +41,11 @@ Public Class MetricConversions
     <Browsable(True), PropertyValueDisplayedAs("Metric to US", "US to Metric")>
     Public Property ConversionDirection As ConversionDirectionEnumeration = ConversionDirectionEnumeration.MetricToUs
 
-    <Browsable(True), PropertyValueDisplayedAs("US Customary", "Imperial")>
-    Public Property ConversionType As ConversionTypeEnumeration = ConversionTypeEnumeration.USCustomary
-
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9999)>
     Public Property RangeHigh As Integer = 100
 
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9999)>
     Public Property RangeLow As Integer = 1
-
-    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 0, 4)>
-    Public Property DecimalPlaces As Integer = 2
-
-#End Region
-
-#Region " Conversion Factors "
-
-    ''' <summary>
-    ''' Metric units in one US unit, by pair "metric|US". Capacities differ between US customary
-    ''' and imperial measure; lengths and weights are the same in both.
-    ''' </summary>
-    Public Shared Function AcquireFactor(ByVal item As ConversionItem, ByVal conversionType As ConversionTypeEnumeration) As Decimal
-        Select Case item.UnitMetric & "|" & item.UnitUS
-            Case "cm|in" : Return 2.54D
-            Case "m|ft" : Return 0.3048D
-            Case "m|yd" : Return 0.9144D
-            Case "km|mi" : Return 1.609344D
-            Case "g|oz" : Return 28.349523125D
-            Case "kg|lb" : Return 0.45359237D
-            Case "mL|fl oz" : Return If(conversionType = ConversionTypeEnumeration.Imperial, 28.4130625D, 29.5735295625D)
-            Case "L|qt" : Return If(conversionType = ConversionTypeEnumeration.Imperial, 1.1365225D, 0.946352946D)
-            Case "L|gal" : Return If(conversionType = ConversionTypeEnumeration.Imperial, 4.54609D, 3.785411784D)
-        End Select
-        Return 1D
-    End Function
 
 #End Region
 
@@ -93,18 +64,6 @@ Public Class MetricConversions
         current.Property.HeightMultiplier = current.Property.Value.GetDisplayedValues.Length
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets whether metric values are converted to US units or US values to metric units."
-
-        current = propGrid.AppendProperty(parent, 3, "US Units", Me, "ConversionType", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-        current.Property.Value.Look = New PropertyRadioButtonLook
-        current.Property.HeightMultiplier = current.Property.Value.GetDisplayedValues.Length
-        current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        current.Property.Comment = "Sets whether fluid ounces, quarts and gallons are US customary or imperial measures."
-
-        current = propGrid.AppendProperty(parent, 2, "Decimal Places", Me, "DecimalPlaces", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        current.Property.Comment = "Sets the decimal places of each answer. Valid values: 0 to 4."
 
         current = propGrid.AppendSubCategory(parent, 1, "Value")
         visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "RangeHigh", "")
@@ -169,9 +128,7 @@ Public Class MetricConversions
             Dim valueSet As New MetricConversionValueSet
             valueSet.UnitMetric = item.UnitMetric
             valueSet.UnitUS = item.UnitUS
-            valueSet.Factor = AcquireFactor(item, ConversionType)
             valueSet.ConversionDirection = ConversionDirection
-            valueSet.DecimalPlaces = DecimalPlaces
             valueSet.ValueConvert = MyRandom.Next(low, RangeHigh + 1)
             valueSet.CalculateSolution()
             ValueSets.Add(valueSet)
@@ -214,7 +171,12 @@ Public Class MetricConversions
         writer = WriteOptions(writer)
         writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For Each valueSet As MetricConversionValueSet In ValueSets
-            writer = valueSet.WriteXml(writer)
+            writer.WriteStartElement("valueSet")
+            writer.WriteAttributeString("unitMetric", valueSet.UnitMetric)
+            writer.WriteAttributeString("unitUS", valueSet.UnitUS)
+            writer.WriteAttributeString("direction", valueSet.ConversionDirection.ToString(Globalization.CultureInfo.InvariantCulture))
+            writer.WriteAttributeString("value", valueSet.ValueConvert.ToString(Globalization.CultureInfo.InvariantCulture))
+            writer.WriteEndElement()
         Next
         writer.WriteEndElement() 'ValueSets
         writer.WriteEndElement()
@@ -240,7 +202,11 @@ Public Class MetricConversions
         iter = iter.Current.SelectChildren(XPathNodeType.Element)
         Do While iter.MoveNext
             Dim valueSet As New MetricConversionValueSet
-            valueSet.ReadXml(iter.Clone())
+            valueSet.UnitMetric = iter.Current.GetAttribute("unitMetric", String.Empty)
+            valueSet.UnitUS = iter.Current.GetAttribute("unitUS", String.Empty)
+            valueSet.ConversionDirection = Integer.Parse(iter.Current.GetAttribute("direction", String.Empty), Globalization.CultureInfo.InvariantCulture)
+            valueSet.ValueConvert = Decimal.Parse(iter.Current.GetAttribute("value", String.Empty), Globalization.CultureInfo.InvariantCulture)
+            valueSet.CalculateSolution()
             ValueSets.Add(valueSet)
         Loop
     End Sub

@@ -193,24 +193,6 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
-    ''' <summary>US to metric multiplies by the pair's factor; imperial gallons are larger than US gallons.</summary>
-    <Fact>
-    Public Sub MetricConversionAnswersFollowDirectionAndMeasure()
-        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Try
-            Dim added As MetricConversion.MetricConversions = CType(AddFromMenu(workspace, "Metric Conversion"), MetricConversion.MetricConversions)
-            added.ConversionDirection = MetricConversion.ConversionDirectionEnumeration.UsToMetric
-            added.ConversionType = MetricConversion.ConversionTypeEnumeration.Imperial
-            added.GenerateNewData()
-            For Each valueSet As MetricConversion.MetricConversionValueSet In added.ValueSets
-                Assert.Equal(Math.Round(valueSet.ValueConvert * valueSet.Factor, 2, MidpointRounding.AwayFromZero), valueSet.Solution)
-                If valueSet.UnitUS = "gal" Then Assert.Equal(4.54609D, valueSet.Factor)
-            Next
-        Finally
-            workspace.Dispose()
-        End Try
-    End Sub
-
     ''' <summary>A number problem's answer, put back into its sentence, gives the number the sentence states.</summary>
     <Fact>
     Public Sub NumberProblemAnswersSolveTheirSentences()
