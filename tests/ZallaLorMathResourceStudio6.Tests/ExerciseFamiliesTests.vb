@@ -51,6 +51,12 @@ Public Class ExerciseFamiliesTests
     <InlineData("Number Patterns", "NumberPatterns")>
     <InlineData("Custom Questions", "CustomQuestions.Custom1")>
     <InlineData("Advanced Division - No Remainders", "AdvancedDivisionNoRemainders")>
+    <InlineData("Advanced Multiplication - Multipliers", "AdvancedMultiplicationMultipliers")>
+    <InlineData("Advanced Multiplication - Powers", "AdvancedMultiplicationPowers")>
+    <InlineData("Pictorial Addition", "PictorialAddition")>
+    <InlineData("Count How Many", "CountHowMany")>
+    <InlineData("Metric Conversion", "MetricConversion.MetricConversions")>
+    <InlineData("Number Problems", "Algebra.NumberProblems")>
     <InlineData("Table Drills Addition", "TableDrillAddition")>
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
@@ -149,6 +155,56 @@ Public Class ExerciseFamiliesTests
                 Dim terms() As Integer = valueSet.Pattern.TrimEnd(","c).Split(","c).Select(Function(term) Integer.Parse(term.Trim(), Globalization.NumberStyles.AllowThousands)).ToArray()
                 Assert.Equal(patterns.NumberOfTerms, terms.Length)
                 Assert.Equal(terms(terms.Length - 1) * 2 - terms(terms.Length - 2), Integer.Parse(valueSet.Solution, Globalization.NumberStyles.AllowThousands))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Every multiplier of the powers sheet is a power of ten, and the answer is the product.</summary>
+    <Fact>
+    Public Sub PowersMultipliersArePowersOfTen()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Advanced Multiplication - Powers")
+            For Each exercise As AdvancedMultiplicationPowersExercise In added.Items
+                Dim multiplier As Decimal = Math.Abs(exercise.NumberGroup.Numbers(1).ModifiedValue)
+                Assert.Contains(multiplier, {1D, 10D, 100D, 1000D, 10000D})
+                Assert.Equal(exercise.NumberGroup.Numbers(0).DecimalValue * exercise.NumberGroup.Numbers(1).DecimalValue, exercise.NumberGroup.Solution.DecimalValue)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>With Apply Limits, every pictorial sum lies between the minimum and maximum sums.</summary>
+    <Fact>
+    Public Sub PictorialSumsKeepToTheLimits()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As PictorialAddition = CType(AddFromMenu(workspace, "Pictorial Addition"), PictorialAddition)
+            added.LimitSums.Limit = True
+            added.LimitSums.MinimumSum = 12
+            added.LimitSums.MaximumSum = 14
+            added.GenerateNewData()
+            Assert.All(added.ValueSets, Sub(valueSet) Assert.InRange(valueSet.Solution, 12, 14))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>A number problem's answer, put back into its sentence, gives the number the sentence states.</summary>
+    <Fact>
+    Public Sub NumberProblemAnswersSolveTheirSentences()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As Algebra.NumberProblems = CType(AddFromMenu(workspace, "Number Problems"), Algebra.NumberProblems)
+            For Each valueSet As Algebra.NumberProblemsValueSet In added.ValueSets
+                Dim problem As Algebra.NumberProblem = added.Problems.First(Function(form) Text.RegularExpressions.Regex.IsMatch(valueSet.ProblemText, "^" & Text.RegularExpressions.Regex.Escape(form.Value).Replace("\[a]", "([\d,]+)").Replace("\[b]", "([\d,]+)")))
+                Dim match = Text.RegularExpressions.Regex.Match(valueSet.ProblemText, "^" & Text.RegularExpressions.Regex.Escape(problem.Value).Replace("\[a]", "([\d,]+)").Replace("\[b]", "([\d,]+)"))
+                Dim given As Integer = Integer.Parse(match.Groups(1).Value, Globalization.NumberStyles.AllowThousands)
+                Dim result As Integer = Integer.Parse(match.Groups(2).Value, Globalization.NumberStyles.AllowThousands)
+                Assert.Equal(result, problem.Multiplier * Integer.Parse(valueSet.ProblemSolution, Globalization.NumberStyles.AllowThousands) + problem.Sign * given)
             Next
         Finally
             workspace.Dispose()
