@@ -68,6 +68,8 @@ Namespace Items
 				myRtb.WordWrap = False
 				myRtb.ScrollBars = RichTextBoxScrollBars.None
 				myRtb.ShowSelectionMargin = False
+				' Mono lays the text out, and so reports character positions, only once the box has a handle.
+				myRtb.CreateControl()
 				' If the Rtf is rejected, the plain Text is used in the box's default font.
 				Try
 					myRtb.Rtf = Me.Rtf
