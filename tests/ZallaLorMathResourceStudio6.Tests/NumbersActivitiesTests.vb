@@ -216,6 +216,26 @@ Public Class NumbersActivitiesTests
         prime.CalculateSolution()
         Assert.Equal("13 (Yes)", prime.Solution)
     End Sub
+
+    <Fact>
+    Public Sub NumberWordsReadBackInTheirOrder()
+        Dim words As New NumberWords
+        For Each word As String In {"zero", "one", "two"}
+            words.Numbers.Add(New NumberWord With {.Word = word})
+        Next
+        Dim sw As New StringWriter()
+        Dim writer As New XmlTextWriter(sw)
+        writer.WriteStartElement("settings")
+        words.WriteProperties(writer, "NumberWordsActive")
+        writer.WriteEndElement()
+        writer.Flush()
+
+        Dim iterator As XPathNodeIterator = New XPathDocument(New StringReader(sw.ToString())).CreateNavigator().Select("settings")
+        iterator.MoveNext()
+        Dim readBack As New NumberWords
+        readBack.ReadProperties(iterator, "NumberWordsActive")
+        Assert.Equal({"zero", "one", "two"}, readBack.Numbers.Select(Function(n) n.Word))
+    End Sub
 #End Region
 
 #Region " Generated values "
@@ -258,6 +278,22 @@ Public Class NumbersActivitiesTests
             Assert.Equal((valueSet.NumberOfDisplayedPoints - 1) * 5 + 1, valueSet.Points.Count)
             Assert.Equal(2, valueSet.Points.Cast(Of NumberLinePoint).Count(Function(p) p.IsAnswerPoint))
         Next
+    End Sub
+
+    ''' <summary>
+    ''' With no activity type ticked every exercise asks what comes before; the three numbers are
+    ''' consecutive.
+    ''' </summary>
+    <Fact>
+    Public Sub BeforeAfterBetweenWithNoTypeAsksBefore()
+        Dim activity As New BeforeAfterBetween With {.ActivityType = CType(0, BeforeAfterBetweenActivityTypeEnumerations), .RangeLow = 10, .RangeHigh = 20, .NumberOfExercises = 5}
+        activity.GenerateNewData()
+        Assert.Equal(5, activity.ValueSets.Count)
+        Assert.All(activity.ValueSets, Sub(v)
+                                           Assert.Equal("before", v.ActivityType)
+                                           Assert.InRange(v.Value1, 10, 20)
+                                           Assert.Equal({v.Value1 + 1, v.Value1 + 2}, {v.Value2, v.Value3})
+                                       End Sub)
     End Sub
 #End Region
 
