@@ -85,4 +85,23 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>Rounding Numbers with its Round To selector replaced by a stand-in that says it was opened.</summary>
+    Private Class RoundingWithoutDialog
+        Inherits RoundingNumbers
+        Public Opened As Boolean
+        Public Overrides Function EditElement1() As Boolean
+            Opened = True
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>The edit button of an activity's row (id 12, such as Round To) opens the activity's own editor.</summary>
+    <Fact>
+    Public Sub AnActivitysEditButtonOpensItsEditor()
+        If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+        Dim rounding As New RoundingWithoutDialog
+        Assert.True(rounding.EditItem(Enumerations.PropertyIdEnumeration.ButtonEditElement1))
+        Assert.True(rounding.Opened)
+    End Sub
+
 End Class
