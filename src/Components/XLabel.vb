@@ -244,7 +244,8 @@ Namespace Components
                     Using myFormat As StringFormat = GetFormat(myStringFormat, Me.Alignment, Me.LineAlignment)
                         ' The box is measured at full size; a zoomed font can come out a little wider,
                         ' and wrapping would then push the last character ("1." or a date's last digit) out of sight.
-                        myFormat.FormatFlags = myFormat.FormatFlags Or StringFormatFlags.NoWrap
+                        ' Text measured over several lines (word problems) still wraps.
+                        If Me.Height <= StringUtilities.GetSingleLineStringHeight(Me.Text, Me.Font) Then myFormat.FormatFlags = myFormat.FormatFlags Or StringFormatFlags.NoWrap
                         graphics.DrawString(Me.Text, myFont, myBrush, myBounds, myFormat)
                     End Using
                 Else
