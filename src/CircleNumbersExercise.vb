@@ -218,7 +218,7 @@ Public Class CircleNumbersExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim form As New ZallaLor.MathResourceStudio6.CircleNumbersEditor()
+        Dim form As New ZallaLor.MathResourceStudio6.OrderingNumbersEditor()
         form.GroupBox1.Text = Me.ExerciseNumber.Text
 
         ' Numbers.Count must not exceed the number of text boxes in the editor, otherwise the

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Edits the numbers of one Ordering Numbers exercise: one box per number, in order; the exercise enables the boxes it fills.
+''' Edits the numbers of one Ordering Numbers or Circle the Numbers exercise: one box per number, in order; the exercise enables the boxes it fills.
 ''' </summary>
 Public Class OrderingNumbersEditor
 

@@ -5,51 +5,16 @@ Namespace Numeration
 ''' Two numbers, the factor list of each and their greatest common factor.
 ''' </summary>
 Public Class GreatestCommonFactorValueSet
-    Implements ICloneable
+    Inherits NumberPairValueSet
 
-    Public Property Value1 As Integer
-    Public Property Value2 As Integer
     Public Property Factors1 As String = String.Empty
     Public Property Factors2 As String = String.Empty
-    Public Property Solution As String = String.Empty
 
-    Public Sub CalculateSolution()
+    Public Overrides Sub CalculateSolution()
         Factors1 = Utilities.GetFactors(Value1, True)
         Factors2 = Utilities.GetFactors(Value2, True)
-        Dim a As Integer = Math.Abs(Value1), b As Integer = Math.Abs(Value2)
-        Do While b <> 0
-            Dim r As Integer = a Mod b
-            a = b
-            b = r
-        Loop
-        Solution = Utilities.NumberToCurrentCultureFormat(a)
+        Solution = Utilities.NumberToCurrentCultureFormat(CommonFactor())
     End Sub
-
-    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
-        writer.WriteStartElement("valueSet")
-        writer.WriteElementString("value1", CStr(Value1))
-        writer.WriteElementString("value2", CStr(Value2))
-        writer.WriteEndElement() 'valueSet
-        Return writer
-    End Function
-
-    ''' <summary>
-    ''' Reads the child elements of one valueSet element, by name.
-    ''' </summary>
-    Public Sub ReadXml(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
-        While iterator.MoveNext()
-            Select Case iterator.Current.Name
-                Case "value1"
-                    Value1 = CInt(iterator.Current.Value)
-                Case "value2"
-                    Value2 = CInt(iterator.Current.Value)
-            End Select
-        End While
-    End Sub
-
-    Public Function Clone() As Object Implements ICloneable.Clone
-        Return MemberwiseClone()
-    End Function
 
 End Class
 End Namespace
