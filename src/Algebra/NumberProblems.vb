@@ -6,6 +6,7 @@ Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.Items
 Imports ZallaLor.MathResourceStudio6.MyCollections
+Imports ZallaLor.MathResourceStudio6.Properties.TypeConverters
 Imports VisualHint.SmartPropertyGrid
 
 Namespace Algebra
@@ -39,6 +40,10 @@ Public Class NumberProblems
         End Get
     End Property
 
+    ''' <summary>Always empty: its grid row only hosts the button that opens the problem selector.</summary>
+    <TypeConverter(GetType(ConverterGeneric))>
+    Public Property EditProblems As String = String.Empty
+
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 999)>
     Public Property NumberRangeHigh As Integer = 20
 
@@ -61,6 +66,11 @@ Public Class NumberProblems
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
         Dim current As PropertyEnumerator
         Dim visitor As PropertyEnumerator
+
+        visitor = propGrid.AppendProperty(parent, PropertyIdEnumeration.ButtonEditElement1, "Edit Problems", Me, "EditProblems", "")
+        visitor.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
+        visitor.Property.Tag = PropertyTagEnumeration.Refresh
+        visitor.Property.Comment = "Opens the list of problems to choose which ones the worksheet draws from."
 
         current = propGrid.AppendSubCategory(parent, 1, "Unknown Number")
         visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "NumberRangeHigh", "")
@@ -248,6 +258,15 @@ Public Class NumberProblems
         End If
         MyBase.ReadOptions(iterator)
     End Sub
+
+    ''' <summary>The selector ticks the problems in place; OK draws a new worksheet from the ticked ones.</summary>
+    Public Overrides Function EditElement1() As Boolean
+        Using selector As New ProblemSelector(Problems)
+            If selector.ShowDialog() <> DialogResult.OK Then Return False
+        End Using
+        ExerciseSetGenerate()
+        Return True
+    End Function
 
     Public Overrides Function EditItem(ByVal item As Item) As Boolean
         If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then

@@ -244,6 +244,34 @@ Public Class GraphsPuzzlesAlgebraTests
             workspace.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The Edit Problems button opens the problem selector; the kinds unticked there are not drawn
+    ''' on the new page.
+    ''' </summary>
+    <Fact>
+    Public Sub UntickedNumberProblemKindsAreNotGenerated()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim untick As New Timer With {.Interval = 200}
+        AddHandler untick.Tick, Sub()
+                                    For Each selector As Algebra.ProblemSelector In Application.OpenForms.OfType(Of Algebra.ProblemSelector)().ToList()
+                                        For Each row As DataGridViewRow In CType(selector.Controls.Find("DataGridView", True)(0), DataGridView).Rows
+                                            row.Cells(0).Value = (row.Index = 1)
+                                        Next
+                                        CType(selector.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                    Next
+                                End Sub
+        Try
+            Dim problems As Algebra.NumberProblems = CType(AddActivity(workspace, "Number Problems"), Algebra.NumberProblems)
+            untick.Start()
+            Assert.True(problems.EditItem(PropertyIdEnumeration.ButtonEditElement1))
+            Assert.Equal(problems.NumberOfExercises, problems.ValueSets.Count)
+            Assert.All(problems.ValueSets, Sub(valueSet) Assert.StartsWith("A number decreased by ", valueSet.ProblemText))
+        Finally
+            untick.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
 #End Region
 
 End Class
