@@ -1,41 +1,59 @@
 ''' <summary>
-''' What the editors of two whole numbers (Exponents, Greatest Common Factor, Lowest Common
-''' Multiple) do alike: the message-box font at 9 points, the first box selected on showing, only
-''' digits (and, where allowed, the minus sign) typed, and both numbers checked on OK.
+''' Edits the two whole numbers of one exercise: the base (TextBox1) and the exponent (TextBox2) of
+''' an Exponents exercise, or the two values of a greatest common factor or lowest common multiple
+''' exercise.
 ''' </summary>
-Public NotInheritable Class TwoNumberEditor
+Public Class TwoNumberEditor
 
-    Private Sub New()
+    Private _allowNegative As Boolean
+    ''' <summary>
+    ''' Whether the minus sign may be typed (Exponents); otherwise only digits.
+    ''' </summary>
+    Public Property AllowNegative() As Boolean
+        Get
+            Return _allowNegative
+        End Get
+        Set(ByVal value As Boolean)
+            _allowNegative = value
+        End Set
+    End Property
+
+    Public Sub New()
+        InitializeComponent()
+        Dim font1 As Font = System.Drawing.SystemFonts.MessageBoxFont
+        Me.Font = New Font(font1.Name, 9.0!, font1.Style)
+    End Sub
+
+    Private Sub MyEditor_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
+        TextBox1.Focus()
+        TextBox1.SelectionStart = 0
+        TextBox1.SelectionLength = TextBox1.Text.Length
+    End Sub
+
+    Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress, TextBox2.KeyPress
+        Select Case True
+            Case Char.IsNumber(e.KeyChar), Char.IsControl(e.KeyChar), AllowNegative AndAlso e.KeyChar = "-"c
+                e.Handled = False
+            Case Else
+                e.Handled = True
+        End Select
     End Sub
 
     ''' <summary>
-    ''' Gives editor that behaviour, for its boxes textBox1 and textBox2. Call after InitializeComponent.
+    ''' Pasted text skips the key filter, so the values are checked again on OK.
     ''' </summary>
-    Public Shared Sub Attach(ByVal editor As Form, ByVal textBox1 As TextBox, ByVal textBox2 As TextBox, ByVal allowMinus As Boolean)
-        Dim font1 As Font = System.Drawing.SystemFonts.MessageBoxFont
-        editor.Font = New Font(font1.Name, 9.0!, font1.Style)
+    Private Function IsValidEdit() As Boolean
+        Dim value As Integer
+        If Not Integer.TryParse(TextBox1.Text.Trim(), value) OrElse Not Integer.TryParse(TextBox2.Text.Trim(), value) Then
+            MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
+            TextBox1.Focus()
+            Return False
+        End If
+        Return True
+    End Function
 
-        AddHandler editor.Activated, Sub()
-                                         textBox1.Focus()
-                                         textBox1.SelectionStart = 0
-                                         textBox1.SelectionLength = textBox1.Text.Length
-                                     End Sub
-
-        Dim keyPress As KeyPressEventHandler = Sub(sender As Object, e As KeyPressEventArgs)
-                                                   e.Handled = Not (Char.IsNumber(e.KeyChar) OrElse Char.IsControl(e.KeyChar) OrElse (allowMinus AndAlso e.KeyChar = "-"c))
-                                               End Sub
-        AddHandler textBox1.KeyPress, keyPress
-        AddHandler textBox2.KeyPress, keyPress
-
-        ' Pasted text skips the key filter, so the values are checked again on OK.
-        AddHandler editor.FormClosing, Sub(sender As Object, e As FormClosingEventArgs)
-                                           Dim value As Integer
-                                           If editor.DialogResult = DialogResult.OK AndAlso (Not Integer.TryParse(textBox1.Text.Trim(), value) OrElse Not Integer.TryParse(textBox2.Text.Trim(), value)) Then
-                                               MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
-                                               textBox1.Focus()
-                                               e.Cancel = True
-                                           End If
-                                       End Sub
+    Private Sub MyEditor_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        If Me.DialogResult = DialogResult.OK AndAlso Not IsValidEdit() Then e.Cancel = True
     End Sub
 
 End Class

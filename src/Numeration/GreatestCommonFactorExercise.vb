@@ -294,7 +294,7 @@ Public Class GreatestCommonFactorExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New GreatestCommonFactorEditor
+        Dim editor As New TwoNumberEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(m_valueSet.Value1)

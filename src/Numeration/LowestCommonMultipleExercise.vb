@@ -252,7 +252,7 @@ Public Class LowestCommonMultipleExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As LowestCommonMultipleEditor = New LowestCommonMultipleEditor()
+        Dim myEditor As TwoNumberEditor = New TwoNumberEditor()
 
         myEditor.GroupBox1.Text = ExerciseNumber.Text
         myEditor.TextBox1.Text = m_valueSet.Value1

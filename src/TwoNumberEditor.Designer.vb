@@ -1,6 +1,5 @@
-Namespace Numeration
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class GreatestCommonFactorEditor
+Partial Class TwoNumberEditor
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -79,7 +78,7 @@ Partial Class GreatestCommonFactorEditor
         Me.ButtonOk.Text = "&OK"
         Me.ButtonOk.UseVisualStyleBackColor = True
         '
-        'GreatestCommonFactorEditor
+        'TwoNumberEditor
         '
         Me.AcceptButton = Me.ButtonOk
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
@@ -93,7 +92,7 @@ Partial Class GreatestCommonFactorEditor
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "GreatestCommonFactorEditor"
+        Me.Name = "TwoNumberEditor"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
@@ -109,4 +108,3 @@ Partial Class GreatestCommonFactorEditor
     Friend WithEvents ButtonCancel As System.Windows.Forms.Button
     Friend WithEvents ButtonOk As System.Windows.Forms.Button
 End Class
-End Namespace
