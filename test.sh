@@ -4,6 +4,8 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# Saved options go to a folder of the run's own, so that options a user saved don't change what the tests see.
+export XDG_CONFIG_HOME=$(mktemp -d)
 dotnet build tests/ZallaLorMathResourceStudio6.Tests -nologo -v q
 out=$(mktemp)
 rc=0
