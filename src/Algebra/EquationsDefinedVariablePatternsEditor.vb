@@ -2,10 +2,11 @@ Imports ZallaLor.MathResourceStudio6.MyCollections
 
 Namespace Algebra
 ''' <summary>
-''' Edits the pattern list of the Equations - Defined Variable set: a checked pattern is active.
-''' Add takes the pattern typed in the box, Remove drops the selected one, Preview shows the
-''' selected pattern filled with numbers and a variable value from the set's range. Patterns gives
-''' back a new collection; the one passed in is left unchanged.
+''' Edits the pattern list of the Equations - Defined Variable set, and of Equations I with
+''' SolveForVariable: a checked pattern is active. Add takes the pattern typed in the box, Remove
+''' drops the selected one, Preview shows the selected pattern filled with numbers and a variable
+''' value from the set's range (for Equations I as the equation to solve). Patterns gives back a
+''' new collection; the one passed in is left unchanged.
 ''' </summary>
 Public Class EquationsDefinedVariablePatternsEditor
     Inherits System.Windows.Forms.Form
@@ -31,6 +32,7 @@ Public Class EquationsDefinedVariablePatternsEditor
     Public Property VariableLetter As String = "n"
     Public Property PreventConsecutiveSymbols As Boolean
     Public Property DotForMultiplication As Boolean
+    Public Property SolveForVariable As Boolean
 
     Public Sub New()
         Text = "Edit Patterns"
@@ -92,6 +94,12 @@ Public Class EquationsDefinedVariablePatternsEditor
     Private Sub ButtonPreview_Click(sender As Object, e As System.EventArgs) Handles ButtonPreview.Click
         If ListPatterns.SelectedIndex < 0 Then Exit Sub
         Dim variableValue As Integer
+        If SolveForVariable Then
+            Using preview As New FormExpressionPreview With {.MyExpression = CreateSampleExpression(CStr(ListPatterns.SelectedItem), variableValue)}
+                preview.ShowDialog(Me)
+            End Using
+            Exit Sub
+        End If
         Using preview As New FormDefinedVariableExpressionPreview
             preview.MyExpression = CreateSampleExpression(CStr(ListPatterns.SelectedItem), variableValue)
             preview.DefinedVariableInstructions = "Evaluate the expression when " & VariableLetter & " = " & variableValue & "."
@@ -105,33 +113,11 @@ Public Class EquationsDefinedVariablePatternsEditor
     ''' </summary>
     Friend Function CreateSampleExpression(pattern As String, ByRef variableValue As Integer) As EquationsDefinedVariableExpression
         Dim expression As New EquationsDefinedVariableExpression With {.Pattern = pattern, .MaxDecimalPlaces = MaxDecimalPlaces,
-            .VariableLetter = VariableLetter, .DotForMultiplication = DotForMultiplication, .PreventConsecutiveSymbols = PreventConsecutiveSymbols}
+            .VariableLetter = VariableLetter, .DotForMultiplication = DotForMultiplication, .PreventConsecutiveSymbols = PreventConsecutiveSymbols, .SolveForVariable = SolveForVariable}
         Dim low As Integer = Math.Min(RangeLow, RangeHigh)
         Dim high As Integer = Math.Max(RangeLow, RangeHigh)
         variableValue = FormWorkspace.MyRandom.Next(low, high + 1)
-        Dim symbols As String = "()[]{}*/+-"
-        Dim symbolTypes As AlgebraComponentTypeEnumeration() = {AlgebraComponentTypeEnumeration.LeftParenthesis, AlgebraComponentTypeEnumeration.RightParenthesis,
-            AlgebraComponentTypeEnumeration.LeftBracket, AlgebraComponentTypeEnumeration.RightBracket,
-            AlgebraComponentTypeEnumeration.LeftCurlyBrace, AlgebraComponentTypeEnumeration.RightCurlyBrace,
-            AlgebraComponentTypeEnumeration.SymbolMultiply, AlgebraComponentTypeEnumeration.SymbolDivision,
-            AlgebraComponentTypeEnumeration.SymbolAddition, AlgebraComponentTypeEnumeration.SymbolSubtraction}
-        For Each character As Char In pattern
-            Select Case character
-                Case "v"c
-                    expression.ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.Variable, CStr(variableValue)))
-                Case "n"c
-                    expression.ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.NumberInteger, CStr(FormWorkspace.MyRandom.Next(low, high + 1))))
-                Case "d"c
-                    Dim places As Integer = MyMath.Utilities.GetDecimalPlaces(DecimalPlaces, 1)(0)
-                    expression.ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.NumberDecimal, MyMath.Utilities.GetDecimalValue(FormWorkspace.MyRandom.Next(low, high + 1), places)))
-                Case "e"c
-                    expression.ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.Exponent, CStr(MyMath.Utilities.GetExponents(Exponents, 1)(0))))
-                Case Else
-                    If symbols.IndexOf(character) >= 0 Then
-                        expression.ParseComponents.Add(New ParseComponent(symbolTypes(symbols.IndexOf(character)), character))
-                    End If
-            End Select
-        Next
+        expression.ParsePattern(variableValue, low, high, MyMath.Utilities.GetDecimalPlaces(DecimalPlaces, 1), MyMath.Utilities.GetExponents(Exponents, 1))
         expression.SetParseValue()
         expression.CalculateSolution()
         expression.SetDisplayValue()

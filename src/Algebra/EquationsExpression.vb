@@ -34,6 +34,12 @@ Namespace Algebra
         ''' The formatted value; empty when the expression cannot be calculated.
         ''' </summary>
         Public Property Answer As String = String.Empty
+        ''' <summary>
+        ''' Equations I: the expression is the left side of an equation whose right side is its
+        ''' value (Solution), and the answer is the variable's value: 3 × y + 4 = 10, y = 2.
+        ''' </summary>
+        Public Property SolveForVariable As Boolean
+        Private _side As String = String.Empty
 
         Public ReadOnly Property ParseComponents As TCollection(Of ParseComponent)
             Get
@@ -43,7 +49,7 @@ Namespace Algebra
 
         Public ReadOnly Property Solution As String
             Get
-                Return Answer
+                Return If(SolveForVariable, _side, Answer)
             End Get
         End Property
 #End Region
@@ -60,6 +66,36 @@ Namespace Algebra
         Private Shared Function IsOpening(ByVal type As AlgebraComponentTypeEnumeration) As Boolean
             Return type = AlgebraComponentTypeEnumeration.LeftParenthesis OrElse type = AlgebraComponentTypeEnumeration.LeftBracket OrElse type = AlgebraComponentTypeEnumeration.LeftCurlyBrace
         End Function
+
+        ''' <summary>
+        ''' Fills ParseComponents from Pattern: v takes variableValue, n and d a value from low to
+        ''' high (d with one of the decimal place counts), e one of the exponents; the symbols stay
+        ''' and other characters are dropped.
+        ''' </summary>
+        Public Sub ParsePattern(ByVal variableValue As Integer, ByVal low As Integer, ByVal high As Integer, ByVal decimals() As Integer, ByVal exponents() As Integer)
+            Dim symbols As String = "()[]{}*/+-"
+            Dim symbolTypes As AlgebraComponentTypeEnumeration() = {AlgebraComponentTypeEnumeration.LeftParenthesis, AlgebraComponentTypeEnumeration.RightParenthesis,
+                AlgebraComponentTypeEnumeration.LeftBracket, AlgebraComponentTypeEnumeration.RightBracket,
+                AlgebraComponentTypeEnumeration.LeftCurlyBrace, AlgebraComponentTypeEnumeration.RightCurlyBrace,
+                AlgebraComponentTypeEnumeration.SymbolMultiply, AlgebraComponentTypeEnumeration.SymbolDivision,
+                AlgebraComponentTypeEnumeration.SymbolAddition, AlgebraComponentTypeEnumeration.SymbolSubtraction}
+            ParseComponents.Clear()
+            For Each character As Char In Pattern
+                Select Case character
+                    Case "v"c
+                        ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.Variable, CStr(variableValue)))
+                    Case "n"c
+                        ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.NumberInteger, CStr(FormWorkspace.MyRandom.Next(low, high + 1))))
+                    Case "d"c
+                        Dim places As Integer = decimals(MyMath.Utilities.GetDecimalCounter() Mod decimals.Length)
+                        ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.NumberDecimal, MyMath.Utilities.GetDecimalValue(FormWorkspace.MyRandom.Next(low, high + 1), places)))
+                    Case "e"c
+                        ParseComponents.Add(New ParseComponent(AlgebraComponentTypeEnumeration.Exponent, CStr(exponents(MyMath.Utilities.GetDecimalCounter() Mod exponents.Length))))
+                    Case Else
+                        If symbols.IndexOf(character) >= 0 Then ParseComponents.Add(New ParseComponent(symbolTypes(symbols.IndexOf(character)), character))
+                End Select
+            Next
+        End Sub
 
         ''' <summary>
         ''' Builds ParseValue: brackets and braces become parentheses, negative operands are enclosed,
@@ -113,6 +149,10 @@ Namespace Algebra
             value = Math.Round(value, Math.Max(0, MaxDecimalPlaces))
             SolutionValue = value
             Answer = MyMath.Utilities.FormatNumber(value, MyMath.Utilities.GetNumberOfDecimalPlaces(value), False)
+            If SolveForVariable Then
+                _side = Answer
+                Answer = If(ParseComponents.Where(Function(component) component.ParseType = AlgebraComponentTypeEnumeration.Variable).Select(Function(component) component.Value).FirstOrDefault(), String.Empty)
+            End If
             _answerLabel.Text = Answer
             Return True
         End Function
@@ -146,6 +186,12 @@ Namespace Algebra
                 previousIsSymbol = symbol
             Next
             _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.SymbolAddition, "=") With {.Symbol = True})
+            If SolveForVariable Then
+                ' The side's value, then the letter set apart by spaces: 3 × y + 4 = 10      y = ___
+                _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.NumberDecimal, _side))
+                _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.Variable, Space(6) & VariableLetter))
+                _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.SymbolAddition, "=") With {.Symbol = True})
+            End If
             _answerLabel.Text = Answer
         End Sub
 

@@ -61,6 +61,7 @@ Public Class ExerciseFamiliesTests
     <InlineData("Table Drills Subtraction", "TableDrillSubtraction")>
     <InlineData("Table Drills Multiplication", "TableDrillMultiplication")>
     <InlineData("Table Drills Division", "TableDrillDivision")>
+    <InlineData("Equations I", "Algebra.EquationsI")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
@@ -205,6 +206,26 @@ Public Class ExerciseFamiliesTests
                 Dim given As Integer = Integer.Parse(match.Groups(1).Value, Globalization.NumberStyles.AllowThousands)
                 Dim result As Integer = Integer.Parse(match.Groups(2).Value, Globalization.NumberStyles.AllowThousands)
                 Assert.Equal(result, problem.Multiplier * Integer.Parse(valueSet.ProblemSolution, Globalization.NumberStyles.AllowThousands) + problem.Sign * given)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>An Equations I answer, put in for the variable, gives the right side of the shown equation.</summary>
+    <Fact>
+    Public Sub EquationsIAnswerSolvesTheShownEquation()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            For Each exercise As Algebra.EquationsIExercise In AddFromMenu(workspace, "Equations I").Items
+                Dim answer As String = exercise.AcquireFormattedSolution()
+                Dim check As New Algebra.EquationsExpression With {.MaxDecimalPlaces = exercise.Expression.MaxDecimalPlaces}
+                For Each component As Algebra.ParseComponent In exercise.Expression.ParseComponents
+                    check.ParseComponents.Add(New Algebra.ParseComponent(component.ParseType, If(component.ParseType = Enumerations.AlgebraComponentTypeEnumeration.Variable, answer, component.Value)))
+                Next
+                check.SetParseValue()
+                Assert.True(check.CalculateSolution())
+                Assert.Equal(exercise.Expression.Solution, check.Answer)
             Next
         Finally
             workspace.Dispose()
