@@ -189,7 +189,7 @@ Namespace Algebra
             If SolveForVariable Then
                 ' The side's value, then the letter set apart by spaces: 3 × y + 4 = 10      y = ___
                 _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.NumberDecimal, _side))
-                _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.Variable, Space(6) & VariableLetter))
+                _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.Variable, Space(6) & VariableLetter) With {.Symbol = True})
                 _displayComponents.Add(New DisplayComponent(AlgebraComponentTypeEnumeration.SymbolAddition, "=") With {.Symbol = True})
             End If
             _answerLabel.Text = Answer
