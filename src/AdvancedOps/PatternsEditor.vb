@@ -5,13 +5,16 @@ Namespace AdvancedOps
 ''' Edits the pattern list of the multiple-operations set: a checked pattern is active. Add takes
 ''' the pattern typed in the box, Remove drops the selected one, Preview shows the selected pattern
 ''' filled with numbers from the set's range. Patterns gives back a new collection; the one passed
-''' in is left unchanged.
+''' in is left unchanged. EquationsDefinedVariablePatternsEditor takes its list and buttons, with
+''' its own pattern characters and preview.
 ''' </summary>
 Public Class PatternsEditor
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>The characters a pattern may hold.</summary>
-    Private Const PatternCharacters As String = "nde^()[]*/+- ="
+    ''' <summary>The characters a pattern may hold, those it needs one of, and the hint shown otherwise.</summary>
+    Protected PatternCharacters As String = "nde^()[]*/+- ="
+    Protected RequiredCharacters As String = "nd"
+    Protected PatternHint As String = "A pattern holds n (number), d (decimal), e (exponent), + - * / and ( ) [ ]."
 
     Friend WithEvents ListPatterns As New CheckedListBox With {.Location = New Point(12, 12), .Size = New Size(260, 184), .CheckOnClick = True}
     Friend WithEvents TextBoxPattern As New TextBox With {.Location = New Point(12, 204), .Size = New Size(170, 20)}
@@ -59,11 +62,11 @@ Public Class PatternsEditor
     End Property
 
     ''' <summary>
-    ''' A pattern needs at least one n or d and only the pattern characters.
+    ''' A pattern needs at least one of the required characters and only the pattern characters.
     ''' </summary>
-    Friend Shared Function IsValidPattern(pattern As String) As Boolean
+    Friend Function IsValidPattern(pattern As String) As Boolean
         If String.IsNullOrWhiteSpace(pattern) Then Return False
-        If pattern.IndexOfAny("nd".ToCharArray()) < 0 Then Return False
+        If pattern.IndexOfAny(RequiredCharacters.ToCharArray()) < 0 Then Return False
         For Each character As Char In pattern
             If PatternCharacters.IndexOf(character) < 0 Then Return False
         Next
@@ -73,7 +76,7 @@ Public Class PatternsEditor
     Private Sub ButtonAdd_Click(sender As Object, e As System.EventArgs) Handles ButtonAdd.Click
         Dim pattern As String = TextBoxPattern.Text.Trim()
         If Not IsValidPattern(pattern) Then
-            MsgBox("A pattern holds n (number), d (decimal), e (exponent), + - * / and ( ) [ ].", MsgBoxStyle.Exclamation, Application.ProductName)
+            MsgBox(PatternHint, MsgBoxStyle.Exclamation, Application.ProductName)
             TextBoxPattern.Focus()
             Exit Sub
         End If
@@ -86,9 +89,12 @@ Public Class PatternsEditor
     End Sub
 
     Private Sub ButtonPreview_Click(sender As Object, e As System.EventArgs) Handles ButtonPreview.Click
-        If ListPatterns.SelectedIndex < 0 Then Exit Sub
+        If ListPatterns.SelectedIndex >= 0 Then ShowPreview(CStr(ListPatterns.SelectedItem))
+    End Sub
+
+    Protected Overridable Sub ShowPreview(pattern As String)
         Using preview As New FormMultipleOperationsExpressionPreview
-            preview.MyExpression = CreateSampleExpression(CStr(ListPatterns.SelectedItem))
+            preview.MyExpression = CreateSampleExpression(pattern)
             preview.ShowDialog(Me)
         End Using
     End Sub

@@ -16,26 +16,10 @@ Public Class EquationsI
 
 	Inherits ExerciseSet
 
-#Region " Variables "
+#Region " Properties "
 
 	Private _expressions As New TCollection(Of EquationsExpression)
 	Private _patterns As New TCollection(Of PatternItem)
-
-	Private _rangeHigh As Integer = 9
-	Private _rangeLow As Integer = 1
-	Private _decimalPlaces As String = CStr(0)
-	Private _maxDecimalPlaces As Integer = 3
-	Private _exponents As String = CStr(2)
-	Private _editPatterns As String = String.Empty
-	Private _limitNegativeSolutions As Boolean
-	Private _limitFractionalSolutions As Boolean
-	Private _variableLetter As String = "y"
-	Private _dotForMultiplication As Boolean
-	Private _preventConsecutiveSymbols As Boolean
-
-#End Region
-
-#Region " Properties "
 
 	'not browsable
 	Public ReadOnly Property Expressions() As TCollection(Of EquationsExpression)
@@ -52,119 +36,47 @@ Public Class EquationsI
 	End Property
 
 	<System.ComponentModel.Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), -99, 99)>
-	Public Property RangeHigh() As Integer
-		Get
-			Return _rangeHigh
-		End Get
-		Set(value As Integer)
-			_rangeHigh = value
-		End Set
-	End Property
+	Public Property RangeHigh As Integer = 9
 
 	<System.ComponentModel.Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), -99, 99)>
-	Public Property RangeLow() As Integer
-		Get
-			Return _rangeLow
-		End Get
-		Set(value As Integer)
-			_rangeLow = value
-		End Set
-	End Property
+	Public Property RangeLow As Integer = 1
 
-	<System.ComponentModel.Browsable(True),
-	 System.ComponentModel.TypeConverter(GetType(ConverterGeneric)),
+	''' <summary>The decimal place counts and the exponents are text from their editors ("0|2").</summary>
+	<System.ComponentModel.Browsable(True), System.ComponentModel.TypeConverter(GetType(ConverterGeneric)),
 	 System.ComponentModel.Editor(GetType(EditorDecimalPlaces), GetType(System.Drawing.Design.UITypeEditor))>
-	Public Property DecimalPlaces() As String
-		Get
-			Return _decimalPlaces
-		End Get
-		Set(value As String)
-			_decimalPlaces = value
-		End Set
-	End Property
+	Public Property DecimalPlaces As String = CStr(0)
 
 	<System.ComponentModel.Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9)>
-	Public Property MaxDecimalPlaces() As Integer
-		Get
-			Return _maxDecimalPlaces
-		End Get
-		Set(value As Integer)
-			_maxDecimalPlaces = value
-		End Set
-	End Property
+	Public Property MaxDecimalPlaces As Integer = 3
 
-	<System.ComponentModel.Browsable(True),
-	 System.ComponentModel.TypeConverter(GetType(ConverterGeneric)),
+	<System.ComponentModel.Browsable(True), System.ComponentModel.TypeConverter(GetType(ConverterGeneric)),
 	 System.ComponentModel.Editor(GetType(EditorExponents), GetType(System.Drawing.Design.UITypeEditor))>
-	Public Property Exponents() As String
-		Get
-			Return _exponents
-		End Get
-		Set(value As String)
-			_exponents = value
-		End Set
-	End Property
+	Public Property Exponents As String = CStr(2)
 
 	''' <summary>Always empty: the grid row only holds the button that opens the patterns editor.</summary>
 	<System.ComponentModel.TypeConverter(GetType(ConverterGeneric))>
 	Public Property EditPatterns() As String
 		Get
-			Return _editPatterns
+			Return String.Empty
 		End Get
 		Set
-			_editPatterns = String.Empty
 		End Set
 	End Property
 
 	<System.ComponentModel.Browsable(True), PropertyValueDisplayedAs("", "")>
-	Public Property LimitNegativeSolutions() As Boolean
-		Get
-			Return _limitNegativeSolutions
-		End Get
-		Set(value As Boolean)
-			_limitNegativeSolutions = value
-		End Set
-	End Property
+	Public Property LimitNegativeSolutions As Boolean
 
 	<System.ComponentModel.Browsable(True), PropertyValueDisplayedAs("", "")>
-	Public Property LimitFractionalSolutions() As Boolean
-		Get
-			Return _limitFractionalSolutions
-		End Get
-		Set(value As Boolean)
-			_limitFractionalSolutions = value
-		End Set
-	End Property
+	Public Property LimitFractionalSolutions As Boolean
 
 	<System.ComponentModel.Browsable(True), PropertyValueDisplayedAs("a", "b", "k", "n", "x", "y", "z")>
-	Public Property VariableLetter() As String
-		Get
-			Return _variableLetter
-		End Get
-		Set(value As String)
-			_variableLetter = value
-		End Set
-	End Property
+	Public Property VariableLetter As String = "y"
 
 	<System.ComponentModel.Browsable(True), PropertyValueDisplayedAs("", "")>
-	Public Property DotForMultiplication() As Boolean
-		Get
-			Return _dotForMultiplication
-		End Get
-		Set(value As Boolean)
-			_dotForMultiplication = value
-		End Set
-	End Property
+	Public Property DotForMultiplication As Boolean
 
 	<System.ComponentModel.Browsable(True), PropertyValueDisplayedAs("", "")>
-	Public Property PreventConsecutiveSymbols() As Boolean
-		Get
-			Return _preventConsecutiveSymbols
-		End Get
-		Set(value As Boolean)
-			_preventConsecutiveSymbols = value
-		End Set
-	End Property
+	Public Property PreventConsecutiveSymbols As Boolean
 
 #End Region
 
