@@ -415,6 +415,7 @@ Public Class EquationsDefinedVariable
 	''' </summary>
 	Public Overrides Sub SetupAfterOpen(width As Integer)
 		CreateExercises()
+		UpdateExerciseValues()
 		LoadExpressionsDisplay()
 		RefreshStructure()
 		MyBase.SetupAfterOpen(width)
