@@ -45,6 +45,7 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
     <InlineData("Plot Lines", "Coordinates.PlotLines")>
     <InlineData("Slope-Intercept Form", "Coordinates.SlopeIntercept")>
+    <InlineData("Equations - Defined Variable", "Algebra.EquationsDefinedVariable")>
     <InlineData("Inequalities", "Algebra.Inequalities")>
     <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
@@ -54,6 +55,8 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Custom Word Problems", "CustomWordProblems.MyWordProblems")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = StartWorkspace()
+        ' Defaults that draw repeats bring up the modal notice; left unanswered it would hold the run.
+        Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(New List(Of String))
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
         Try
             Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
@@ -82,6 +85,7 @@ Public Class GraphsPuzzlesAlgebraTests
             Assert.Equal(added.Items.Count, opened.Items.Count)
             Assert.Equal(xml, ElementXml(opened))
         Finally
+            closer.Dispose()
             workspace.Dispose()
             If File.Exists(path) Then File.Delete(path)
         End Try
