@@ -486,11 +486,6 @@ Public Class FormWorkspace
         UpdateAllButtons()
     End Sub
 
-    Private Sub MenuItemSaveDesignGroup_Click(sender As Object, e As System.EventArgs) Handles MenuItemSaveDesignGroup.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.SaveDesignGroup()
-    End Sub
-
     Private Sub MenuItemInsertDesignGroup_Click(sender As Object, e As System.EventArgs) Handles MenuItemInsertDesignGroup.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
@@ -514,19 +509,22 @@ Public Class FormWorkspace
         End Using
     End Sub
 
-    Private Sub MenuItemSave_Click(sender As Object, e As System.EventArgs) Handles MenuItemSave.Click, ButtonItemQatSave.Click
+    ''' <summary>The commands that the active document carries out by itself.</summary>
+    Private Sub MenuItemViewCommand_Click(sender As Object, e As System.EventArgs) Handles MenuItemSave.Click, ButtonItemQatSave.Click, MenuItemSaveAs.Click, MenuItemSaveAsTemplate.Click, MenuItemPrint.Click, MenuItemPageSetup.Click, MenuItemMoveUp.Click, MenuItemMoveDown.Click, MenuItemSaveDesignGroup.Click, MenuItemNumbering.Click, MenuItemBackground.Click
         Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.Save()
-    End Sub
-
-    Private Sub MenuItemSaveAs_Click(sender As Object, e As System.EventArgs) Handles MenuItemSaveAs.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.SaveAs()
-    End Sub
-
-    Private Sub MenuItemSaveAsTemplate_Click(sender As Object, e As System.EventArgs) Handles MenuItemSaveAsTemplate.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.SaveAsTemplate()
+        If view Is Nothing Then Exit Sub
+        Select Case True
+            Case sender Is MenuItemSave OrElse sender Is ButtonItemQatSave : view.Save()
+            Case sender Is MenuItemSaveAs : view.SaveAs()
+            Case sender Is MenuItemSaveAsTemplate : view.SaveAsTemplate()
+            Case sender Is MenuItemPrint : view.Print()
+            Case sender Is MenuItemPageSetup : view.PageSetup()
+            Case sender Is MenuItemMoveUp : view.MoveItemUp()
+            Case sender Is MenuItemMoveDown : view.MoveItemDown()
+            Case sender Is MenuItemSaveDesignGroup : view.SaveDesignGroup()
+            Case sender Is MenuItemNumbering : view.EditNumbering()
+            Case Else : view.EditBackground()
+        End Select
     End Sub
 
     ''' <summary>The recent documents, newest first; files that are gone are dropped first.</summary>
@@ -550,11 +548,6 @@ Public Class FormWorkspace
         CloseActiveDocument()
     End Sub
 
-    Private Sub MenuItemPrint_Click(sender As Object, e As System.EventArgs) Handles MenuItemPrint.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.Print()
-    End Sub
-
     Private Sub MenuItemQuickPrint_Click(sender As Object, e As System.EventArgs) Handles MenuItemQuickPrint.Click, ButtonItemQatQuickPrint.Click
         PrintQuickDocument()
     End Sub
@@ -569,11 +562,6 @@ Public Class FormWorkspace
         End Using
     End Sub
 
-    Private Sub MenuItemPageSetup_Click(sender As Object, e As System.EventArgs) Handles MenuItemPageSetup.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.PageSetup()
-    End Sub
-
     Private Sub MenuItemExit_Click(sender As Object, e As System.EventArgs) Handles MenuItemExit.Click
         Close()
     End Sub
@@ -586,27 +574,21 @@ Public Class FormWorkspace
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing OrElse view.UndoRedo.UndoStack.Count = 0 Then Exit Sub
         view.Undo()
-        UpdateQatUndoButtons()
-        UpdateEditButtons()
-        UpdateMoveButtons()
+        UpdateAllButtons()
     End Sub
 
     Private Sub MenuItemRedo_Click(sender As Object, e As System.EventArgs) Handles MenuItemRedo.Click, ButtonItemQatRedo.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing OrElse view.UndoRedo.RedoStack.Count = 0 Then Exit Sub
         view.Redo()
-        UpdateQatUndoButtons()
-        UpdateEditButtons()
-        UpdateMoveButtons()
+        UpdateAllButtons()
     End Sub
 
     Private Sub MenuItemCut_Click(sender As Object, e As System.EventArgs) Handles MenuItemCut.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing OrElse view.DocumentData.SelectedObject Is Nothing Then Exit Sub
         ClipboardItem = view.CutSelectedObject()
-        UpdateEditButtons()
-        UpdateMoveButtons()
-        UpdateQatUndoButtons()
+        UpdateAllButtons()
     End Sub
 
     Private Sub MenuItemCopy_Click(sender As Object, e As System.EventArgs) Handles MenuItemCopy.Click
@@ -621,28 +603,14 @@ Public Class FormWorkspace
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
         view.PasteObject(ClipboardItem, PastePositionEnumeration.PasteAfter)
-        UpdateQatUndoButtons()
-        UpdateEditButtons()
-        UpdateMoveButtons()
+        UpdateAllButtons()
     End Sub
 
     Private Sub MenuItemDelete_Click(sender As Object, e As System.EventArgs) Handles MenuItemDelete.Click
         Dim view As UDocumentView = ActiveView()
         If view Is Nothing Then Exit Sub
         view.DeleteObject()
-        UpdateQatUndoButtons()
-        UpdateEditButtons()
-        UpdateMoveButtons()
-    End Sub
-
-    Private Sub MenuItemMoveUp_Click(sender As Object, e As System.EventArgs) Handles MenuItemMoveUp.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.MoveItemUp()
-    End Sub
-
-    Private Sub MenuItemMoveDown_Click(sender As Object, e As System.EventArgs) Handles MenuItemMoveDown.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.MoveItemDown()
+        UpdateAllButtons()
     End Sub
 
     Private Sub MenuItemAddSection_Click(sender As Object, e As System.EventArgs) Handles MenuItemAddSectionOneColumn.Click, MenuItemAddSectionTwoColumn.Click, MenuItemAddSectionAutoColumn.Click
@@ -787,16 +755,6 @@ Public Class FormWorkspace
             view.RefreshAllElementsAndBuild()
             view.RefreshPropertyGrid()
         End If
-    End Sub
-
-    Private Sub MenuItemNumbering_Click(sender As Object, e As System.EventArgs) Handles MenuItemNumbering.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.EditNumbering()
-    End Sub
-
-    Private Sub MenuItemBackground_Click(sender As Object, e As System.EventArgs) Handles MenuItemBackground.Click
-        Dim view As UDocumentView = ActiveView()
-        If view IsNot Nothing Then view.EditBackground()
     End Sub
 
     Private Sub MenuItemOptions_Click(sender As Object, e As System.EventArgs) Handles MenuItemOptions.Click

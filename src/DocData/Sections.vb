@@ -5,36 +5,11 @@ Imports VisualHint.SmartPropertyGrid
 Namespace DocData
 ''' <summary>A section whose elements run in one full-width column.</summary>
 Public Class OneColumnSection
-    Inherits Section
+    Inherits ColumnsSection
 
     Public Sub New()
-        SectionType = Enumerations.SectionTypeEnumeration.OneColumn
-        ColumnType = "One Column"
+        MyBase.New(Enumerations.SectionTypeEnumeration.OneColumn, "One Column", False)
     End Sub
-
-    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
-        SectionUtilities.GetProperties(Me, propGrid, False)
-    End Sub
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, True)
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, False)
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Function Clone() As Object
-        Return SectionUtilities.CloneSection(Me, DirectCast(MemberwiseClone(), Section))
-    End Function
 End Class
 
 ''' <summary>
@@ -42,70 +17,20 @@ End Class
 ''' each element goes to the column it was added in.
 ''' </summary>
 Public Class TwoColumnSection
-    Inherits Section
+    Inherits ColumnsSection
 
     Public Sub New()
-        SectionType = Enumerations.SectionTypeEnumeration.TwoColumn
-        ColumnType = "Two Column"
+        MyBase.New(Enumerations.SectionTypeEnumeration.TwoColumn, "Two Column", True)
     End Sub
-
-    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
-        SectionUtilities.GetProperties(Me, propGrid, True)
-    End Sub
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, True)
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, False)
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Function Clone() As Object
-        Return SectionUtilities.CloneSection(Me, DirectCast(MemberwiseClone(), Section))
-    End Function
 End Class
 
 ''' <summary>A section whose elements flow from one half-width column into the next.</summary>
 Public Class AutoColumnSection
-    Inherits Section
+    Inherits ColumnsSection
 
     Public Sub New()
-        SectionType = Enumerations.SectionTypeEnumeration.AutoColumn
-        ColumnType = "Auto Flow"
+        MyBase.New(Enumerations.SectionTypeEnumeration.AutoColumn, "Auto Flow", False)
     End Sub
-
-    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
-        SectionUtilities.GetProperties(Me, propGrid, False)
-    End Sub
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, True)
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        Return SectionUtilities.WriteSection(Me, writer, False)
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        SectionUtilities.ReadSection(Me, iterator)
-    End Sub
-
-    Public Overrides Function Clone() As Object
-        Return SectionUtilities.CloneSection(Me, DirectCast(MemberwiseClone(), Section))
-    End Function
 End Class
 
 ''' <summary>
@@ -114,57 +39,75 @@ End Class
 ''' for a document, an Elements element with each element's own XML. UDocumentView.ReadSections and
 ''' LoadSectionOptions read this layout.
 ''' </summary>
-Friend Module SectionUtilities
+Public MustInherit Class ColumnsSection
+    Inherits Section
 
-    Friend Sub GetProperties(ByVal section As Section, ByVal propGrid As PropertyGrid, ByVal hasColumns As Boolean)
+    ''' <summary>Whether the grid offers the column spacing and first column width.</summary>
+    Private ReadOnly _hasColumns As Boolean
+
+    Protected Sub New(ByVal type As Enumerations.SectionTypeEnumeration, ByVal typeName As String, ByVal hasColumns As Boolean)
+        SectionType = type
+        ColumnType = typeName
+        _hasColumns = hasColumns
+    End Sub
+
+    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
         Dim catRoot As PropertyEnumerator = propGrid.AppendRootCategory(1, "Section Options")
         catRoot.Property.Tag = Enumerations.PropertyTagEnumeration.Category
         Dim prop As PropertyEnumerator
 
-        prop = propGrid.AppendProperty(catRoot, 1, "Background Color", section, "BackgroundColor", "")
+        prop = propGrid.AppendProperty(catRoot, 1, "Background Color", Me, "BackgroundColor", "")
         prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
         prop.Property.Comment = "The color used to display the background of the section."
 
-        prop = propGrid.AppendProperty(catRoot, 2, "Start On New Page", section, "StartOnNewPage", "")
+        prop = propGrid.AppendProperty(catRoot, 2, "Start On New Page", Me, "StartOnNewPage", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New PropertyCheckboxLook
         prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
         prop.Property.Comment = "Determines whether the section starts on a new page."
 
-        prop = propGrid.AppendProperty(catRoot, 2, "Restart Numbering", section, "RestartNumbering", "")
+        prop = propGrid.AppendProperty(catRoot, 2, "Restart Numbering", Me, "RestartNumbering", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New PropertyCheckboxLook
         prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
         prop.Property.Comment = "Determines whether exercise numbering starts again at 1 in this section."
 
-        If hasColumns Then
-            prop = propGrid.AppendProperty(catRoot, 4, "Column Spacing", section, "ColumnSpacing", "")
+        If _hasColumns Then
+            prop = propGrid.AppendProperty(catRoot, 4, "Column Spacing", Me, "ColumnSpacing", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
             prop.Property.Comment = "Sets the space between the columns in 100ths of an inch. Range 0 to 100."
 
-            prop = propGrid.AppendProperty(catRoot, 4, "First Column Width", section, "ColumnWidth", "")
+            prop = propGrid.AppendProperty(catRoot, 4, "First Column Width", Me, "ColumnWidth", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
             prop.Property.Comment = "Sets the width of the first column as a percentage of the section width. Range 20 to 80."
         End If
 
-        section.Border.GetProperties(propGrid, catRoot, "Border")
-        section.Padding.GetProperties(propGrid, catRoot, "Border Padding")
+        Border.GetProperties(propGrid, catRoot, "Border")
+        Padding.GetProperties(propGrid, catRoot, "Border Padding")
     End Sub
 
+    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Return WriteSection(writer, True)
+    End Function
+
+    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Return WriteSection(writer, False)
+    End Function
+
     ''' <summary>Writes the section element; withElements adds the section's elements (a document or design group).</summary>
-    Friend Function WriteSection(ByVal section As Section, ByVal writer As XmlTextWriter, ByVal withElements As Boolean) As XmlTextWriter
+    Private Function WriteSection(ByVal writer As XmlTextWriter, ByVal withElements As Boolean) As XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(section.SectionType.ToString, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, section, "General")
-        writer = section.Border.WriteProperties(writer)
-        writer = section.Padding.WriteProperties(writer)
-        section.ElementPropertyExpansion.WriteProperties(writer, "PropertyExpansion")
+        writer.WriteStartElement(SectionType.ToString, "http://www.zallalor.com")
+        writer = XmlUtilities.WriteProperties(writer, Me, "General")
+        writer = Border.WriteProperties(writer)
+        writer = Padding.WriteProperties(writer)
+        ElementPropertyExpansion.WriteProperties(writer, "PropertyExpansion")
         If withElements Then
             writer.WriteStartElement("Elements", "http://www.zallalor.com")
-            For Each element As Element In section.DataElements
+            For Each element As Element In DataElements
                 writer = element.WriteElement(writer)
             Next
             writer.WriteEndElement()
@@ -174,19 +117,21 @@ Friend Module SectionUtilities
     End Function
 
     ''' <summary>Reads what WriteSection wrote; iterator.Current is the section element. Elements are read by the caller.</summary>
-    Friend Sub ReadSection(ByVal section As Section, ByVal iterator As XPathNodeIterator)
+    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
         If iterator Is Nothing Then Return
-        XmlUtilities.ReadProperties(iterator, section, "General")
-        section.Border.ReadProperties(iterator)
-        section.Padding.ReadProperties(iterator)
-        section.ElementPropertyExpansion.ReadProperties(iterator)
+        XmlUtilities.ReadProperties(iterator, Me, "General")
+        Border.ReadProperties(iterator)
+        Padding.ReadProperties(iterator)
+        ElementPropertyExpansion.ReadProperties(iterator)
+    End Sub
+
+    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
+        ReadElement(iterator)
     End Sub
 
     ''' <summary>Completes a MemberwiseClone: own elements, border, padding and property expansion.</summary>
-    Friend Function CloneSection(ByVal source As Section, ByVal clonedSection As Section) As Section
-        clonedSection = source.Clone(clonedSection)
-        Return DirectCast(source.CloneBase(clonedSection), Section)
+    Public Overrides Function Clone() As Object
+        Return CloneBase(Clone(DirectCast(MemberwiseClone(), Section)))
     End Function
-
-End Module
+End Class
 End Namespace
