@@ -352,9 +352,8 @@ Public Class Angles
         For Each vs As AnglesValueSet In newValueSets
             ValueSets.Add(CType(vs.Clone, AnglesValueSet))
         Next
-        For Each ex As Exercise In exercises
-            Me.Items.Add(CType(ex.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

@@ -325,9 +325,8 @@ Public Class BeforeAfterBetween
         For Each item As BeforeAfterBetweenValueSet In shuffledValueSets
             ValueSets.Add(CType(item.Clone, BeforeAfterBetweenValueSet))
         Next
-        For Each item As Exercise In shuffledItems
-            Me.Items.Add(CType(item.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

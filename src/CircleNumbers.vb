@@ -416,7 +416,6 @@ Public Class CircleNumbers : Inherits ExerciseSet
         Dim prbVs As New TCollection(Of CircleNumbersValueSet)
         Dim itms As New ItemCollection
         Dim vs As CircleNumbersValueSet
-        Dim ex As Exercise
         Dim ra As TCollection(Of Integer)
 
         ra = MyMath.Utilities.GetScrambledIntegers(ValueSets.Count)
@@ -435,9 +434,8 @@ Public Class CircleNumbers : Inherits ExerciseSet
             ValueSets.Add(CType(vs.Clone, CircleNumbersValueSet))
         Next vs
 
-        For Each ex In itms
-            Items.Add(CType(ex.Clone, Exercise))
-        Next ex
+        CreateExercises()
+        CreateStructure()
     End Sub
 
 	Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

@@ -358,9 +358,8 @@ Public Class Circles
         For Each valueSet As CirclesValueSet In newValueSets
             ValueSets.Add(CType(valueSet.Clone, CirclesValueSet))
         Next
-        For Each ex As Exercise In newExercises
-            Items.Add(CType(ex.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

@@ -298,9 +298,8 @@ Public Class ComparingNumbers
         Next
 
         'exercises
-        For Each e As Items.Exercise In scrambledItems
-            Me.Items.Add(CType(e.Clone, Items.Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
 
     End Sub
 

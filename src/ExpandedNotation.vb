@@ -441,9 +441,8 @@ Public Class ExpandedNotation
         For Each vSet As ExpandedNotationValueSet In vSets
             ValueSets.Add(DirectCast(vSet.Clone, ExpandedNotationValueSet))
         Next
-        For Each exercise As Exercise In items
-            Me.Items.Add(DirectCast(exercise.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
 
     End Sub
 

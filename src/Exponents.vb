@@ -356,9 +356,8 @@ Public Class Exponents
             ValueSets.Add(CType(valueSet.Clone, ExponentsValueSet))
         Next
 
-        For Each exerciseItem As Exercise In scrambledExercises
-            Items.Add(CType(exerciseItem.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     ''' <summary>

@@ -295,7 +295,6 @@ Public Class Factors
         Dim TestSet As New TCollection(Of FactorsValueSet)
         Dim originalPosition As Integer
         Dim tempList As New Items.ItemCollection
-        Dim exercise As Items.Exercise
         Dim iList As TCollection(Of Integer) = Utilities.GetScrambledIntegers(Me.ValueSets.Count)
         Dim index As Integer
 
@@ -315,9 +314,8 @@ Public Class Factors
         Next
 
         'Replace the exercise list
-        For Each exercise In tempList
-            Me.Items.Add(CType(exercise.Clone(), Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(writer As Xml.XmlTextWriter) As Xml.XmlTextWriter

@@ -308,9 +308,8 @@ Public Class MeanMedianMode
 		For Each item As MeanMedianModeValueSet In shuffledSets
 			ValueSets.Add(CType(item.Clone, MeanMedianModeValueSet))
 		Next
-		For Each item As Exercise In shuffledItems
-			Me.Items.Add(CType(item.Clone, Exercise))
-		Next
+		Me.CreateExercises()
+		Me.CreateStructure()
 	End Sub
 
 #End Region '/Shuffle

@@ -891,9 +891,8 @@ Public Class MetricMeasure
         For Each item As MetricMeasureValueSet In valueSetClone
             ValueSets.Add(item.Clone)
         Next
-        For Each item As Items.Exercise In exerciseClone
-            Items.Add(item.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

@@ -305,7 +305,6 @@ Public Class Multiples
         Dim tempList As New TCollection(Of MultiplesValueSet)
 
         Dim tempExercises As New ItemCollection
-        Dim exercise As Exercise
 
         ' The same scrambled index list reorders both ValueSets and Items, so each exercise
         ' keeps its own value set's position.
@@ -322,10 +321,8 @@ Public Class Multiples
             ValueSets.Add(CType(valueSet.Clone(), MultiplesValueSet))
         Next
 
-        For Each item As Item In tempExercises
-            exercise = CType(item, Exercise)
-            Items.Add(CType(exercise.Clone(), Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -432,9 +432,8 @@ Public Class OrderingNumbers
 			ValueSets.Add(CType(valueSet.Clone, OrderingNumbersValueSet))
 		Next
 
-		For Each itm As Items.Exercise In newItems
-			Items.Add(CType(itm.Clone, Exercise))
-		Next
+		CreateExercises()
+		CreateStructure()
 	End Sub
 
 	Public Overrides Function WriteElement(writer As XmlTextWriter) As XmlTextWriter

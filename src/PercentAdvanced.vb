@@ -630,9 +630,8 @@ Public Class PercentAdvanced
         For Each pVS As PercentAdvancedValueSet In sVSets
             ValueSets.Add(pVS.Clone)
         Next
-        For Each pI As Exercise In sItems
-            Items.Add(pI.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

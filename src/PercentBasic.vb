@@ -450,9 +450,8 @@ Public Class PercentBasic
             ValueSets.Add([set].Clone)
         Next
 
-        For Each exercise As Exercise In tempEX
-            Items.Add(exercise.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(writer As XmlTextWriter) As XmlTextWriter

@@ -341,9 +341,8 @@ Public Class PercentDecimals
         For Each value As PercentDecimalsValueSet In tempCollection
             ValueSets.Add(CType(value.Clone, PercentDecimalsValueSet))
         Next
-        For Each listItem As Exercise In tempItems
-            Items.Add(CType(listItem.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

@@ -326,9 +326,8 @@ Public Class PlaceValue
         For Each itm As PlaceValueValueSet In newValueSets
             ValueSets.Add(DirectCast(itm.Clone(), PlaceValueValueSet))
         Next
-        For Each itm As Items.Exercise In newItemCollection
-            Items.Add(DirectCast(itm.Clone(), Items.Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
 #Region " XML Methods "

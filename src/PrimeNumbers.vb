@@ -256,11 +256,9 @@ Public Class PrimeNumbers
         For Each vs In vsCol
             Me.ValueSets.Add(DirectCast(vs.Clone(), PrimeNumbersValueSet))
         Next
-        Dim exe As Items.Exercise
 
-        For Each exe In exeCol
-            Me.Items.Add(DirectCast(exe.Clone(), Items.Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
 
     End Sub
 

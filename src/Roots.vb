@@ -316,9 +316,8 @@ Public Class Roots
         For Each item As RootsValueSet In tempValueSet
             ValueSets.Add(CType(item.Clone, RootsValueSet))
         Next
-        For Each item As Exercise In tempItems
-            Items.Add(CType(item.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 #End Region
 

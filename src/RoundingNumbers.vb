@@ -532,9 +532,8 @@ Public Class RoundingNumbers
             ValueSets.Add(CType(vs.Clone, RoundingNumbersValueSet))
         Next
 
-        For Each exercise As Exercise In shuffledItems
-            Me.Items.Add(CType(exercise.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -318,9 +318,8 @@ Public Class ScientificNotation
         For Each valueSet As ScientificNotationValueSet In newValueSets
             ValueSets.Add(CType(valueSet.Clone, ScientificNotationValueSet))
         Next
-        For Each exercise As Exercise In newItems
-            Me.Items.Add(CType(exercise.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 #End Region
 

@@ -506,9 +506,8 @@ Public Class TellingTime
             ValueSets.Add(CType(valueset.Clone, TellingTimeValueSet))
         Next
 
-        For Each exercise As Items.Exercise In shuffledItems
-            Items.Add(CType(exercise.Clone, Items.Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

@@ -459,9 +459,8 @@ Public Class TimeConversions
         For Each item As TimeConversionValueSet In tempValueSets
             ValueSets.Add(CType(item.Clone, TimeConversionValueSet))
         Next
-        For Each item As Items.Exercise In tempItems
-            Items.Add(CType(item.Clone, Items.Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
     ''' <summary>

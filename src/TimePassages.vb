@@ -445,9 +445,8 @@ Public Class TimePassages
         For Each valueSet As TimePassagesValueSet In scrambledValueSets
             Me.ValueSets.Add(CType(valueSet.Clone(), TimePassagesValueSet))
         Next
-        For Each shuffledExercise As Exercise In scrambledExercises
-            Me.Items.Add(DirectCast(shuffledExercise.Clone(), Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
     ''' <summary>
     ''' The layout is the "General" properties, then base content, then a ValueSets element with one

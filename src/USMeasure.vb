@@ -1847,9 +1847,8 @@ Public Class USMeasure
             ValueSets.Add(CType(sortedValueSet.Clone, USMeasureValueSet))
         Next
 
-        For Each sortedItem As Exercise In sortedItems
-            Items.Add(CType(sortedItem.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

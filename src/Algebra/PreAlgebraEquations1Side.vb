@@ -476,9 +476,8 @@ Namespace Algebra
             For Each groupX As PreAlgebraEquations1SideValueSet In valuesX
                 ValueSets.Add(CType(groupX.Clone, PreAlgebraEquations1SideValueSet))
             Next
-            For Each exerciseX As Exercise In exercisesX
-                Items.Add(CType(exerciseX.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
 
         End Sub
 

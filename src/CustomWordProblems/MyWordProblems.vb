@@ -594,9 +594,8 @@ Namespace CustomWordProblems
             For Each tempSet As WordProblemsValueSet In valueSetsTemp
                 ValueSets.Add(DirectCast(tempSet.Clone, WordProblemsValueSet))
             Next
-            For Each ex As Exercise In exercisesTemp
-                Items.Add(DirectCast(ex.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
         End Sub
 
         ''' <summary>

@@ -351,9 +351,8 @@ Inherits DocData.ExerciseSet
         For Each vs As DivisionWholeNumbersValueSet In tempValueSetCollection
             ValueSets.Add(vs.Clone)
         Next
-        For Each ex As Exercise In tempItemCollection
-            Items.Add(ex.Clone)
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 #End Region
 

@@ -332,9 +332,8 @@ Public Class EquivalentFractions
             ValueSets.Add(DirectCast(ss.Clone, EquivalentFractionsValueSet))
         Next
 
-        For Each eq In newEquivalentFractionsExercises
-            Items.Add(DirectCast(eq.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
 
     End Sub

@@ -410,9 +410,8 @@ Namespace Fractions
             For Each a As FractionGridsValueSet In shuffledValueSets
                 ValueSets.Add(CType(a.Clone, FractionGridsValueSet))
             Next
-            For Each item As Item In shuffledItems
-                Items.Add(CType(item.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
         End Sub
 
         ' ------------------------------------------------------------------------------------

@@ -368,9 +368,8 @@ Public Class FractionRectangles
         For Each valueSet As FractionRectanglesValueSet In clonedValueSets
             Me.ValueSets.Add(CType(valueSet.Clone, FractionRectanglesValueSet))
         Next
-        For Each item As Exercise In clonedItems
-            Me.Items.Add(CType(item.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 #End Region
 

@@ -405,10 +405,9 @@ Namespace Fractions
                 ValueSets.Add(CType(newValueSet.Clone(), FractionsDecimalsValueSet))
             Next
 
-            ' copy exercise (items) to the original collection
-            For Each exercise As Items.Exercise In newExercises
-                Items.Add(CType(exercise.Clone(), Items.Exercise))
-            Next
+            ' rebuild the exercises from the shuffled value sets
+            CreateExercises()
+            CreateStructure()
 
         End Sub
 

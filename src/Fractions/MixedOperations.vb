@@ -492,9 +492,8 @@ Namespace Fractions
                 ValueSets.Add(DirectCast(valueSet.Clone, MixedOperationsValueSet))
             Next
 
-            For Each exercise As Exercise In newItems
-                Items.Add(DirectCast(exercise.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
 
         End Sub
 

@@ -430,10 +430,8 @@ Public Class MultiplicationXWholeNumbers : Inherits DocData.ExerciseSet
             Me.ValueSets.Add(CType(valueSet.Clone, MultiplicationXWholeNumbersValueSet))
         Next
 
-        Dim item As Items.Exercise
-        For Each item In myItems
-            Me.Items.Add(CType(item.Clone, Items.Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -853,9 +853,8 @@ Namespace Geometry
             Next
 
             'Refresh structure
-            For Each e As Exercise In itemsCopy
-                Me.Items.Add(CType(e.Clone, Exercise))
-            Next
+            Me.CreateExercises()
+            Me.CreateStructure()
 
         End Sub
 

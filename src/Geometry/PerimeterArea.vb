@@ -531,9 +531,8 @@ Namespace Geometry
             For Each valueSet As PerimeterAreaValueSet In scrambledValueSets
                 Me.ValueSets.Add(CType(valueSet.Clone, PerimeterAreaValueSet))
             Next
-            For Each item As Exercise In scrambledItems
-                Me.Items.Add(CType(item.Clone, Exercise))
-            Next
+            Me.CreateExercises()
+            Me.CreateStructure()
         End Sub
 
         ''' <summary>

@@ -402,9 +402,8 @@ Public Class Polygons
         For Each ValueSet As PolygonsValueSet In newValueSets
             ValueSets.Add(CType(ValueSet.Clone, PolygonsValueSet))
         Next
-        For Each Exercise As Exercise In newItems
-            Items.Add(CType(Exercise.Clone, Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
     End Sub
 
 #End Region

@@ -454,10 +454,8 @@ Namespace Measurement
         ValueSets.Add(DirectCast(valueSet.Clone(), ReadingThermometersValueSet))
       Next
 
-      For Each exercise As Exercise In exercises
-        Items.Add(DirectCast(exercise.Clone(), Exercise))
-
-      Next
+      CreateExercises()
+      CreateStructure()
     End Sub
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
       If writer Is Nothing Then Throw New ArgumentNullException("writer")

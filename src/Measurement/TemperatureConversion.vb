@@ -465,11 +465,8 @@ Public Class TemperatureConversion
             ValueSets.Add(CType(valueSet.Clone, TemperatureConversionValueSet))
         Next
 
-        Dim cleanExercise As Items.Exercise
-        For Each item As Items.Item In newItems
-            cleanExercise = CType(item, Items.Exercise)
-            Items.Add(CType(cleanExercise.Clone, Items.Exercise))
-        Next
+        CreateExercises()
+        CreateStructure()
 
     End Sub
 

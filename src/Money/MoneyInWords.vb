@@ -416,9 +416,8 @@ Public Class MoneyInWords
 		For Each valueSet As MoneyInWordsValueSet In shuffledSets
 			ValueSets.Add(DirectCast(valueSet.Clone(), MoneyInWordsValueSet))
 		Next
-		For Each shuffledExercise As Exercise In shuffledExercises
-			Items.Add(CType(shuffledExercise.Clone(), Exercise))
-		Next
+		CreateExercises()
+		CreateStructure()
 	End Sub
 
 	Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -448,9 +448,8 @@ Public Class NumberLinesDecimals
             ValueSets.Add(CType(vSet.Clone, NumberLinesDecimalsValueSet))
         Next
 
-        For Each item As Exercise In newItems
-            Me.Items.Add(CType(item.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 #End Region
 

@@ -435,9 +435,8 @@ repeatvalues:
             ValueSets.Add(CType(_answerModeValue.Clone, NumberLinesFractionsValueSet))
         Next
 
-        For Each item As Exercise In tempItems
-            Me.Items.Add(CType(item.Clone(), Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
 
     End Sub
 

@@ -599,9 +599,8 @@ Public Class NumberLinesIntegers
         For Each valueSet As NumberLinesIntegersValueSet In newValueSets
             _valueSets.Add(CType(valueSet.Clone, NumberLinesIntegersValueSet))
         Next
-        For Each exercise As Exercise In newItems
-            Me.Items.Add(CType(exercise.Clone, Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
     End Sub
 
 #End Region

@@ -451,9 +451,8 @@ Namespace Numeration
             For Each _vset As CountingPatternsValueSet In _newsets
                 ValueSets.Add(CType(_vset.Clone(), CountingPatternsValueSet))
             Next
-            For Each _item As Exercise In _newitems
-                Items.Add(CType(_item.Clone(), Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
 
         End Sub
 

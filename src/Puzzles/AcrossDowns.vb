@@ -517,9 +517,8 @@ Public Class AcrossDowns
 			ValueSets.Add(valueSet.Clone)
 		Next
 
-		For Each exercise As Exercise In exs
-			Items.Add(exercise.Clone)
-		Next
+		CreateExercises()
+		CreateStructure()
 	End Sub
 
 	Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -494,9 +494,8 @@ Public Class MultiplicationBox
             Me.ValueSets.Add(DirectCast(valueSet.Clone(), MultiplicationBoxValueSet))
         Next
 
-        For Each exercise As Exercise In exercises
-            Me.Items.Add(DirectCast(exercise.Clone(), Exercise))
-        Next
+        Me.CreateExercises()
+        Me.CreateStructure()
 
     End Sub
 

@@ -304,9 +304,8 @@ Public Class AdditionBox
     For Each a In temp_table
       ValueSets.Add(a.Clone)
     Next
-    For Each a As Exercise In temp_exercises
-      Items.Add(a.Clone)
-    Next
+    CreateExercises()
+    CreateStructure()
   End Sub
 
   Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -528,9 +528,8 @@ Namespace Puzzles
 				Me.ValueSets.Add(DirectCast(valueSet1.Clone(), SecretTrailsValueSet))
 			Next
 
-			For Each item As Exercise In items1
-				Me.Items.Add(DirectCast(item.Clone(), Exercise))
-			Next
+			Me.CreateExercises()
+			Me.CreateStructure()
 		End Sub
 
 		Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

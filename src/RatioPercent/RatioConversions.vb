@@ -323,7 +323,6 @@ Namespace RatioPercent
             Dim scrambledItems As New ItemCollection
 
             Dim scrambledValueSet As RatioConversionsValueSet
-            Dim scrambledExercise As Exercise
 
             Dim indexes As TCollection(Of Integer) = MyMath.Utilities.GetScrambledIntegers(ValueSets.Count)
 
@@ -339,9 +338,8 @@ Namespace RatioPercent
                 ValueSets.Add(CType(scrambledValueSet.Clone, RatioConversionsValueSet))
             Next
 
-            For Each scrambledExercise In scrambledItems
-                Items.Add(CType(scrambledExercise.Clone, Exercise))
-            Next
+            CreateExercises()
+            CreateStructure()
         End Sub
 #End Region
 #Region "XML"

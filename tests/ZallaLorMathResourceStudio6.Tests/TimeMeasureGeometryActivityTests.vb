@@ -94,13 +94,7 @@ Public Class TimeMeasureGeometryActivityTests
     <Fact>
     Public Sub EditingAMoneyExerciseChangesItsAnswer()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim editorFill As New Timer With {.Interval = 200}
-        AddHandler editorFill.Tick, Sub()
-                                        For Each editor As Money.MoneyInWordsEditor In Application.OpenForms.OfType(Of Money.MoneyInWordsEditor)().ToList()
-                                            editor.Controls.Find("TextBox1", True)(0).Text = "12.5"
-                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                        Next
-                                    End Sub
+        Dim editorFill As Timer = FillMoneyEditor()
         Try
             Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
             Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
@@ -110,6 +104,44 @@ Public Class TimeMeasureGeometryActivityTests
         Finally
             editorFill.Dispose()
             workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Answers the money editor with 12.5 once started.</summary>
+    Private Shared Function FillMoneyEditor() As Timer
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As Money.MoneyInWordsEditor In Application.OpenForms.OfType(Of Money.MoneyInWordsEditor)().ToList()
+                                            editor.Controls.Find("TextBox1", True)(0).Text = "12.5"
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Return editorFill
+    End Function
+
+    ''' <summary>
+    ''' After Shuffle each exercise still edits the value set that its set saves, so the edit is
+    ''' there when the document is opened again.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEditAfterShuffleIsSavedAndOpenedAgain()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As Timer = FillMoneyEditor()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "shuffle-edit.mrd")
+        Try
+            Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
+            added.Shuffle()
+            editorFill.Start()
+            Assert.True(added.EditItem(added.Items(0)))
+            SavedSections(SelectedView(workspace), filePath)
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Dim opened As Element = SelectedView(workspace).DocumentData.Sections(0).DataElements(0)
+            Assert.Equal("twelve dollars fifty cents", CType(opened.Items(0), Items.Exercise).AcquireFormattedSolution())
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+            File.Delete(filePath)
         End Try
     End Sub
 
