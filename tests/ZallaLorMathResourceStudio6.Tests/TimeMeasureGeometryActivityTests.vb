@@ -88,27 +88,12 @@ Public Class TimeMeasureGeometryActivityTests
     End Sub
 
     ''' <summary>
-    ''' Edit on one money exercise takes the new amount from its editor and changes that exercise's
-    ''' answer.
+    ''' Edit on one money exercise, after Shuffle, takes the new amount from its editor and changes
+    ''' that exercise's answer, in the set and in the document saved and opened again.
     ''' </summary>
     <Fact>
     Public Sub EditingAMoneyExerciseChangesItsAnswer()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim editorFill As Timer = FillMoneyEditor()
-        Try
-            Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
-            Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
-            editorFill.Start()
-            Assert.True(added.EditItem(exercise))
-            Assert.Equal("twelve dollars fifty cents", exercise.AcquireFormattedSolution())
-        Finally
-            editorFill.Dispose()
-            workspace.Dispose()
-        End Try
-    End Sub
-
-    ''' <summary>Answers the money editor with 12.5 once started.</summary>
-    Private Shared Function FillMoneyEditor() As Timer
         Dim editorFill As New Timer With {.Interval = 200}
         AddHandler editorFill.Tick, Sub()
                                         For Each editor As Money.MoneyInWordsEditor In Application.OpenForms.OfType(Of Money.MoneyInWordsEditor)().ToList()
@@ -116,23 +101,14 @@ Public Class TimeMeasureGeometryActivityTests
                                             CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                                         Next
                                     End Sub
-        Return editorFill
-    End Function
-
-    ''' <summary>
-    ''' After Shuffle each exercise still edits the value set that its set saves, so the edit is
-    ''' there when the document is opened again.
-    ''' </summary>
-    <Fact>
-    Public Sub AnEditAfterShuffleIsSavedAndOpenedAgain()
-        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim editorFill As Timer = FillMoneyEditor()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "shuffle-edit.mrd")
         Try
             Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
             added.Shuffle()
+            Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
             editorFill.Start()
-            Assert.True(added.EditItem(added.Items(0)))
+            Assert.True(added.EditItem(exercise))
+            Assert.Equal("twelve dollars fifty cents", exercise.AcquireFormattedSolution())
             SavedSections(SelectedView(workspace), filePath)
             workspace.OpenDocument(filePath)
             Application.DoEvents()
