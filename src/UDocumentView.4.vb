@@ -532,6 +532,7 @@ Partial Public Class UDocumentView
             ' Clone again on paste so the same clipboard object can be pasted any number of times
             ' without pasted copies sharing one instance.
             Dim clonedSection As Section = CType(section.Clone(), Section)
+            SetupAfterClone({clonedSection})
 
             If position = PastePositionEnumeration.PasteAfter Then
                 If Me.DocumentData.Sections.Count < 1 Then
@@ -566,6 +567,7 @@ Partial Public Class UDocumentView
             Dim section As Section = AcquireActiveDataSection()
             Dim element As Element = CType(clipboardObject, Element)
             Dim clonedElement As Element = CType(element.Clone(), Element)
+            clonedElement.SetupAfterOpen(DocumentPages.PageInsideWidth)
             ' A pasted element gets a fresh numbered key rather than the key of its source.
             clonedElement.Key = GetElementKey(clonedElement.Name)
             section.PasteNewElement(clonedElement, position)

@@ -448,6 +448,7 @@ Partial Public Class UDocumentView
 
     Public Sub Undo()
         DocumentData = UndoRedo.UndoPull()
+        SetupAfterClone(DocumentData.Sections)
         ' If no section is active, the grid keeps what it showed before the undo.
         Dim mySection As Section = AcquireActiveDataSection()
         If mySection IsNot Nothing Then
@@ -460,12 +461,16 @@ Partial Public Class UDocumentView
                 LoadElementPropertyGrid(mySection)
             End If
         End If
-        ' The document is rebuilt from the restored data after the grid has been loaded.
-        BuildDocument()
+        ' The document is rebuilt from the restored data after the grid has been loaded; the rebuilt
+        ' exercises are numbered and laid out again, and the restored state is no new change.
+        BlockUndoAdd = True
+        RefreshAllElementsAndBuild()
+        BlockUndoAdd = False
     End Sub
 
     Public Sub Redo()
         DocumentData = UndoRedo.RedoPull()
+        SetupAfterClone(DocumentData.Sections)
         ' If no section is active, the grid keeps what it showed before the redo.
         Dim mySection As Section = AcquireActiveDataSection()
         If mySection IsNot Nothing Then
@@ -478,7 +483,21 @@ Partial Public Class UDocumentView
                 LoadElementPropertyGrid(mySection)
             End If
         End If
-        BuildDocument()
+        BlockUndoAdd = True
+        RefreshAllElementsAndBuild()
+        BlockUndoAdd = False
+    End Sub
+
+    ''' <summary>
+    ''' A cloned exercise holds its own copy of its value set while its set saves its own: the
+    ''' elements of cloned sections rebuild their exercises from what they save, as after opening.
+    ''' </summary>
+    Private Sub SetupAfterClone(ByVal clonedSections As IEnumerable)
+        For Each section As Section In clonedSections
+            For Each element As Element In section.DataElements
+                element.SetupAfterOpen(DocumentPages.PageInsideWidth)
+            Next
+        Next
     End Sub
 
 #End Region

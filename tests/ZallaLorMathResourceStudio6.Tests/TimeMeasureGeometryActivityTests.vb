@@ -88,11 +88,14 @@ Public Class TimeMeasureGeometryActivityTests
     End Sub
 
     ''' <summary>
-    ''' Edit on one money exercise, after Shuffle, takes the new amount from its editor and changes
-    ''' that exercise's answer, in the set and in the document saved and opened again.
+    ''' Edit on one money exercise, after Shuffle or after Undo (which puts back a clone of the set),
+    ''' takes the new amount from its editor and changes that exercise's answer, in the set and in
+    ''' the document saved and opened again.
     ''' </summary>
-    <Fact>
-    Public Sub EditingAMoneyExerciseChangesItsAnswer()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub EditingAMoneyExerciseChangesItsAnswer(afterUndo As Boolean)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim editorFill As New Timer With {.Interval = 200}
         AddHandler editorFill.Tick, Sub()
@@ -101,15 +104,24 @@ Public Class TimeMeasureGeometryActivityTests
                                             CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                                         Next
                                     End Sub
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "shuffle-edit.mrd")
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "money-edit-" & afterUndo & ".mrd")
         Try
             Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
-            added.Shuffle()
+            Dim view As UDocumentView = SelectedView(workspace)
+            If afterUndo Then
+                ' Changed instructions put the document on the undo stack.
+                added.Instructions.Text = "Write the amounts in words."
+                GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+                view.Undo()
+                added = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Else
+                added.Shuffle()
+            End If
             Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
             editorFill.Start()
             Assert.True(added.EditItem(exercise))
             Assert.Equal("twelve dollars fifty cents", exercise.AcquireFormattedSolution())
-            SavedSections(SelectedView(workspace), filePath)
+            SavedSections(view, filePath)
             workspace.OpenDocument(filePath)
             Application.DoEvents()
             Dim opened As Element = SelectedView(workspace).DocumentData.Sections(0).DataElements(0)
