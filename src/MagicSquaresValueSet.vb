@@ -122,6 +122,11 @@ Public Class MagicSquaresValueSet
 
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim clonedCopy As MagicSquaresValueSet = CType(MyBase.MemberwiseClone, MagicSquaresValueSet)
+        ' The copy gets numbers of its own, so hints drawn on it leave the original's alone.
+        clonedCopy.AddNumbers(New TCollection(Of MagicSquaresNumber))
+        For Each number As MagicSquaresNumber In Numbers
+            clonedCopy.Numbers.Add(New MagicSquaresNumber With {.Value = number.Value, .IsHint = number.IsHint})
+        Next
 
         Return clonedCopy
     End Function
