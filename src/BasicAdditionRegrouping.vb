@@ -46,32 +46,7 @@ Public Class BasicAdditionRegrouping
     ''' set is drawn again, up to 1,000 times; then it is kept and counted.
     ''' </summary>
     Public Overrides Sub GenerateNewData()
-        Me.NumberSet.Groups.Clear()
-        Me.DuplicateCount = 0
-
-        Dim low1 As Integer = MyMath.NumberSet.CheckMinValue(Me.Addend1.RangeLow, Me.Addend1.RangeHigh)
-        Dim low2 As Integer = MyMath.NumberSet.CheckMinValue(Me.Addend2.RangeLow, Me.Addend2.RangeHigh)
-        Dim ranges1 As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(low1, Me.Addend1.RangeHigh)
-        Dim ranges2 As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(low2, Me.Addend2.RangeHigh)
-
-        For groupIndex As Integer = 0 To Me.NumberOfExercises - 1
-            Dim myGroup As New MyMath.NumberGroup
-            Dim number1 As New MyMath.Number
-            Dim number2 As New MyMath.Number
-            myGroup.Numbers.Add(number1)
-            myGroup.Numbers.Add(number2)
-            Me.NumberSet.Groups.Add(myGroup)
-
-            For attempts As Integer = 0 To 1000
-                Dim values() As Long = SetRegrouping(MyMath.Utilities.GetRandomLong(low1, Me.Addend1.RangeHigh, Me.Addend1.Distribution, ranges1),
-                                                     MyMath.Utilities.GetRandomLong(low2, Me.Addend2.RangeHigh, Me.Addend2.Distribution, ranges2))
-                number1.GeneratedValue = values(0)
-                number2.GeneratedValue = values(1)
-                If Me.NumberSet.CheckForDuplicates(groupIndex, myGroup) = False Then Exit For
-                If attempts = 1000 Then Me.DuplicateCount += 1
-            Next
-        Next
-
+        Me.DuplicateCount = Me.NumberSet.GenerateNumberPairs(Me.NumberOfExercises, Me.Addend1.RangeLow, Me.Addend1.RangeHigh, Me.Addend1.Distribution, Me.Addend2.RangeLow, Me.Addend2.RangeHigh, Me.Addend2.Distribution, AddressOf SetRegrouping)
         If Me.DuplicateCount > 0 Then Me.ShowDuplicates = True
     End Sub
 
@@ -139,18 +114,7 @@ Public Class BasicAdditionRegrouping
         XmlUtilities.WriteProperties(writer, Me.Regrouping, "Regrouping")
         writer = MyBase.WriteElement(writer)
 
-        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
-        For Each myExercise As BasicAdditionRegroupingExercise In Me.Items
-            writer = myExercise.WriteXml(writer)
-        Next
-        writer.WriteEndElement()
-
-        writer.WriteStartElement("HiddenValues", "http://www.zallalor.com")
-        For Each myValue As Integer In Me.HiddenValues
-            writer.WriteElementString("value", CStr(myValue))
-        Next
-        writer.WriteEndElement()
-
+        writer = WriteExercisesAndHiddenValues(writer)
         writer.WriteEndElement()
         Return writer
     End Function
@@ -169,31 +133,7 @@ Public Class BasicAdditionRegrouping
 
         ReadOptions(iterator)
 
-        Dim exerciseIterator As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
-        exerciseIterator.MoveNext()
-        exerciseIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-        While exerciseIterator.MoveNext()
-            Dim myGroup As New MyMath.NumberGroup
-            Dim numberIterator As XPathNodeIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-            While numberIterator.MoveNext()
-                Dim myNumber As New MyMath.Number
-                numberIterator.Current.MoveToFirstAttribute()
-                myNumber.GeneratedValue = Long.Parse(numberIterator.Current.Value, Globalization.CultureInfo.InvariantCulture)
-                numberIterator.Current.MoveToNextAttribute()
-                myNumber.DecimalPlaces = Integer.Parse(numberIterator.Current.Value, Globalization.CultureInfo.InvariantCulture)
-                myGroup.Numbers.Add(myNumber)
-                numberIterator.Current.MoveToParent()
-            End While
-            Me.NumberSet.Groups.Add(myGroup)
-        End While
-
-        Dim hiddenIterator As XPathNodeIterator = iterator.Current.SelectDescendants("HiddenValues", "http://www.zallalor.com", True)
-        If hiddenIterator.MoveNext() Then
-            hiddenIterator = hiddenIterator.Current.SelectChildren(XPathNodeType.Element)
-            While hiddenIterator.MoveNext()
-                Me.HiddenValues.Add(MyMath.Utilities.IntegerStringToInvariantInteger(hiddenIterator.Current.Value))
-            End While
-        End If
+        ReadExercisesAndHiddenValues(iterator)
     End Sub
 
     Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)

@@ -33,30 +33,7 @@ Partial Public Class BasicMultiplication
     ''' in the set is drawn again, up to 1,000 times; then it is kept and counted.
     ''' </summary>
     Public Overrides Sub GenerateNewData()
-        Me.NumberSet.Groups.Clear()
-        Me.DuplicateCount = 0
-
-        Dim multiplicandLow As Integer = MyMath.NumberSet.CheckMinValue(Me.Multiplicand.RangeLow, Me.Multiplicand.RangeHigh)
-        Dim multiplierLow As Integer = MyMath.NumberSet.CheckMinValue(Me.Multiplier.RangeLow, Me.Multiplier.RangeHigh)
-        Dim multiplicandRanges As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(multiplicandLow, Me.Multiplicand.RangeHigh)
-        Dim multiplierRanges As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(multiplierLow, Me.Multiplier.RangeHigh)
-
-        For groupIndex As Integer = 0 To Me.NumberOfExercises - 1
-            Dim myGroup As New MyMath.NumberGroup
-            Dim multiplicandNumber As New MyMath.Number
-            Dim multiplierNumber As New MyMath.Number
-            myGroup.Numbers.Add(multiplicandNumber)
-            myGroup.Numbers.Add(multiplierNumber)
-            Me.NumberSet.Groups.Add(myGroup)
-
-            For attempts As Integer = 0 To 1000
-                multiplicandNumber.GeneratedValue = MyMath.Utilities.GetRandomLong(multiplicandLow, Me.Multiplicand.RangeHigh, Me.Multiplicand.Distribution, multiplicandRanges)
-                multiplierNumber.GeneratedValue = MyMath.Utilities.GetRandomLong(multiplierLow, Me.Multiplier.RangeHigh, Me.Multiplier.Distribution, multiplierRanges)
-                If Me.NumberSet.CheckForDuplicates(groupIndex, myGroup) = False Then Exit For
-                If attempts = 1000 Then Me.DuplicateCount += 1
-            Next
-        Next
-
+        Me.DuplicateCount = Me.NumberSet.GenerateNumberPairs(Me.NumberOfExercises, Me.Multiplicand.RangeLow, Me.Multiplicand.RangeHigh, Me.Multiplicand.Distribution, Me.Multiplier.RangeLow, Me.Multiplier.RangeHigh, Me.Multiplier.Distribution)
         If Me.DuplicateCount > 0 Then Me.ShowDuplicates = True
     End Sub
 
@@ -98,18 +75,7 @@ Partial Public Class BasicMultiplication
         XmlUtilities.WriteProperties(writer, Me.Multiplier, "Multiplier")
         writer = MyBase.WriteElement(writer)
 
-        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
-        For Each myExercise As BasicMultiplicationExercise In Me.Items
-            writer = myExercise.WriteXml(writer)
-        Next
-        writer.WriteEndElement()
-
-        writer.WriteStartElement("HiddenValues", "http://www.zallalor.com")
-        For Each myValue As Integer In Me.HiddenValues
-            writer.WriteElementString("value", CStr(myValue))
-        Next
-        writer.WriteEndElement()
-
+        writer = WriteExercisesAndHiddenValues(writer)
         writer.WriteEndElement()
         Return writer
     End Function
@@ -130,31 +96,7 @@ Partial Public Class BasicMultiplication
         XmlUtilities.ReadProperties(iterator, Me.Multiplier, "Multiplier", "MultiplierProperties")
         MyBase.ReadElement(iterator)
 
-        Dim exerciseIterator As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
-        exerciseIterator.MoveNext()
-        exerciseIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-        While exerciseIterator.MoveNext()
-            Dim myGroup As New MyMath.NumberGroup
-            Dim numberIterator As XPathNodeIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-            While numberIterator.MoveNext()
-                Dim myNumber As New MyMath.Number
-                numberIterator.Current.MoveToFirstAttribute()
-                myNumber.GeneratedValue = Long.Parse(numberIterator.Current.Value, Globalization.CultureInfo.InvariantCulture)
-                numberIterator.Current.MoveToNextAttribute()
-                myNumber.DecimalPlaces = Integer.Parse(numberIterator.Current.Value, Globalization.CultureInfo.InvariantCulture)
-                myGroup.Numbers.Add(myNumber)
-                numberIterator.Current.MoveToParent()
-            End While
-            Me.NumberSet.Groups.Add(myGroup)
-        End While
-
-        Dim hiddenIterator As XPathNodeIterator = iterator.Current.SelectDescendants("HiddenValues", "http://www.zallalor.com", True)
-        If hiddenIterator.MoveNext() Then
-            hiddenIterator = hiddenIterator.Current.SelectChildren(XPathNodeType.Element)
-            While hiddenIterator.MoveNext()
-                Me.HiddenValues.Add(MyMath.Utilities.IntegerStringToInvariantInteger(hiddenIterator.Current.Value))
-            End While
-        End If
+        ReadExercisesAndHiddenValues(iterator)
     End Sub
 
     Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)

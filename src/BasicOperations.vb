@@ -178,6 +178,38 @@ Public MustInherit Class BasicOperations
     End Sub
 #End Region
 
+#Region "Xml"
+    ''' <summary>
+    ''' Writes the Exercises element (one child per exercise) and the HiddenValues element.
+    ''' </summary>
+    Protected Function WriteExercisesAndHiddenValues(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
+        For Each exercise As Items.Exercise In Me.Items
+            writer = exercise.WriteXml(writer)
+        Next
+        writer.WriteEndElement()
+
+        writer.WriteStartElement("HiddenValues", "http://www.zallalor.com")
+        For Each value As Integer In Me.HiddenValues
+            writer.WriteElementString("value", CStr(value))
+        Next
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    ''' <summary>Reads what WriteExercisesAndHiddenValues wrote into NumberSet and HiddenValues.</summary>
+    Protected Sub ReadExercisesAndHiddenValues(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
+        Me.NumberSet.ReadGroups(iterator)
+        Dim hiddenIterator As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("HiddenValues", "http://www.zallalor.com", True)
+        If hiddenIterator.MoveNext() Then
+            hiddenIterator = hiddenIterator.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
+            While hiddenIterator.MoveNext()
+                Me.HiddenValues.Add(MyMath.Utilities.IntegerStringToInvariantInteger(hiddenIterator.Current.Value))
+            End While
+        End If
+    End Sub
+#End Region
+
 #Region "Clone"
     ''' <summary>The hidden-value list is copied so the clone keeps its own blanks.</summary>
     Public Overloads Function Clone(ByVal clonedSet As BasicOperations) As BasicOperations

@@ -81,36 +81,8 @@ Public Class MakeSum
     ''' already in the set is drawn again, up to 1,000 times; then it is kept and counted.
     ''' </summary>
     Public Overrides Sub GenerateNewData()
-        Me.NumberSet.Groups.Clear()
-        Me.DuplicateCount = 0
-
-        Dim firstLow As Integer = MyMath.NumberSet.CheckMinValue(Me.FirstAddend.RangeLow, Me.FirstAddend.RangeHigh)
-        Dim sumLow As Integer = MyMath.NumberSet.CheckMinValue(Me.Sum.RangeLow, Me.Sum.RangeHigh)
-        Dim firstRanges As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(firstLow, Me.FirstAddend.RangeHigh)
-        Dim sumRanges As MyCollections.TCollection(Of MyMath.DigitRange) = MyMath.Utilities.SetRanges(sumLow, Me.Sum.RangeHigh)
-
-        For groupIndex As Integer = 0 To Me.NumberOfExercises - 1
-            Dim myGroup As New MyMath.NumberGroup
-            Dim first As New MyMath.Number
-            Dim missing As New MyMath.Number
-            myGroup.Numbers.Add(first)
-            myGroup.Numbers.Add(missing)
-            Me.NumberSet.Groups.Add(myGroup)
-
-            For attempts As Integer = 0 To 1000
-                first.GeneratedValue = MyMath.Utilities.GetRandomLong(firstLow, Me.FirstAddend.RangeHigh, Me.FirstAddend.Distribution, firstRanges)
-                Dim total As Long = MyMath.Utilities.GetRandomLong(sumLow, Me.Sum.RangeHigh, Me.Sum.Distribution, sumRanges)
-                If total < first.GeneratedValue Then
-                    Dim larger As Long = first.GeneratedValue
-                    first.GeneratedValue = total
-                    total = larger
-                End If
-                missing.GeneratedValue = total - first.GeneratedValue
-                If Me.NumberSet.CheckForDuplicates(groupIndex, myGroup) = False Then Exit For
-                If attempts = 1000 Then Me.DuplicateCount += 1
-            Next
-        Next
-
+        Me.DuplicateCount = Me.NumberSet.GenerateNumberPairs(Me.NumberOfExercises, Me.FirstAddend.RangeLow, Me.FirstAddend.RangeHigh, Me.FirstAddend.Distribution, Me.Sum.RangeLow, Me.Sum.RangeHigh, Me.Sum.Distribution,
+                                                             Function(first, total) New Long() {Math.Min(first, total), Math.Abs(total - first)})
         If Me.DuplicateCount > 0 Then Me.ShowDuplicates = True
     End Sub
 
@@ -199,20 +171,7 @@ Public Class MakeSum
     Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
         If iterator Is Nothing Then Exit Sub
         ReadOptions(iterator)
-        Dim exerciseIterator As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
-        exerciseIterator.MoveNext()
-        exerciseIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-        While exerciseIterator.MoveNext()
-            Dim myGroup As New MyMath.NumberGroup
-            Dim numberIterator As XPathNodeIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
-            While numberIterator.MoveNext()
-                Dim myNumber As New MyMath.Number
-                myNumber.GeneratedValue = Long.Parse(numberIterator.Current.GetAttribute("value", String.Empty), Globalization.CultureInfo.InvariantCulture)
-                myNumber.DecimalPlaces = Integer.Parse(numberIterator.Current.GetAttribute("decimalPlaces", String.Empty), Globalization.CultureInfo.InvariantCulture)
-                myGroup.Numbers.Add(myNumber)
-            End While
-            Me.NumberSet.Groups.Add(myGroup)
-        End While
+        Me.NumberSet.ReadGroups(iterator)
     End Sub
 
     Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)

@@ -1,3 +1,4 @@
+Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.MyCollections
 
 Namespace MyMath
@@ -60,10 +61,26 @@ Namespace MyMath
         End Function
 
         ''' <summary>
-        ''' Fills the two numbers of every group: the first from low1 to high1, the second from low2
-        ''' to high2. Returns how many groups kept a duplicate after all attempts.
+        ''' Replaces the groups with count groups of two numbers, filled as GenerateNumberPairs2 fills
+        ''' them.
         ''' </summary>
-        Public Function GenerateNumberPairs2(ByVal low1 As Long, ByVal high1 As Long, ByVal distribution1 As DistributionEnumeration, ByVal low2 As Long, ByVal high2 As Long, ByVal distribution2 As DistributionEnumeration) As Integer
+        Public Function GenerateNumberPairs(ByVal count As Integer, ByVal low1 As Long, ByVal high1 As Long, ByVal distribution1 As DistributionEnumeration, ByVal low2 As Long, ByVal high2 As Long, ByVal distribution2 As DistributionEnumeration, Optional ByVal adjust As Func(Of Long, Long, Long()) = Nothing) As Integer
+            _groups.Clear()
+            For i As Integer = 0 To count - 1
+                Dim group As New NumberGroup
+                group.Numbers.Add(New Number)
+                group.Numbers.Add(New Number)
+                _groups.Add(group)
+            Next
+            Return GenerateNumberPairs2(low1, high1, distribution1, low2, high2, distribution2, adjust)
+        End Function
+
+        ''' <summary>
+        ''' Fills the two numbers of every group: the first from low1 to high1, the second from low2
+        ''' to high2, the pair then passed through adjust when one is given. Returns how many groups
+        ''' kept a duplicate after all attempts.
+        ''' </summary>
+        Public Function GenerateNumberPairs2(ByVal low1 As Long, ByVal high1 As Long, ByVal distribution1 As DistributionEnumeration, ByVal low2 As Long, ByVal high2 As Long, ByVal distribution2 As DistributionEnumeration, Optional ByVal adjust As Func(Of Long, Long, Long()) = Nothing) As Integer
             low1 = CheckMinValue(low1, high1)
             low2 = CheckMinValue(low2, high2)
             Dim ranges1 As TCollection(Of DigitRange) = Utilities.SetRanges(low1, high1)
@@ -72,8 +89,10 @@ Namespace MyMath
             For i As Integer = 0 To _groups.Count - 1
                 Dim group As NumberGroup = _groups(i)
                 For attempt As Integer = 0 To MaxAttempts
-                    group.Numbers(0).GeneratedValue = Utilities.GetRandomLong(low1, high1, distribution1, ranges1)
-                    group.Numbers(1).GeneratedValue = Utilities.GetRandomLong(low2, high2, distribution2, ranges2)
+                    Dim pair() As Long = {Utilities.GetRandomLong(low1, high1, distribution1, ranges1), Utilities.GetRandomLong(low2, high2, distribution2, ranges2)}
+                    If adjust IsNot Nothing Then pair = adjust(pair(0), pair(1))
+                    group.Numbers(0).GeneratedValue = pair(0)
+                    group.Numbers(1).GeneratedValue = pair(1)
                     If Not CheckForDuplicates(i, group) Then Exit For
                     If attempt = MaxAttempts Then duplicates += 1
                 Next
@@ -101,6 +120,27 @@ Namespace MyMath
             Next
             Return duplicates
         End Function
+
+        ''' <summary>
+        ''' Adds a group for each child of the Exercises element under iterator, with a number for
+        ''' each child of that: its value and decimalPlaces attributes, as the exercises write them.
+        ''' </summary>
+        Public Sub ReadGroups(ByVal iterator As XPathNodeIterator)
+            Dim exerciseIterator As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
+            exerciseIterator.MoveNext()
+            exerciseIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
+            While exerciseIterator.MoveNext()
+                Dim group As New NumberGroup
+                Dim numberIterator As XPathNodeIterator = exerciseIterator.Current.SelectChildren(XPathNodeType.Element)
+                While numberIterator.MoveNext()
+                    Dim number As New Number
+                    number.GeneratedValue = Long.Parse(numberIterator.Current.GetAttribute("value", String.Empty), Globalization.CultureInfo.InvariantCulture)
+                    number.DecimalPlaces = Integer.Parse(numberIterator.Current.GetAttribute("decimalPlaces", String.Empty), Globalization.CultureInfo.InvariantCulture)
+                    group.Numbers.Add(number)
+                End While
+                _groups.Add(group)
+            End While
+        End Sub
 
         ''' <summary>
         ''' The copy has its own groups.
