@@ -4,7 +4,7 @@ Imports VisualHint.SmartPropertyGrid
 
 ''' <summary>
 ''' Worksheet of table drills for one operation: the top row holds numbers drawn as TopNumbers
-''' sets, the first column numbers drawn as SideNumbers sets, and the student fills in each cell.
+''' asks, the first column numbers drawn as SideNumbers asks, and the student fills in each cell.
 ''' Rows and Columns count the numbers on each side. The operations' number settings share no base
 ''' type, so their RangeLow, RangeHigh, Order and GetProperties are called late bound.
 ''' </summary>
