@@ -130,9 +130,7 @@ Public Class BasicAdditionRegrouping
 
     Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
         If iterator Is Nothing Then Exit Sub
-
         ReadOptions(iterator)
-
         ReadExercisesAndHiddenValues(iterator)
     End Sub
 
