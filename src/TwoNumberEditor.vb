@@ -1,8 +1,22 @@
-Namespace Numeration
 ''' <summary>
-''' Edits the two values of one greatest common factor exercise.
+''' Edits the two whole numbers of one exercise: the base (TextBox1) and the exponent (TextBox2) of
+''' an Exponents exercise, or the two values of a greatest common factor or lowest common multiple
+''' exercise.
 ''' </summary>
-Public Class GreatestCommonFactorEditor
+Public Class TwoNumberEditor
+
+    Private _allowNegative As Boolean
+    ''' <summary>
+    ''' Whether the minus sign may be typed (Exponents); otherwise only digits.
+    ''' </summary>
+    Public Property AllowNegative() As Boolean
+        Get
+            Return _allowNegative
+        End Get
+        Set(ByVal value As Boolean)
+            _allowNegative = value
+        End Set
+    End Property
 
     Public Sub New()
         InitializeComponent()
@@ -18,7 +32,7 @@ Public Class GreatestCommonFactorEditor
 
     Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox1.KeyPress, TextBox2.KeyPress
         Select Case True
-            Case Char.IsNumber(e.KeyChar), Char.IsControl(e.KeyChar)
+            Case Char.IsNumber(e.KeyChar), Char.IsControl(e.KeyChar), AllowNegative AndAlso e.KeyChar = "-"c
                 e.Handled = False
             Case Else
                 e.Handled = True
@@ -43,4 +57,3 @@ Public Class GreatestCommonFactorEditor
     End Sub
 
 End Class
-End Namespace
