@@ -13,21 +13,9 @@ Imports VisualHint.SmartPropertyGrid
 ''' many there are. ValueSets(i) backs Items(i); every value set shows the set's picture.
 ''' </summary>
 Public Class CountHowMany
-    Inherits ExerciseSet
-
-#Region " Class Variables "
-
-    Private _valueSets As New TCollection(Of CountHowManyValueSet)
-
-#End Region
+    Inherits ValueSetExerciseSet(Of CountHowManyValueSet, CountHowManyExercise)
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of CountHowManyValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 100)>
     Public Property RangeHigh As Integer = 20
@@ -92,25 +80,6 @@ Public Class CountHowMany
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' Each count is drawn from the range; a count already in the set is drawn again, up to 50
     ''' times, while the range holds enough counts.
@@ -131,30 +100,18 @@ Public Class CountHowMany
         If DuplicateCount > 0 Then ShowDuplicates = True
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            ValueSets(i).MyImage = CurrentImage
-            Dim exercise As New CountHowManyExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    ''' <summary>Every exercise shows the set's picture.</summary>
+    Protected Overrides Function CreateExercise(ByVal valueSet As CountHowManyValueSet) As CountHowManyExercise
+        valueSet.MyImage = CurrentImage
+        Return New CountHowManyExercise(valueSet)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As CountHowManyExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As CountHowManyExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As CountHowManyExercise In Items
-            exercise.CalculateDimensions()
-        Next
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>
@@ -169,72 +126,6 @@ Public Class CountHowMany
             End If
         End Using
         Return False
-    End Function
-
-#End Region
-
-#Region " Xml "
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = WriteOptions(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As CountHowManyValueSet In ValueSets
-            writer.WriteStartElement("valueSet")
-            writer.WriteAttributeString("value", valueSet.CountHowManyValue.ToString(CultureInfo.InvariantCulture))
-            writer.WriteEndElement()
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        Return MyBase.WriteOptions(writer)
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        ReadOptions(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New CountHowManyValueSet
-            valueSet.CountHowManyValue = Integer.Parse(iter.Current.GetAttribute("value", String.Empty), CultureInfo.InvariantCulture)
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As CountHowManyExercise = TryCast(item, CountHowManyExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As CountHowMany = CType(MemberwiseClone(), CountHowMany)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of CountHowManyValueSet))
-        cln = CType(MyBase.Clone(cln), CountHowMany)
-        Return cln
     End Function
 
 #End Region

@@ -13,21 +13,9 @@ Imports VisualHint.SmartPropertyGrid
 ''' ValueSets(i) backs Items(i); every value set shows the set's picture.
 ''' </summary>
 Public Class PictorialAddition
-    Inherits ExerciseSet
-
-#Region " Class Variables "
-
-    Private _valueSets As New TCollection(Of PictorialAdditionValueSet)
-
-#End Region
+    Inherits ValueSetExerciseSet(Of PictorialAdditionValueSet, PictorialAdditionExercise)
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of PictorialAdditionValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     Public Property Addend1 As New PictorialAdditionAddend1
 
@@ -87,25 +75,6 @@ Public Class PictorialAddition
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' Each addend is drawn from its range. With Apply Limits the pair is drawn again (up to 100
     ''' times) until its sum lies between the minimum and maximum sums; then a sum in that range
@@ -144,30 +113,18 @@ Public Class PictorialAddition
         If DuplicateCount > 0 Then ShowDuplicates = True
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            ValueSets(i).MyImage = CurrentImage
-            Dim exercise As New PictorialAdditionExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    ''' <summary>Every exercise shows the set's picture.</summary>
+    Protected Overrides Function CreateExercise(ByVal valueSet As PictorialAdditionValueSet) As PictorialAdditionExercise
+        valueSet.MyImage = CurrentImage
+        Return New PictorialAdditionExercise(valueSet)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As PictorialAdditionExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As PictorialAdditionExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As PictorialAdditionExercise In Items
-            exercise.CalculateDimensions()
-        Next
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>
@@ -188,76 +145,31 @@ Public Class PictorialAddition
 
 #Region " Xml "
 
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = WriteOptions(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As PictorialAdditionValueSet In ValueSets
-            writer.WriteStartElement("valueSet")
-            writer.WriteAttributeString("value1", valueSet.Value1.ToString(CultureInfo.InvariantCulture))
-            writer.WriteAttributeString("value2", valueSet.Value2.ToString(CultureInfo.InvariantCulture))
-            writer.WriteEndElement()
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
+    ''' <summary>The addend and sum ranges follow the General properties.</summary>
+    Protected Overrides Function WriteOwnOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        writer = MyBase.WriteOwnOptions(writer)
         XmlUtilities.WriteProperties(writer, Addend1, "Addend1")
         XmlUtilities.WriteProperties(writer, Addend2, "Addend2")
         XmlUtilities.WriteProperties(writer, LimitSums, "LimitSums")
-        Return MyBase.WriteOptions(writer)
+        Return writer
     End Function
 
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        ReadOptions(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New PictorialAdditionValueSet
-            valueSet.Value1 = Integer.Parse(iter.Current.GetAttribute("value1", String.Empty), CultureInfo.InvariantCulture)
-            valueSet.Value2 = Integer.Parse(iter.Current.GetAttribute("value2", String.Empty), CultureInfo.InvariantCulture)
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
+    Protected Overrides Sub ReadOwnOptions(ByVal iterator As XPathNodeIterator)
+        MyBase.ReadOwnOptions(iterator)
         XmlUtilities.ReadProperties(iterator, Addend1, "Addend1")
         XmlUtilities.ReadProperties(iterator, Addend2, "Addend2")
         XmlUtilities.ReadProperties(iterator, LimitSums, "LimitSums")
-        MyBase.ReadOptions(iterator)
     End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As PictorialAdditionExercise = TryCast(item, PictorialAdditionExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
 
 #End Region
 
 #Region " Clone "
 
     Public Overrides Function Clone() As Object
-        Dim cln As PictorialAddition = CType(MemberwiseClone(), PictorialAddition)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of PictorialAdditionValueSet))
+        Dim cln As PictorialAddition = CType(MyBase.Clone(), PictorialAddition)
         cln.Addend1 = CType(Addend1.Clone(), PictorialAdditionAddend1)
         cln.Addend2 = CType(Addend2.Clone(), PictorialAdditionAddend2)
         cln.LimitSums = CType(LimitSums.Clone(), PictorialAdditionLimitSums)
-        cln = CType(MyBase.Clone(cln), PictorialAddition)
         Return cln
     End Function
 

@@ -8,7 +8,7 @@ Namespace ConsumerMath
 ''' Holds the inputs and the generated text for one problem; CreateQuestion turns the inputs into
 ''' ProblemText and Solution.
 ''' </summary>
-Public Class CompoundInterestValueSet : Implements ICloneable
+Public Class CompoundInterestValueSet : Implements ICloneable, IWriteRead
 
 #Region "Fields - Private"
 
@@ -208,7 +208,7 @@ Public Class CompoundInterestValueSet : Implements ICloneable
     ''' Only the generated text is saved; the numeric inputs are not, so a reloaded set cannot rerun
     ''' CreateQuestion.
     ''' </summary>
-    Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter
+    Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
         If writer Is Nothing Then Return Nothing
         writer.WriteStartElement("valueSet")
         writer.WriteAttributeString("problemText", ProblemText)
@@ -221,7 +221,7 @@ Public Class CompoundInterestValueSet : Implements ICloneable
 
 #Region "Public Methods - ReadXml"
 
-    Public Sub ReadXml(myIterator As XPathNodeIterator)
+    Public Sub ReadXml(myIterator As XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator Is Nothing Then Exit Sub
         myIterator.Current.MoveToFirstAttribute()
         ' Names are compared in lower case, so matching ignores case. "itemText" is accepted as

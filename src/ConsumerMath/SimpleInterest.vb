@@ -14,7 +14,7 @@ Namespace ConsumerMath
     ''' principal, the time or the rate, from whole-number rates and years.
     ''' </summary>
     Public Class SimpleInterest
-        Inherits ExerciseSet
+        Inherits ValueSetExerciseSet(Of SimpleInterestValueSet, SimpleInterestExercise)
 
         ''' <summary>
         ''' One template per unknown, indexed by the value set's SolveFor (0 interest, 1 principal,
@@ -26,14 +26,6 @@ Namespace ConsumerMath
             "How long does it take <p> invested at <r> simple interest per year to earn <i>?",
             "At what yearly rate of simple interest does <p> earn <i> in <t>?",
             "<p> is invested at <r> simple interest per year. What is the balance after <t>?"}
-
-        Private _valueSets As New TCollection(Of SimpleInterestValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of SimpleInterestValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 1000000)>
         Public Property MinPrincipal As Integer = 100
@@ -76,43 +68,12 @@ Namespace ConsumerMath
             GetFinalProperties(propGrid)
         End Sub
 
-        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String, comment As String)
-            Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
-            Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the smallest value of " & comment
-            currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the largest value of " & comment
-        End Sub
-
         Public Sub New()
             ElementName = "ConsumerMath.SimpleInterest"
             Name = "Simple Interest"
             Instructions.Text = "Solve each problem."
             HasAnswerBank = True
             NumberOfExercises = 5
-        End Sub
-
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
         End Sub
 
         ''' <summary>
@@ -139,30 +100,12 @@ Namespace ConsumerMath
             Next
         End Sub
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New SimpleInterestExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
+        Protected Overrides Function CreateExercise(ByVal valueSet As SimpleInterestValueSet) As SimpleInterestExercise
+            Return New SimpleInterestExercise(valueSet)
+        End Function
 
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
-
-        Public Sub RefreshStructure()
-            For Each exercise As SimpleInterestExercise In Items
-                exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-            Next
-            For Each exercise As SimpleInterestExercise In Items
-                exercise.CalculateDimensions()
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As SimpleInterestExercise)
+            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
         End Sub
 
         ''' <summary>
@@ -175,78 +118,6 @@ Namespace ConsumerMath
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of SimpleInterestValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As SimpleInterestValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set: its problem text and solution.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
-                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
-                valueSetIterator.MoveNext()
-                Dim valueSet As New SimpleInterestValueSet
-                valueSet.ReadXml(valueSetIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As SimpleInterestExercise = TryCast(item, SimpleInterestExercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As SimpleInterest = CType(Me.MemberwiseClone, SimpleInterest)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of SimpleInterestValueSet))
-            activity = CType(MyBase.Clone(activity), SimpleInterest)
-            Return activity
-        End Function
 
     End Class
 End Namespace

@@ -7,7 +7,7 @@ Namespace ConsumerMath
 ''' them.
 ''' </summary>
 Public Class SimpleInterestValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Sub New()
 
@@ -185,7 +185,7 @@ Public Class SimpleInterestValueSet
     ''' Only the generated text is saved. The numbers, SolveFor and the template are not, so after
     ''' ReadXml they keep their defaults.
     ''' </summary>
-    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
         If writer IsNot Nothing Then
             writer.WriteStartElement("valueSet")
             writer.WriteAttributeString("problemText", ProblemText)
@@ -200,7 +200,7 @@ Public Class SimpleInterestValueSet
     ''' problem text, and unknown names are ignored. The navigator is left positioned on an
     ''' attribute.
     ''' </summary>
-    Public Sub ReadXml(ByVal myIterator As System.Xml.XPath.XPathNodeIterator)
+    Public Sub ReadXml(ByVal myIterator As System.Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator IsNot Nothing Then
 
             myIterator.Current.MoveToFirstAttribute()

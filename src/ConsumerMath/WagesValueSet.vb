@@ -3,7 +3,7 @@ Namespace ConsumerMath
 ''' Inputs and generated texts for one wages question.
 ''' </summary>
 Public Class WagesValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Private m_grossPay As Decimal
     Private m_netPay As Decimal
@@ -78,7 +78,7 @@ Public Class WagesValueSet
     ''' Only the finished texts are stored. Hours, rates, names and template are not, so a set read
     ''' back carries text without its inputs.
     ''' </summary>
-    Public Function WriteXml(writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+    Public Function WriteXml(writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
         If writer IsNot Nothing Then
             writer.WriteStartElement("valueSet")
             writer.WriteAttributeString("problemText", Me.ProblemText)
@@ -88,7 +88,7 @@ Public Class WagesValueSet
         Return writer
     End Function
 
-    Public Sub ReadXml(myIterator As Xml.XPath.XPathNodeIterator)
+    Public Sub ReadXml(myIterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator IsNot Nothing Then
 
             '''''''     class properties     '''''''      

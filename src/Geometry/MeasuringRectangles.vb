@@ -14,20 +14,12 @@ Namespace Geometry
     ''' gives the width and height and, as chosen, the perimeter and the area.
     ''' </summary>
     Public Class MeasuringRectangles
-        Inherits ExerciseSet
+        Inherits ValueSetExerciseSet(Of MeasuringRectanglesValueSet, MeasuringRectanglesExercise)
 
         ''' <summary>
         ''' Sides are whole quarter inches (25 hundredths of an inch).
         ''' </summary>
         Private Const QuarterInch As Integer = 25
-
-        Private _valueSets As New TCollection(Of MeasuringRectanglesValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of MeasuringRectanglesValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         <Browsable(True), PropertyValueDisplayedAs("", "")>
         Public Property Perimeter As Boolean = True
@@ -99,32 +91,6 @@ Namespace Geometry
             NumberOfExercises = 4
         End Sub
 
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            SetResults()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            SetResults()
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
-        End Sub
-
-        Public Overrides Sub ExerciseSetUpdate()
-            SetResults()
-            MyBase.ExerciseSetUpdate()
-        End Sub
-
         ''' <summary>
         ''' Each side is a whole number of quarter inches from its minimum to its maximum (a minimum
         ''' above the maximum is brought down to it), so the defaults give widths of 1 1/2 to 3 inches.
@@ -156,113 +122,24 @@ Namespace Geometry
         ''' <summary>
         ''' The Perimeter and Area choices are copied into every value set.
         ''' </summary>
-        Private Sub SetResults()
+        Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
             For Each valueSet As MeasuringRectanglesValueSet In Me.ValueSets
                 valueSet.Perimeter = Me.Perimeter
                 valueSet.Area = Me.Area
             Next
         End Sub
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New MeasuringRectanglesExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
-
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
+        Protected Overrides Function CreateExercise(ByVal valueSet As MeasuringRectanglesValueSet) As MeasuringRectanglesExercise
+            Return New MeasuringRectanglesExercise(valueSet)
+        End Function
 
         ''' <summary>
         ''' Fraction parts use a font at 70 percent of the appearance font size.
         ''' </summary>
-        Public Sub RefreshStructure()
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MeasuringRectanglesExercise)
             Dim font As Font = Appearance.MyFont
-            Dim reducedFont As New Font(font.FontFamily, CSng(font.Size * 0.7), font.Style)
-            For Each item As MeasuringRectanglesExercise In Me.Items
-                item.RefreshStructureFormat(font, reducedFont, Appearance.MyKeyColor)
-                item.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-                item.CalculateDimensions()
-                item.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+            exercise.RefreshStructureFormat(font, New Font(font.FontFamily, CSng(font.Size * 0.7), font.Style), Appearance.MyKeyColor)
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of MeasuringRectanglesValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As MeasuringRectanglesValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                Dim valueSet As New MeasuringRectanglesValueSet
-                valueSet.ReadXml(childIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As MeasuringRectanglesExercise = TryCast(item, MeasuringRectanglesExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As MeasuringRectangles = CType(Me.MemberwiseClone, MeasuringRectangles)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of MeasuringRectanglesValueSet))
-            activity = CType(MyBase.Clone(activity), MeasuringRectangles)
-            Return activity
-        End Function
 
     End Class
 End Namespace

@@ -8,7 +8,7 @@ Namespace Geometry
     ''' the two result switches are saved; the rest is worked out from them.
     ''' </summary>
     Public Class MeasuringRectanglesValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         ''' <summary>
         ''' The width in inches.
@@ -69,7 +69,7 @@ Namespace Geometry
             Return result
         End Function
 
-        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
             writer.WriteStartElement("ValueSet")
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             writer.WriteEndElement()
@@ -79,7 +79,7 @@ Namespace Geometry
         ''' <summary>
         ''' The iterator must be on the ValueSet element; the measures are worked out again.
         ''' </summary>
-        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator IsNot Nothing Then
                 XmlUtilities.ReadProperties(iterator, Me, "General")
                 SetDimensions()

@@ -18,20 +18,12 @@ Namespace Geometry
     ''' the exercises built from it in the same order.
     ''' </summary>
     Public Class Volume
-        Inherits ExerciseSet
+        Inherits ValueSetExerciseSet(Of VolumeValueSet, VolumeExercise)
 
         ''' <summary>
         ''' The ShapeType strings that VolumeExercise builds a solid from.
         ''' </summary>
         Private Shared ReadOnly Solids As String() = {"rectangularPrism", "cylinder", "cone", "sphere", "triangularPrism"}
-
-        Private _valueSets As New TCollection(Of VolumeValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of VolumeValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         <Browsable(True), PropertyValueDisplayedAs("Volume", "Surface Area", "Volume and Surface Area")>
         Public Property Task As VolumeTaskEnumeration = VolumeTaskEnumeration.Volume
@@ -103,34 +95,6 @@ Namespace Geometry
             NumberOfExercises = 4
         End Sub
 
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            SetTask()
-            SetMeasurementUnits()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            SetTask()
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
-        End Sub
-
-        Public Overrides Sub ExerciseSetUpdate()
-            SetTask()
-            SetMeasurementUnits()
-            MyBase.ExerciseSetUpdate()
-        End Sub
-
         ''' <summary>
         ''' Each exercise takes one of the five solids, a drawn size from MinSize to MaxSize (depth
         ''' half of that), and a value per hundredth of an inch from 0.04 to 0.09, so a 100-wide
@@ -170,122 +134,32 @@ Namespace Geometry
             Return denominators(MyRandom.Next(denominators.Length))
         End Function
 
-        Private Sub SetTask()
+        ''' <summary>
+        ''' Every value set takes the Task. MeasurementUnits is a "|"-separated list; on generating
+        ''' and updating each value set draws one entry.
+        ''' </summary>
+        Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
             For Each valueSet As VolumeValueSet In Me.ValueSets
                 valueSet.Task = Me.Task
             Next
-        End Sub
-
-        ''' <summary>
-        ''' MeasurementUnits is a "|"-separated list; each value set draws one entry.
-        ''' </summary>
-        Private Sub SetMeasurementUnits()
+            If Not drawAgain Then Exit Sub
             Dim units As String() = MeasurementUnits.Split("|"c)
             For Each valueSet As VolumeValueSet In ValueSets
                 valueSet.MeasurementUnit = units(MyRandom.Next(units.Length))
             Next
         End Sub
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New VolumeExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
-
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
+        Protected Overrides Function CreateExercise(ByVal valueSet As VolumeValueSet) As VolumeExercise
+            Return New VolumeExercise(valueSet)
+        End Function
 
         ''' <summary>
         ''' The dimension labels use a font at 70 percent of the appearance font size.
         ''' </summary>
-        Public Sub RefreshStructure()
-            Dim unitFont As Font = Appearance.MyFont
-            Dim reducedFont As New Font(unitFont.FontFamily, CSng(unitFont.Size * 0.7), unitFont.Style)
-            For Each item As VolumeExercise In Me.Items
-                item.RefreshStructureFormat(unitFont, reducedFont, Appearance.MyColor, Appearance.MyKeyColor, Me.LineColor)
-                item.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-                item.CalculateDimensions()
-                item.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As VolumeExercise)
+            Dim font As Font = Appearance.MyFont
+            exercise.RefreshStructureFormat(font, New Font(font.FontFamily, CSng(font.Size * 0.7), font.Style), Appearance.MyColor, Appearance.MyKeyColor, Me.LineColor)
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of VolumeValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As VolumeValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                Dim valueSet As New VolumeValueSet
-                valueSet.ReadXml(childIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As VolumeExercise = TryCast(item, VolumeExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As Volume = CType(Me.MemberwiseClone, Volume)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of VolumeValueSet))
-            activity = CType(MyBase.Clone(activity), Volume)
-            Return activity
-        End Function
 
     End Class
 End Namespace

@@ -307,7 +307,7 @@ End Class
 ''' the "General" group.
 ''' </summary>
 Public Class VolumeValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Private _shapeType As String
     Private _shapeWidth, _adjustedWidth, _shapeHeight, _adjustedHeight, _shapeDepth As Integer
@@ -538,7 +538,7 @@ Public Class VolumeValueSet
         End Set
     End Property
 
-    Public Function WriteXml(ByVal myWriter As XmlTextWriter) As XmlTextWriter
+    Public Function WriteXml(ByVal myWriter As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
         myWriter.WriteStartElement("ValueSet")
         myWriter = XmlUtilities.WriteProperties(myWriter, Me, "General")
         myWriter.WriteEndElement()
@@ -548,7 +548,7 @@ Public Class VolumeValueSet
     ''' <summary>
     ''' A Nothing iterator leaves every value at its current setting.
     ''' </summary>
-    Public Sub ReadXml(ByVal myIterator As XPath.XPathNodeIterator)
+    Public Sub ReadXml(ByVal myIterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If Not myIterator Is Nothing Then
             XmlUtilities.ReadProperties(myIterator, Me, "General")
         End If

@@ -14,7 +14,7 @@ Namespace Money
     ''' totals, change, sales tax and discounts (the value set's templates 1000 to 1013).
     ''' </summary>
     Public Class ShoppingProblems
-        Inherits ExerciseSet
+        Inherits ValueSetExerciseSet(Of ShoppingProblemsValueSet, ShoppingProblemsExercise)
 
         ''' <summary>
         ''' The school-store price list the problems shop from.
@@ -24,14 +24,6 @@ Namespace Money
             ("glue stick", 1.1D), ("box of crayons", 2.49D), ("folder", 0.8D)}
 
         Private m_priceList As ShoppingPricelist
-
-        Private _valueSets As New TCollection(Of ShoppingProblemsValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of ShoppingProblemsValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         ''' <summary>
         ''' How many different items each problem buys.
@@ -49,43 +41,12 @@ Namespace Money
             GetFinalProperties(propGrid)
         End Sub
 
-        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String, comment As String)
-            Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
-            Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the smallest value of " & comment
-            currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the largest value of " & comment
-        End Sub
-
         Public Sub New()
             ElementName = "Money.ShoppingProblems"
             Name = "Shopping Problems"
             Instructions.Text = "Solve each problem."
             HasAnswerBank = True
             NumberOfExercises = 5
-        End Sub
-
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
         End Sub
 
         ''' <summary>
@@ -121,41 +82,30 @@ Namespace Money
         ''' <summary>
         ''' The price list comes first, then one exercise per value set.
         ''' </summary>
-        Public Sub CreateExercises()
-            Me.Items.Clear()
+        Protected Overrides Sub AddLeadingItems()
             Dim shoppingItems As New TCollection(Of ShoppingItem)
             For Each entry In PriceList
                 shoppingItems.Add(New ShoppingItem With {.Singular = entry.Item, .UnitPrice = entry.Price})
             Next
             m_priceList = New ShoppingPricelist(shoppingItems)
             Me.Items.Add(m_priceList)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New ShoppingProblemsExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
         End Sub
 
-        Public Sub CreateStructure()
-            For Each item As Item In Items
-                item.CreateStructure()
-            Next
+        Protected Overrides Function CreateExercise(ByVal valueSet As ShoppingProblemsValueSet) As ShoppingProblemsExercise
+            Return New ShoppingProblemsExercise(valueSet)
+        End Function
+
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As ShoppingProblemsExercise)
+            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
         End Sub
 
         ''' <summary>
         ''' The price list is made wider than any column, so that it stands on a row of its own
         ''' until AdjustQuestionsToFitColumnWidth gives it the column's width.
         ''' </summary>
-        Public Sub RefreshStructure()
+        Public Overrides Sub RefreshStructure()
             m_priceList.Width = Integer.MaxValue \ 2
-            For Each exercise As ShoppingProblemsExercise In Items.OfType(Of ShoppingProblemsExercise)()
-                exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-            Next
-            For Each exercise As ShoppingProblemsExercise In Items.OfType(Of ShoppingProblemsExercise)()
-                exercise.CalculateDimensions()
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+            MyBase.RefreshStructure()
         End Sub
 
         ''' <summary>
@@ -179,78 +129,6 @@ Namespace Money
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of ShoppingProblemsValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As ShoppingProblemsValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set: its problem text and solution.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
-                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
-                valueSetIterator.MoveNext()
-                Dim valueSet As New ShoppingProblemsValueSet
-                valueSet.ReadXml(valueSetIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As ShoppingProblemsExercise = TryCast(item, ShoppingProblemsExercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As ShoppingProblems = CType(Me.MemberwiseClone, ShoppingProblems)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of ShoppingProblemsValueSet))
-            activity = CType(MyBase.Clone(activity), ShoppingProblems)
-            Return activity
-        End Function
 
     End Class
 End Namespace

@@ -237,7 +237,7 @@ Namespace Money
     ''' Used by the ShoppingProblemsExercise object. Property values determine the nature of the wordproblem.
     ''' </summary>
     Public Class ShoppingProblemsValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         ''' <summary>
         ''' Holds the inputs for one shopping problem: the template index, buyer, rates and items.
@@ -372,7 +372,7 @@ Namespace Money
 #End Region
 
 #Region "XML SERIALIZE/DE-SERIALIZE"
-        Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+        Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
             ' With no writer, nothing is written and Nothing is returned.
             If writer Is Nothing Then Return Nothing
 
@@ -389,7 +389,7 @@ Namespace Money
             Return writer
         End Function
 
-        Public Sub ReadXml(ByVal iterator As XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As XPathNodeIterator) Implements IWriteRead.ReadXml
             ' With no iterator, the properties keep their current values.
             If iterator Is Nothing Then Return
             ' The attributes are read by position, not by name. They must stay in the order

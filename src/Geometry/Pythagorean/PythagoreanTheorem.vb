@@ -17,20 +17,12 @@ Namespace Geometry.Pythagorean
     ''' whole-number multiples of Pythagorean triples, so every answer is a whole number.
     ''' </summary>
     Public Class PythagoreanTheorem
-        Inherits ExerciseSet
+        Inherits ValueSetExerciseSet(Of PythagoreanTheoremValueSet, PythagoreanTheoremExercise)
 
         ''' <summary>
         ''' The primitive triples (leg, leg, hypotenuse) the sides are drawn from.
         ''' </summary>
         Private Shared ReadOnly Triples As Integer(,) = {{3, 4, 5}, {5, 12, 13}, {8, 15, 17}, {7, 24, 25}, {20, 21, 29}, {12, 35, 37}, {9, 40, 41}}
-
-        Private _valueSets As New TCollection(Of PythagoreanTheoremValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of PythagoreanTheoremValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         ''' <summary>
         ''' No side, the hypotenuse included, is longer than this.
@@ -73,31 +65,6 @@ Namespace Geometry.Pythagorean
             NumberOfExercises = 4
         End Sub
 
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            SetMeasurementUnits()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
-        End Sub
-
-        Public Overrides Sub ExerciseSetUpdate()
-            SetMeasurementUnits()
-            MyBase.ExerciseSetUpdate()
-        End Sub
-
         ''' <summary>
         ''' Each exercise takes a triple whose hypotenuse fits MaximumSide (3-4-5 when none does),
         ''' times a multiplier that keeps it there; the legs go either way round, the right angle
@@ -125,115 +92,28 @@ Namespace Geometry.Pythagorean
         End Sub
 
         ''' <summary>
-        ''' MeasurementUnits is a "|"-separated list; each value set draws one entry.
+        ''' MeasurementUnits is a "|"-separated list; on generating and updating each value set
+        ''' draws one entry.
         ''' </summary>
-        Private Sub SetMeasurementUnits()
+        Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
+            If Not drawAgain Then Exit Sub
             Dim units As String() = MeasurementUnits.Split("|"c)
             For Each valueSet As PythagoreanTheoremValueSet In ValueSets
                 valueSet.MeasurementUnit = units(MyRandom.Next(units.Length))
             Next
         End Sub
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New PythagoreanTheoremExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
-
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
+        Protected Overrides Function CreateExercise(ByVal valueSet As PythagoreanTheoremValueSet) As PythagoreanTheoremExercise
+            Return New PythagoreanTheoremExercise(valueSet)
+        End Function
 
         ''' <summary>
         ''' Fraction parts use a font at 70 percent of the appearance font size.
         ''' </summary>
-        Public Sub RefreshStructure()
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As PythagoreanTheoremExercise)
             Dim font As Font = Appearance.MyFont
-            Dim reducedFont As New Font(font.FontFamily, CSng(font.Size * 0.7), font.Style)
-            For Each item As PythagoreanTheoremExercise In Me.Items
-                item.RefreshStructureFormat(font, reducedFont, Appearance.MyColor, Appearance.MyKeyColor, Me.LineColor)
-                item.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-                item.CalculateDimensions()
-                item.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+            exercise.RefreshStructureFormat(font, New Font(font.FontFamily, CSng(font.Size * 0.7), font.Style), Appearance.MyColor, Appearance.MyKeyColor, Me.LineColor)
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of PythagoreanTheoremValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As PythagoreanTheoremValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                Dim valueSet As New PythagoreanTheoremValueSet
-                valueSet.ReadXml(childIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As PythagoreanTheoremExercise = TryCast(item, PythagoreanTheoremExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As PythagoreanTheorem = CType(Me.MemberwiseClone, PythagoreanTheorem)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of PythagoreanTheoremValueSet))
-            activity = CType(MyBase.Clone(activity), PythagoreanTheorem)
-            Return activity
-        End Function
 
     End Class
 End Namespace

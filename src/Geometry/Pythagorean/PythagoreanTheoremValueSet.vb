@@ -6,7 +6,7 @@ Namespace Geometry.Pythagorean
     ''' as properties under the "General" group.
     ''' </summary>
     Public Class PythagoreanTheoremValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         ''' <summary>
         ''' Where the right angle stands: bottom left (RightTriangle) or bottom right.
@@ -55,7 +55,7 @@ Namespace Geometry.Pythagorean
             End Get
         End Property
 
-        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
             writer.WriteStartElement("ValueSet")
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             writer.WriteEndElement()
@@ -65,7 +65,7 @@ Namespace Geometry.Pythagorean
         ''' <summary>
         ''' The iterator must be on the ValueSet element.
         ''' </summary>
-        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator IsNot Nothing Then
                 XmlUtilities.ReadProperties(iterator, Me, "General")
             End If

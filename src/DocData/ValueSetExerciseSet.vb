@@ -1,0 +1,216 @@
+Imports System.Xml
+Imports System.Xml.XPath
+Imports ZallaLor.MathResourceStudio6.MyMath
+Imports ZallaLor.MathResourceStudio6.MyCollections
+Imports VisualHint.SmartPropertyGrid
+
+Namespace DocData
+''' <summary>
+''' An activity that builds one exercise from each value set: ValueSets(i) holds the data of the
+''' exercise numbered i among the items. The activity draws the value sets (GenerateNewData) and
+''' says how an exercise is made from one (CreateExercise) and formatted (RefreshExerciseFormat);
+''' this base keeps both lists in step when the set is generated, opened, refreshed, shuffled,
+''' saved, edited and cloned. The value sets are saved inside a ValueSets element.
+''' </summary>
+Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, TExercise As Items.Exercise)
+    Inherits ExerciseSet
+
+#Region "Class Variables"
+    Private _valueSets As New TCollection(Of TValueSet)
+#End Region
+
+#Region "Properties"
+    Public ReadOnly Property ValueSets() As TCollection(Of TValueSet)
+        Get
+            Return _valueSets
+        End Get
+    End Property
+#End Region
+
+#Region "Hooks"
+    ''' <summary>Makes the exercise that shows the value set.</summary>
+    Protected MustOverride Function CreateExercise(ByVal valueSet As TValueSet) As TExercise
+
+    ''' <summary>Gives the exercise the set's fonts and colours, before it is numbered and measured.</summary>
+    Protected MustOverride Sub RefreshExerciseFormat(ByVal exercise As TExercise)
+
+    ''' <summary>
+    ''' Copies the set's options into its value sets before the exercises are built: when it is
+    ''' generated or updated (drawAgain True, so options drawn for each value set are drawn anew)
+    ''' and after it is opened (drawAgain False). Sets without such options leave it empty.
+    ''' </summary>
+    Protected Overridable Sub ApplyOptions(ByVal drawAgain As Boolean)
+    End Sub
+
+    ''' <summary>Adds the items that stand before the exercises, such as a price list; none by default.</summary>
+    Protected Overridable Sub AddLeadingItems()
+    End Sub
+#End Region
+
+#Region "Property Grid"
+    ''' <summary>
+    ''' Appends a category with a Minimum and a Maximum row for the two named properties; each
+    ''' row's comment ends with the given text ("the time in years. Valid values: 1 to 9").
+    ''' </summary>
+    Protected Sub AppendRange(ByVal propGrid As PropertyGrid, ByVal parent As PropertyEnumerator, ByVal category As String, ByVal minName As String, ByVal maxName As String, ByVal comment As String)
+        Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
+        Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
+        currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+        currentProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        currentProperty.Property.Comment = "Sets the smallest value of " & comment
+        currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
+        currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+        currentProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        currentProperty.Property.Comment = "Sets the largest value of " & comment
+    End Sub
+#End Region
+
+#Region "Methods"
+    Public Overrides Sub ExerciseSetGenerate()
+        GenerateNewData()
+        ApplyOptions(True)
+        CreateExercises()
+        CreateStructure()
+        MyBase.ExerciseSetGenerate()
+    End Sub
+
+    Public Overrides Sub ExerciseSetUpdate()
+        ApplyOptions(True)
+        MyBase.ExerciseSetUpdate()
+    End Sub
+
+    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
+        ApplyOptions(False)
+        CreateExercises()
+        CreateStructure()
+        RefreshStructure()
+        MyBase.SetupAfterOpen(width)
+    End Sub
+
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        RefreshStructure()
+    End Sub
+
+    Public Sub CreateExercises()
+        Items.Clear()
+        AddLeadingItems()
+        For i As Integer = 0 To ValueSets.Count - 1
+            Dim exercise As TExercise = CreateExercise(ValueSets(i))
+            exercise.ExerciseIndex = i
+            Items.Add(exercise)
+        Next
+    End Sub
+
+    Public Sub CreateStructure()
+        For Each item As Items.Item In Items
+            item.CreateStructure()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Formats and numbers every exercise, then measures each one and gives it the answer lines.
+    ''' </summary>
+    Public Overridable Sub RefreshStructure()
+        For Each exercise As TExercise In Items.OfType(Of TExercise)()
+            RefreshExerciseFormat(exercise)
+            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
+        Next
+        For Each exercise As TExercise In Items.OfType(Of TExercise)()
+            exercise.CalculateDimensions()
+            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+        Next
+    End Sub
+
+    Public Overrides Sub Shuffle()
+        Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(ValueSets.Count)
+        Dim scrambledValueSets As New TCollection(Of TValueSet)
+        For i As Integer = 0 To ValueSets.Count - 1
+            scrambledValueSets.Add(ValueSets(scrambledIntegers(i)))
+        Next
+        _valueSets = scrambledValueSets
+        CreateExercises()
+        CreateStructure()
+    End Sub
+
+    ''' <summary>
+    ''' An exercise whose editor changed it brings its new solution into the answer bank.
+    ''' </summary>
+    Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
+        Dim exercise As TExercise = TryCast(item, TExercise)
+        If exercise IsNot Nothing AndAlso exercise.Edit() Then
+            AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
+            Return True
+        End If
+        Return False
+    End Function
+#End Region
+
+#Region "Xml"
+    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
+        If writer Is Nothing Then Throw New ArgumentNullException("writer")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
+        writer = WriteOptions(writer)
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
+        For Each valueSet As TValueSet In ValueSets
+            writer = valueSet.WriteXml(writer)
+        Next
+        writer.WriteEndElement()
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    ''' <summary>The set's own properties come first, then the options every activity shares.</summary>
+    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        If writer Is Nothing Then Throw New ArgumentNullException("writer")
+        Return MyBase.WriteOptions(WriteOwnOptions(writer))
+    End Function
+
+    ''' <summary>Writes the set's General properties; a set with groups of options adds them.</summary>
+    Protected Overridable Function WriteOwnOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Return XmlUtilities.WriteProperties(writer, Me, "General")
+    End Function
+
+    ''' <summary>
+    ''' Every child element of ValueSets is one value set.
+    ''' </summary>
+    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
+        If iterator Is Nothing Then Exit Sub
+        ReadOptions(iterator)
+        Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
+        If Not valueSetsIterator.MoveNext() Then Exit Sub
+        Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
+        ValueSets.Clear()
+        Do While childIterator.MoveNext()
+            ' A value set may leave its iterator on an attribute, so it gets one of its own.
+            Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
+            valueSetIterator.MoveNext()
+            Dim valueSet As New TValueSet
+            valueSet.ReadXml(valueSetIterator)
+            ValueSets.Add(valueSet)
+        Loop
+    End Sub
+
+    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
+        If iterator Is Nothing Then Exit Sub
+        ReadOwnOptions(iterator)
+        MyBase.ReadOptions(iterator)
+    End Sub
+
+    ''' <summary>Reads what WriteOwnOptions wrote.</summary>
+    Protected Overridable Sub ReadOwnOptions(ByVal iterator As XPathNodeIterator)
+        XmlUtilities.ReadProperties(iterator, Me, "General")
+    End Sub
+#End Region
+
+#Region "Clone"
+    ''' <summary>The clone gets copies of the value sets.</summary>
+    Public Overrides Function Clone() As Object
+        Dim activity As ValueSetExerciseSet(Of TValueSet, TExercise) = CType(MemberwiseClone(), ValueSetExerciseSet(Of TValueSet, TExercise))
+        activity._valueSets = CType(ValueSets.Clone(), TCollection(Of TValueSet))
+        Return MyBase.Clone(activity)
+    End Function
+#End Region
+
+End Class
+End Namespace
