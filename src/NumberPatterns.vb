@@ -13,21 +13,9 @@ Imports VisualHint.SmartPropertyGrid
 ''' by the same step, and the student writes the next term. ValueSets(i) backs Items(i).
 ''' </summary>
 Public Class NumberPatterns
-    Inherits ExerciseSet
-
-#Region " Class Variables "
-
-    Private _valueSets As New TCollection(Of NumberPatternsValueSet)
-
-#End Region
+    Inherits ValueSetExerciseSet(Of NumberPatternsValueSet, NumberPatternsExercise)
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of NumberPatternsValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 0, 999)>
     Public Property StartRangeHigh As Integer = 20
@@ -96,25 +84,6 @@ Public Class NumberPatterns
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' Each pattern starts at a number from the first-term range and moves by a step from the step
     ''' range (never 0 while the range holds another step). Start 3, step 4 and four terms give
@@ -144,99 +113,17 @@ Public Class NumberPatterns
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New NumberPatternsExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
-    End Sub
-
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As NumberPatternsExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As NumberPatternsExercise In Items
-            exercise.CalculateDimensions()
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-        Next
-    End Sub
-
-#End Region
-
-#Region " Xml "
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As NumberPatternsValueSet In ValueSets
-            writer = valueSet.WriteXml(writer)
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
+    Protected Overrides Function CreateExercise(ByVal valueSet As NumberPatternsValueSet) As NumberPatternsExercise
+        Return New NumberPatternsExercise(valueSet)
     End Function
 
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New NumberPatternsValueSet
-            ' ReadXml reads the attributes of the valueSet element itself.
-            valueSet.ReadXml(iter.Clone())
-            ValueSets.Add(valueSet)
-        Loop
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As NumberPatternsExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
     End Sub
 
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As NumberPatternsExercise = TryCast(item, NumberPatternsExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As NumberPatterns = CType(MemberwiseClone(), NumberPatterns)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of NumberPatternsValueSet))
-        cln = CType(MyBase.Clone(cln), NumberPatterns)
-        Return cln
-    End Function
 
 #End Region
 

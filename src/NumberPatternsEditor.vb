@@ -308,12 +308,12 @@ End Class
 
 #Region "ValueSet"
 Public Class NumberPatternsValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Public Property Pattern As String
     Public Property Solution As String
 
-    Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+    Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
         ' A Nothing writer writes nothing and is returned as is.
         If Not writer Is Nothing Then
             writer.WriteStartElement("valueSet")
@@ -328,7 +328,7 @@ Public Class NumberPatternsValueSet
     ''' Reads attributes by position, so the pattern must be the first attribute and the solution
     ''' the second, as WriteXml emits them.
     ''' </summary>
-    Public Sub ReadXml(iterator As Xml.XPath.XPathNodeIterator)
+    Public Sub ReadXml(iterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If Not iterator Is Nothing Then
             iterator.Current.MoveToFirstAttribute()
             Pattern = iterator.Current.Value

@@ -12,11 +12,10 @@ Namespace BasicNumberOperations
 ''' and lettered, on the right. ValueSets(i) backs Items(i).
 ''' </summary>
 Public Class MatchUp
-    Inherits DocData.ExerciseSet
+    Inherits DocData.ValueSetExerciseSet(Of MatchUpValueSet, MatchUpExercise)
 
 #Region " Class Variables "
 
-    Private _valueSets As New TCollection(Of MatchUpValueSet)
 
     ''' <summary>
     ''' The width the exercises take: the column width once the set is laid out.
@@ -26,12 +25,6 @@ Public Class MatchUp
 #End Region
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of MatchUpValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     <Browsable(True), PropertyValueDisplayedAs("Addition", "Subtraction", "Multiplication", "Division")>
     Public Property Operations As OperationEnumerations = OperationEnumerations.Addition
@@ -119,25 +112,6 @@ Public Class MatchUp
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' Each exercise gets NumberOfMatches operations drawn from the selected ones. A division's
     ''' first value is the product of the two drawn values, so its answer is whole; a subtraction
@@ -183,30 +157,16 @@ Public Class MatchUp
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New MatchUpExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    Protected Overrides Function CreateExercise(ByVal valueSet As MatchUpValueSet) As MatchUpExercise
+        Return New MatchUpExercise(valueSet)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MatchUpExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, _matchUpWidth, Matching, 8)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As MatchUpExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, _matchUpWidth, Matching, 8)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As MatchUpExercise In Items
-            exercise.CalculateDimensions()
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-        Next
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>
@@ -218,71 +178,6 @@ Public Class MatchUp
         _matchUpWidth = columnWidth
         RefreshStructure()
     End Sub
-
-#End Region
-
-#Region " Xml "
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As MatchUpValueSet In ValueSets
-            writer = valueSet.WriteXml(writer)
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New MatchUpValueSet
-            ' ReadXml starts from the valueSet element itself.
-            valueSet.ReadXml(iter.Clone())
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As MatchUpExercise = TryCast(item, MatchUpExercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As MatchUp = CType(MemberwiseClone(), MatchUp)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of MatchUpValueSet))
-        cln = CType(MyBase.Clone(cln), MatchUp)
-        Return cln
-    End Function
 
 #End Region
 

@@ -335,7 +335,7 @@ Namespace BasicNumberOperations
     ''' and the row where its answer sits.
     ''' </summary>
     Public Class MatchUpValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
 #Region "Members"
         Private _operationValuesCollection As New MyCollections.TCollection(Of OperationValues)
@@ -385,7 +385,7 @@ Namespace BasicNumberOperations
 #End Region
 
 #Region "IO"
-        Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+        Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
             If writer IsNot Nothing Then
                 writer.WriteStartElement("valueSet")
 
@@ -407,7 +407,7 @@ Namespace BasicNumberOperations
         ''' operationValuesCollection, as written by WriteXml, and each child of that is one entry.
         ''' Entries are appended to the existing collection.
         ''' </summary>
-        Public Sub ReadXml(ByVal iterator As XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator IsNot Nothing Then
                 iterator = iterator.Current.SelectChildren(XPathNodeType.Element)
                 iterator.MoveNext()

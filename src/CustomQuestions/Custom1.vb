@@ -11,12 +11,11 @@ Namespace CustomQuestions
 ''' in order, with its answer on the key. A new set starts from the sample questions.
 ''' </summary>
 Public Class Custom1
-    Inherits DocData.ExerciseSet
+    Inherits DocData.ValueSetExerciseSet(Of Custom1ValueSet, Custom1Exercise)
 
 #Region " Class Variables "
 
     Private _questions As TCollection(Of CustomQuestion)
-    Private _valueSets As New TCollection(Of Custom1ValueSet)
 
 #End Region
 
@@ -28,12 +27,6 @@ Public Class Custom1
     Public ReadOnly Property Questions() As TCollection(Of CustomQuestion)
         Get
             Return _questions
-        End Get
-    End Property
-
-    Public ReadOnly Property ValueSets() As TCollection(Of Custom1ValueSet)
-        Get
-            Return _valueSets
         End Get
     End Property
 
@@ -65,25 +58,6 @@ Public Class Custom1
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' The active questions in order, as many as there are exercises (each question once). With no
     ''' active question the set falls back to the safety question.
@@ -109,32 +83,24 @@ Public Class Custom1
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New Custom1Exercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
-    End Sub
-
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
+    Protected Overrides Function CreateExercise(ByVal valueSet As Custom1ValueSet) As Custom1Exercise
+        Return New Custom1Exercise(valueSet)
+    End Function
 
     ''' <summary>
     ''' Each text stands above its picture (picture alignment 0).
     ''' </summary>
-    Public Sub RefreshStructure()
-        For Each exercise As Custom1Exercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, 0, 0)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As Custom1Exercise In Items
-            exercise.CalculateDimensions()
-        Next
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As Custom1Exercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, 0, 0)
+    End Sub
+
+    ''' <summary>The answer lines come when the exercises are fitted to the column.</summary>
+    Protected Overrides Sub MeasureExercise(ByVal exercise As Custom1Exercise)
+        exercise.CalculateDimensions()
+    End Sub
+
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
 
     Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
@@ -152,68 +118,25 @@ Public Class Custom1
 
 #Region " Xml "
 
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
+    ''' <summary>The questions stand before the value sets.</summary>
+    Protected Overrides Function WriteValueSets(ByVal writer As XmlTextWriter) As XmlTextWriter
         writer = Questions.WriteXml(writer, "Questions")
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As Custom1ValueSet In ValueSets
-            writer = valueSet.WriteXml(writer)
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
+        Return MyBase.WriteValueSets(writer)
     End Function
 
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
+    Protected Overrides Sub ReadValueSets(ByVal iterator As XPathNodeIterator)
         Questions.Clear()
         Questions.ReadXml(iterator, "Questions", "CustomQuestions.CustomQuestion")
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New Custom1ValueSet
-            ' ReadXml reads the attributes of the valueSet element itself.
-            valueSet.ReadXml(iter.Clone())
-            ValueSets.Add(valueSet)
-        Loop
+        MyBase.ReadValueSets(iterator)
     End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As Custom1Exercise = TryCast(item, Custom1Exercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-        End If
-        Return False
-    End Function
 
 #End Region
 
 #Region " Clone "
 
     Public Overrides Function Clone() As Object
-        Dim cln As Custom1 = CType(MemberwiseClone(), Custom1)
+        Dim cln As Custom1 = CType(MyBase.Clone(), Custom1)
         cln._questions = CType(Questions.Clone(), TCollection(Of CustomQuestion))
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of Custom1ValueSet))
-        cln = CType(MyBase.Clone(cln), Custom1)
         Return cln
     End Function
 

@@ -77,7 +77,7 @@ End Module
 ''' One question and answer pair in a value set, with plain and RTF text and optional pictures.
 ''' </summary>
 Public Class Custom1ValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Private _itemIndex As Integer
     Private _questionText As String = String.Empty
@@ -154,7 +154,7 @@ Public Class Custom1ValueSet
     ''' attribute, because ReadXml takes the first attribute as ItemIndex without checking its name.
     ''' A Nothing writer is returned as it came.
     ''' </summary>
-    Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter
+    Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
         If writer Is Nothing Then Return writer
 
         With writer
@@ -182,7 +182,7 @@ Public Class Custom1ValueSet
         Return writer
 
     End Function
-    Public Sub ReadXml(iterator As XPathNodeIterator)
+    Public Sub ReadXml(iterator As XPathNodeIterator) Implements IWriteRead.ReadXml
         If iterator Is Nothing Then
             Return
         End If

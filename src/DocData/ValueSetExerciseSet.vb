@@ -42,6 +42,15 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
     Protected Overridable Sub ApplyOptions(ByVal drawAgain As Boolean)
     End Sub
 
+    ''' <summary>
+    ''' Measures a formatted exercise and gives it the answer lines; a set whose exercises take
+    ''' their lines only when fitted to the column measures them alone.
+    ''' </summary>
+    Protected Overridable Sub MeasureExercise(ByVal exercise As TExercise)
+        exercise.CalculateDimensions()
+        exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+    End Sub
+
     ''' <summary>Adds the items that stand before the exercises, such as a price list; none by default.</summary>
     Protected Overridable Sub AddLeadingItems()
     End Sub
@@ -109,7 +118,7 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
     End Sub
 
     ''' <summary>
-    ''' Formats and numbers every exercise, then measures each one and gives it the answer lines.
+    ''' Formats and numbers every exercise, then measures each one.
     ''' </summary>
     Public Overridable Sub RefreshStructure()
         For Each exercise As TExercise In Items.OfType(Of TExercise)()
@@ -117,8 +126,7 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
             exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
         Next
         For Each exercise As TExercise In Items.OfType(Of TExercise)()
-            exercise.CalculateDimensions()
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+            MeasureExercise(exercise)
         Next
     End Sub
 
@@ -151,11 +159,17 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
         writer.WriteStartElement(ElementName, "http://www.zallalor.com")
         writer = WriteOptions(writer)
+        writer = WriteValueSets(writer)
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    ''' <summary>Writes the ValueSets element; a set with more data writes that first.</summary>
+    Protected Overridable Function WriteValueSets(ByVal writer As XmlTextWriter) As XmlTextWriter
         writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For Each valueSet As TValueSet In ValueSets
             writer = valueSet.WriteXml(writer)
         Next
-        writer.WriteEndElement()
         writer.WriteEndElement()
         Return writer
     End Function
@@ -171,12 +185,16 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
         Return XmlUtilities.WriteProperties(writer, Me, "General")
     End Function
 
-    ''' <summary>
-    ''' Every child element of ValueSets is one value set.
-    ''' </summary>
     Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
         If iterator Is Nothing Then Exit Sub
         ReadOptions(iterator)
+        ReadValueSets(iterator)
+    End Sub
+
+    ''' <summary>
+    ''' Every child element of ValueSets is one value set.
+    ''' </summary>
+    Protected Overridable Sub ReadValueSets(ByVal iterator As XPathNodeIterator)
         Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         If Not valueSetsIterator.MoveNext() Then Exit Sub
         Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)

@@ -6,7 +6,7 @@ Namespace MetricConversion
     ''' answer, rounded to two places.
     ''' </summary>
     Public Class MetricConversionValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         Public Property ValueConvert As Decimal
         Public Property UnitMetric As String = String.Empty
@@ -51,6 +51,25 @@ Namespace MetricConversion
             Dim result As Decimal = Math.Round(ValueConvert * GetUnitSize(fromUnit) / GetUnitSize(toUnit), 2, MidpointRounding.AwayFromZero)
             FormattedQuestion = MyMath.Utilities.NumberToCurrentCultureFormat(MyMath.Utilities.RemoveTrailingZerosInDecimal(ValueConvert)) & " " & fromUnit
             FormattedSolution = MyMath.Utilities.NumberToCurrentCultureFormat(MyMath.Utilities.RemoveTrailingZerosInDecimal(result))
+        End Sub
+
+        ''' <summary>The units, direction and value are saved; the texts are worked out again on reading.</summary>
+        Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
+            writer.WriteStartElement("valueSet")
+            writer.WriteAttributeString("unitMetric", UnitMetric)
+            writer.WriteAttributeString("unitUS", UnitUS)
+            writer.WriteAttributeString("direction", ConversionDirection.ToString(Globalization.CultureInfo.InvariantCulture))
+            writer.WriteAttributeString("value", ValueConvert.ToString(Globalization.CultureInfo.InvariantCulture))
+            writer.WriteEndElement()
+            Return writer
+        End Function
+
+        Public Sub ReadXml(ByVal iterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
+            UnitMetric = iterator.Current.GetAttribute("unitMetric", String.Empty)
+            UnitUS = iterator.Current.GetAttribute("unitUS", String.Empty)
+            ConversionDirection = Integer.Parse(iterator.Current.GetAttribute("direction", String.Empty), Globalization.CultureInfo.InvariantCulture)
+            ValueConvert = Decimal.Parse(iterator.Current.GetAttribute("value", String.Empty), Globalization.CultureInfo.InvariantCulture)
+            CalculateSolution()
         End Sub
 
         Public Function Clone() As Object Implements ICloneable.Clone

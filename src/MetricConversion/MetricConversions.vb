@@ -15,22 +15,15 @@ Namespace MetricConversion
 ''' the unit pairs the exercises draw from; ValueSets(i) backs Items(i).
 ''' </summary>
 Public Class MetricConversions
-    Inherits ExerciseSet
+    Inherits ValueSetExerciseSet(Of MetricConversionValueSet, MetricConversionExercise)
 
 #Region " Class Variables "
 
-    Private _valueSets As New TCollection(Of MetricConversionValueSet)
     Private _conversionItems As New TCollection(Of ConversionItem)
 
 #End Region
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of MetricConversionValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     Public ReadOnly Property ConversionItems() As TCollection(Of ConversionItem)
         Get
@@ -97,25 +90,6 @@ Public Class MetricConversions
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
-
     ''' <summary>
     ''' Each exercise takes a unit pair at random and a whole value from the range.
     ''' </summary>
@@ -135,85 +109,35 @@ Public Class MetricConversions
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New MetricConversionExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    Protected Overrides Function CreateExercise(ByVal valueSet As MetricConversionValueSet) As MetricConversionExercise
+        Return New MetricConversionExercise(valueSet)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MetricConversionExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As MetricConversionExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As MetricConversionExercise In Items
-            exercise.CalculateDimensions()
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-        Next
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
     End Sub
 
 #End Region
 
 #Region " Xml "
 
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = WriteOptions(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As MetricConversionValueSet In ValueSets
-            writer.WriteStartElement("valueSet")
-            writer.WriteAttributeString("unitMetric", valueSet.UnitMetric)
-            writer.WriteAttributeString("unitUS", valueSet.UnitUS)
-            writer.WriteAttributeString("direction", valueSet.ConversionDirection.ToString(Globalization.CultureInfo.InvariantCulture))
-            writer.WriteAttributeString("value", valueSet.ValueConvert.ToString(Globalization.CultureInfo.InvariantCulture))
-            writer.WriteEndElement()
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
+    ''' <summary>The unit pairs follow the General properties.</summary>
+    Protected Overrides Function WriteOwnOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
+        writer = MyBase.WriteOwnOptions(writer)
         writer.WriteStartElement("ConversionItems", "http://www.zallalor.com")
         For Each item As ConversionItem In ConversionItems
             writer = item.WriteXml(writer)
         Next
         writer.WriteEndElement() 'ConversionItems
-        Return MyBase.WriteOptions(writer)
+        Return writer
     End Function
 
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        ReadOptions(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New MetricConversionValueSet
-            valueSet.UnitMetric = iter.Current.GetAttribute("unitMetric", String.Empty)
-            valueSet.UnitUS = iter.Current.GetAttribute("unitUS", String.Empty)
-            valueSet.ConversionDirection = Integer.Parse(iter.Current.GetAttribute("direction", String.Empty), Globalization.CultureInfo.InvariantCulture)
-            valueSet.ValueConvert = Decimal.Parse(iter.Current.GetAttribute("value", String.Empty), Globalization.CultureInfo.InvariantCulture)
-            valueSet.CalculateSolution()
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
+    Protected Overrides Sub ReadOwnOptions(ByVal iterator As XPathNodeIterator)
+        MyBase.ReadOwnOptions(iterator)
         Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ConversionItems", "http://www.zallalor.com", True)
         If iter.MoveNext() Then
             ConversionItems.Clear()
@@ -224,30 +148,7 @@ Public Class MetricConversions
                 ConversionItems.Add(item)
             Loop
         End If
-        MyBase.ReadOptions(iterator)
     End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As MetricConversionExercise = TryCast(item, MetricConversionExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As MetricConversions = CType(MemberwiseClone(), MetricConversions)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of MetricConversionValueSet))
-        cln = CType(MyBase.Clone(cln), MetricConversions)
-        Return cln
-    End Function
 
 #End Region
 
