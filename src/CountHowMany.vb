@@ -51,14 +51,7 @@ Public Class CountHowMany
         current.Property.Tag = PropertyTagEnumeration.Refresh
         current.Property.Comment = "Sets the size of each picture in pixels. Valid values: 10 to 60."
 
-        Dim visitor As PropertyEnumerator
-        current = propGrid.AppendSubCategory(parent, 1, "Count")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "RangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 100."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "RangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 100."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "Count", "RangeHigh", "RangeLow", "value range", "1 to 100")
 
         GetFinalProperties(propGrid)
     End Sub

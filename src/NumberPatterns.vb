@@ -41,28 +41,14 @@ Public Class NumberPatterns
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
         Dim current As PropertyEnumerator
-        Dim visitor As PropertyEnumerator
 
         current = propGrid.AppendProperty(parent, 2, "Number of Terms", Me, "NumberOfTerms", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets how many terms of each pattern are shown. Valid values: 2 to 10."
 
-        current = propGrid.AppendSubCategory(parent, 1, "First Term")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "StartRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "StartRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-
-        current = propGrid.AppendSubCategory(parent, 1, "Step")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "StepRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the step range; a negative step counts down. Valid values: -99 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "StepRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the step range; a negative step counts down. Valid values: -99 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "First Term", "StartRangeHigh", "StartRangeLow", "value range", "0 to 999")
+        AppendHighLow(propGrid, parent, "Step", "StepRangeHigh", "StepRangeLow", "step range; a negative step counts down", "-99 to 99")
 
         GetFinalProperties(propGrid)
     End Sub

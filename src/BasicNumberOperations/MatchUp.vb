@@ -74,22 +74,8 @@ Public Class MatchUp
         current.Property.Tag = PropertyTagEnumeration.Refresh
         current.Property.Comment = "Sets how each operation is matched to its answer: by drawing a line, writing the letter, or both."
 
-        Dim visitor As PropertyEnumerator
-        current = propGrid.AppendSubCategory(parent, 1, "First Value")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "FirstValueRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "FirstValueRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-
-        current = propGrid.AppendSubCategory(parent, 1, "Second Value")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "SecondValueRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "SecondValueRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "First Value", "FirstValueRangeHigh", "FirstValueRangeLow", "value range", "0 to 99")
+        AppendHighLow(propGrid, parent, "Second Value", "SecondValueRangeHigh", "SecondValueRangeLow", "value range", "0 to 99")
 
         GetFinalProperties(propGrid)
     End Sub

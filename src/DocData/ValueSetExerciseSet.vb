@@ -72,6 +72,20 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
         currentProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
         currentProperty.Property.Comment = "Sets the largest value of " & comment
     End Sub
+
+    ''' <summary>
+    ''' Appends a category with a Range High and a Range Low row for the two named properties;
+    ''' range names what they bound ("value range") and validValues what they take ("1 to 100").
+    ''' </summary>
+    Protected Sub AppendHighLow(ByVal propGrid As PropertyGrid, ByVal parent As PropertyEnumerator, ByVal category As String, ByVal highName As String, ByVal lowName As String, ByVal range As String, ByVal validValues As String)
+        Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
+        Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 1, "Range High", Me, highName, "")
+        currentProperty.Property.Comment = "Sets the high end of the " & range & ". Valid values: " & validValues & "."
+        currentProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        currentProperty = propGrid.AppendProperty(currentCategory, 1, "Range Low", Me, lowName, "")
+        currentProperty.Property.Comment = "Sets the low end of the " & range & ". Valid values: " & validValues & "."
+        currentProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+    End Sub
 #End Region
 
 #Region "Methods"

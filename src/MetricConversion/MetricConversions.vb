@@ -49,7 +49,6 @@ Public Class MetricConversions
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
         Dim current As PropertyEnumerator
-        Dim visitor As PropertyEnumerator
 
         current = propGrid.AppendProperty(parent, 3, "Conversion", Me, "ConversionDirection", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
@@ -58,13 +57,7 @@ Public Class MetricConversions
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets whether metric values are converted to US units or US values to metric units."
 
-        current = propGrid.AppendSubCategory(parent, 1, "Value")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "RangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 9,999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "RangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 9,999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "Value", "RangeHigh", "RangeLow", "value range", "1 to 9,999")
 
         GetFinalProperties(propGrid)
     End Sub
