@@ -15,21 +15,9 @@ Namespace Fractions
 ''' Items(i).
 ''' </summary>
 Public Class MixedToImproper
-    Inherits DocData.ExerciseSet
-
-#Region " Class Variables "
-
-    Private _valueSets As New TCollection(Of MixedToImproperValueSet)
-
-#End Region
+    Inherits DocData.ValueSetExerciseSet(Of MixedToImproperValueSet, MixedToImproperExercise)
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of MixedToImproperValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     ''' <summary>
     ''' True gives mixed numbers to write as improper fractions; False the other way round.
@@ -58,7 +46,6 @@ Public Class MixedToImproper
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
         Dim current As PropertyEnumerator
-        Dim child As PropertyEnumerator
 
         current = propGrid.AppendProperty(parent, 2, "Mixed to Improper", Me, "MixedToImproper", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
@@ -76,13 +63,7 @@ Public Class MixedToImproper
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets the possible denominator values."
 
-        current = propGrid.AppendSubCategory(parent, 1, "Cardinal Numbers")
-        child = propGrid.AppendProperty(current, 1, "Range High", Me, "RangeHigh", "")
-        child.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
-        child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        child = propGrid.AppendProperty(current, 1, "Range Low", Me, "RangeLow", "")
-        child.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
-        child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "Cardinal Numbers", "RangeHigh", "RangeLow", "value range", "1 to 99")
 
         GetFinalProperties(propGrid)
     End Sub
@@ -102,25 +83,6 @@ Public Class MixedToImproper
 #End Region
 
 #Region " Methods "
-
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
 
     ''' <summary>
     ''' Each mixed number takes a denominator from Denominators, a numerator below it and a whole
@@ -153,29 +115,28 @@ Public Class MixedToImproper
         Return False
     End Function
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New MixedToImproperExercise(ValueSets(i), AnswersInLowestTerms)
-            exercise.CalculateSolution()
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
-    End Sub
+    Protected Overrides Function CreateExercise(ByVal valueSet As MixedToImproperValueSet) As MixedToImproperExercise
+        Dim exercise As New MixedToImproperExercise(valueSet, AnswersInLowestTerms)
+        exercise.CalculateSolution()
+        Return exercise
+    End Function
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
+    ''' <summary>
+    ''' The small font is 70% of the item font, as in the other fraction activities. The labels
+    ''' keep it for drawing, so it is not disposed here.
+    ''' </summary>
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MixedToImproperExercise)
         Dim itemFont As Font = Appearance.MyFont
-        ' The small font is 70% of the item font, as in the other fraction activities. The labels
-        ' keep it for drawing, so it is not disposed here.
-        Dim smallFont As New Font(itemFont.FontFamily, CSng(itemFont.Size * 0.7), itemFont.Style)
+        exercise.RefreshStructureFormat(itemFont, New Font(itemFont.FontFamily, CSng(itemFont.Size * 0.7), itemFont.Style), Appearance.MyColor, Appearance.MyKeyColor)
+    End Sub
+
+    ''' <summary>
+    ''' The answer lines are as wide as the widest answer, and are set before the exercises are
+    ''' measured.
+    ''' </summary>
+    Public Overrides Sub RefreshStructure()
         For Each exercise As MixedToImproperExercise In Items
-            exercise.RefreshStructureFormat(itemFont, smallFont, Appearance.MyColor, Appearance.MyKeyColor)
+            RefreshExerciseFormat(exercise)
             exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
         Next
         Dim width As Integer
@@ -191,80 +152,23 @@ Public Class MixedToImproper
         Next
     End Sub
 
+    ''' <summary>The exercises keep their order.</summary>
+    Public Overrides Sub Shuffle()
+    End Sub
+
 #End Region
 
 #Region " Xml "
 
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
+    ''' <summary>An edit changes the exercise's own mixed number, so that is the one written.</summary>
+    Protected Overrides Function WriteValueSets(ByVal writer As XmlTextWriter) As XmlTextWriter
         writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For i As Integer = 0 To ValueSets.Count - 1
-            writer.WriteStartElement("valueSet")
-            writer.WriteAttributeString("mixedToImproper", ValueSets(i).MixedToImproper.ToString())
-            ' An edit changes the exercise's own mixed number, so that is the one written.
-            writer = CType(Items(i), MixedToImproperExercise).MixedNumber.WriteXml(writer)
-            writer.WriteEndElement()
+            Dim written As New MixedToImproperValueSet With {.MixedToImproper = ValueSets(i).MixedToImproper, .MixedNumber = CType(Items(i), MixedToImproperExercise).MixedNumber}
+            writer = written.WriteXml(writer)
         Next
         writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
         Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New MixedToImproperValueSet
-            valueSet.MixedToImproper = CBool(iter.Current.GetAttribute("mixedToImproper", String.Empty))
-            valueSet.MixedNumber = New Fraction
-            valueSet.MixedNumber.ReadXml(iter.Clone())
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As MixedToImproperExercise = TryCast(item, MixedToImproperExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As MixedToImproper = CType(MemberwiseClone(), MixedToImproper)
-        cln._valueSets = New TCollection(Of MixedToImproperValueSet)
-        For Each valueSet As MixedToImproperValueSet In ValueSets
-            cln._valueSets.Add(New MixedToImproperValueSet With {.MixedNumber = CType(valueSet.MixedNumber.Clone(), Fraction), .MixedToImproper = valueSet.MixedToImproper})
-        Next
-        cln = CType(MyBase.Clone(cln), MixedToImproper)
-        Return cln
     End Function
 
 #End Region
