@@ -1,11 +1,6 @@
 Imports System.ComponentModel
-Imports System.Globalization
-Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
-Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
-Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports VisualHint.SmartPropertyGrid
 
 ''' <summary>

@@ -1,9 +1,4 @@
 Imports System.ComponentModel
-Imports System.Xml
-Imports System.Xml.XPath
-Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
-Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports VisualHint.SmartPropertyGrid
 
 Namespace BasicNumberOperations

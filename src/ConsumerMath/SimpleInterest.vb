@@ -1,11 +1,5 @@
 Imports System.ComponentModel
-Imports System.Xml
-Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
-Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
-Imports ZallaLor.MathResourceStudio6.MyCollections
-Imports ZallaLor.MathResourceStudio6.MyMath
 Imports VisualHint.SmartPropertyGrid
 
 Namespace ConsumerMath

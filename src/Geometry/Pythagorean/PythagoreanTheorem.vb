@@ -1,12 +1,6 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
-Imports System.Xml
-Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
-Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
-Imports ZallaLor.MathResourceStudio6.MyCollections
-Imports ZallaLor.MathResourceStudio6.MyMath
 Imports ZallaLor.MathResourceStudio6.Properties.Editors
 Imports ZallaLor.MathResourceStudio6.Properties.TypeConverters
 Imports VisualHint.SmartPropertyGrid
