@@ -45,6 +45,7 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Line Graphs", "MakeALineGraph.LineGraphs")>
     <InlineData("Plot Lines", "Coordinates.PlotLines")>
     <InlineData("Slope-Intercept Form", "Coordinates.SlopeIntercept")>
+    <InlineData("Equations - Defined Variable", "Algebra.EquationsDefinedVariable")>
     <InlineData("Inequalities", "Algebra.Inequalities")>
     <InlineData("Across-Downs", "Puzzles.AcrossDowns")>
     <InlineData("Addition Box", "Puzzles.AdditionBox")>
@@ -54,6 +55,8 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Custom Word Problems", "CustomWordProblems.MyWordProblems")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = StartWorkspace()
+        ' Defaults that draw repeats bring up the modal notice; left unanswered it would hold the run.
+        Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(New List(Of String))
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
         Try
             Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
@@ -82,6 +85,7 @@ Public Class GraphsPuzzlesAlgebraTests
             Assert.Equal(added.Items.Count, opened.Items.Count)
             Assert.Equal(xml, ElementXml(opened))
         Finally
+            closer.Dispose()
             workspace.Dispose()
             If File.Exists(path) Then File.Delete(path)
         End Try
@@ -241,6 +245,34 @@ Public Class GraphsPuzzlesAlgebraTests
                 Assert.Equal(ordered, heights)
             Next
         Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The Edit Problems button opens the problem selector; the kinds unticked there are not drawn
+    ''' on the new page.
+    ''' </summary>
+    <Fact>
+    Public Sub UntickedNumberProblemKindsAreNotGenerated()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim untick As New Timer With {.Interval = 200}
+        AddHandler untick.Tick, Sub()
+                                    For Each selector As Algebra.ProblemSelector In Application.OpenForms.OfType(Of Algebra.ProblemSelector)().ToList()
+                                        For Each row As DataGridViewRow In CType(selector.Controls.Find("DataGridView", True)(0), DataGridView).Rows
+                                            row.Cells(0).Value = (row.Index = 1)
+                                        Next
+                                        CType(selector.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                    Next
+                                End Sub
+        Try
+            Dim problems As Algebra.NumberProblems = CType(AddActivity(workspace, "Number Problems"), Algebra.NumberProblems)
+            untick.Start()
+            Assert.True(problems.EditItem(PropertyIdEnumeration.ButtonEditElement1))
+            Assert.Equal(problems.NumberOfExercises, problems.ValueSets.Count)
+            Assert.All(problems.ValueSets, Sub(valueSet) Assert.StartsWith("A number decreased by ", valueSet.ProblemText))
+        Finally
+            untick.Dispose()
             workspace.Dispose()
         End Try
     End Sub

@@ -88,8 +88,8 @@ Public Class TimeMeasureGeometryActivityTests
     End Sub
 
     ''' <summary>
-    ''' Edit on one money exercise takes the new amount from its editor and changes that exercise's
-    ''' answer.
+    ''' Edit on one money exercise, after Shuffle, takes the new amount from its editor and changes
+    ''' that exercise's answer, in the set and in the document saved and opened again.
     ''' </summary>
     <Fact>
     Public Sub EditingAMoneyExerciseChangesItsAnswer()
@@ -101,15 +101,23 @@ Public Class TimeMeasureGeometryActivityTests
                                             CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                                         Next
                                     End Sub
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "shuffle-edit.mrd")
         Try
             Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
+            added.Shuffle()
             Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
             editorFill.Start()
             Assert.True(added.EditItem(exercise))
             Assert.Equal("twelve dollars fifty cents", exercise.AcquireFormattedSolution())
+            SavedSections(SelectedView(workspace), filePath)
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Dim opened As Element = SelectedView(workspace).DocumentData.Sections(0).DataElements(0)
+            Assert.Equal("twelve dollars fifty cents", CType(opened.Items(0), Items.Exercise).AcquireFormattedSolution())
         Finally
             editorFill.Dispose()
             workspace.Dispose()
+            File.Delete(filePath)
         End Try
     End Sub
 
