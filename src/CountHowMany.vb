@@ -60,6 +60,7 @@ Public Class CountHowMany
         Name = "Count How Many"
         Instructions.Text = "Count the pictures and write how many in the box."
         HasAnswerBank = True
+        KeepsOrder = True
         NumberOfExercises = 6
     End Sub
 
@@ -95,10 +96,6 @@ Public Class CountHowMany
 
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As CountHowManyExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>

@@ -58,6 +58,7 @@ Public Class NumberPatterns
         Name = "Number Patterns"
         Instructions.Text = "Write the next number in each pattern."
         HasAnswerBank = True
+        KeepsOrder = True
         NumberOfExercises = 10
     End Sub
 
@@ -100,10 +101,6 @@ Public Class NumberPatterns
 
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As NumberPatternsExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
 #End Region

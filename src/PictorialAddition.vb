@@ -63,6 +63,7 @@ Public Class PictorialAddition
         Name = "Pictorial Addition"
         Instructions.Text = "Count the pictures and write the sum in the box."
         HasAnswerBank = True
+        KeepsOrder = True
         NumberOfExercises = 6
     End Sub
 
@@ -116,10 +117,6 @@ Public Class PictorialAddition
 
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As PictorialAdditionExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>

@@ -85,6 +85,7 @@ Public Class MatchUp
         Name = "Match-Up"
         Instructions.Text = "Match each problem to its answer."
         HasAnswerBank = False
+        KeepsOrder = True
         Appearance.HasAnswerLines = False
         NumberOfExercises = 2
     End Sub
@@ -144,10 +145,6 @@ Public Class MatchUp
 
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MatchUpExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, _matchUpWidth, Matching, 8)
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
     ''' <summary>

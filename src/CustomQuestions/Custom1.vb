@@ -46,6 +46,7 @@ Public Class Custom1
         Name = "Custom Questions"
         Instructions.Text = "Answer each question."
         HasAnswerBank = False
+        KeepsOrder = True
         NumberOfExercises = 3
         _questions = GetDefaultQuestions(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
     End Sub
@@ -93,10 +94,6 @@ Public Class Custom1
     ''' <summary>The answer lines come when the exercises are fitted to the column.</summary>
     Protected Overrides Sub MeasureExercise(ByVal exercise As Custom1Exercise)
         exercise.CalculateDimensions()
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
     Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)

@@ -1,7 +1,4 @@
-Imports System.Xml
 Imports System.Xml.XPath
-Imports ZallaLor.MathResourceStudio6.MyMath
-Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports VisualHint.SmartPropertyGrid
 
 Namespace DocData
@@ -25,6 +22,9 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
             Return _valueSets
         End Get
     End Property
+
+    ''' <summary>Set by an activity whose exercises keep their order: Shuffle leaves them as they are.</summary>
+    Protected Property KeepsOrder As Boolean
 #End Region
 
 #Region "Hooks"
@@ -145,6 +145,7 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
     End Sub
 
     Public Overrides Sub Shuffle()
+        If KeepsOrder Then Exit Sub
         Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(ValueSets.Count)
         Dim scrambledValueSets As New TCollection(Of TValueSet)
         For i As Integer = 0 To ValueSets.Count - 1

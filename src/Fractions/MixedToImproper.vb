@@ -74,6 +74,7 @@ Public Class MixedToImproper
         Name = "Mixed Numbers and Improper Fractions"
         Instructions.Text = "Write each mixed number as an improper fraction."
         HasAnswerBank = True
+        KeepsOrder = True
     End Sub
 
 #End Region
@@ -146,10 +147,6 @@ Public Class MixedToImproper
         For Each exercise As MixedToImproperExercise In Items
             exercise.CalculateDimensions()
         Next
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
 #End Region

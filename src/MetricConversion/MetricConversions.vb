@@ -68,6 +68,7 @@ Public Class MetricConversions
         Name = "Metric Conversion"
         Instructions.Text = "Convert each measure."
         HasAnswerBank = True
+        KeepsOrder = True
         NumberOfExercises = 10
         For Each pair As String() In {New String() {"cm", "in"}, New String() {"m", "ft"}, New String() {"m", "yd"}, New String() {"km", "mi"},
                                       New String() {"g", "oz"}, New String() {"kg", "lb"}, New String() {"mL", "fl oz"}, New String() {"L", "qt"}, New String() {"L", "gal"}}
@@ -104,10 +105,6 @@ Public Class MetricConversions
 
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As MetricConversionExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-    End Sub
-
-    ''' <summary>The exercises keep their order.</summary>
-    Public Overrides Sub Shuffle()
     End Sub
 
 #End Region
