@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports ZallaLor.MathResourceStudio6.DocData
 Imports VisualHint.SmartPropertyGrid
 
 ''' <summary>
@@ -7,7 +6,7 @@ Imports VisualHint.SmartPropertyGrid
 ''' many there are. ValueSets(i) backs Items(i); every value set shows the set's picture.
 ''' </summary>
 Public Class CountHowMany
-    Inherits ValueSetExerciseSet(Of CountHowManyValueSet, CountHowManyExercise)
+    Inherits PictureExerciseSet(Of CountHowManyValueSet, CountHowManyExercise)
 
 #Region " Properties "
 
@@ -17,16 +16,6 @@ Public Class CountHowMany
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 100)>
     Public Property RangeLow As Integer = 1
 
-    ''' <summary>The picture counted in every exercise; saved with the set.</summary>
-    <Browsable(True)>
-    Public Property CurrentImage As Image = ImageUtilities.GetClonedImage(My.Resources.DefaultPicture)
-
-    ''' <summary>Text of the Picture row, whose button opens the Picture Editor.</summary>
-    Public Property MyPicture As String = String.Empty
-
-    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 10, 60)>
-    Public Property ImageSize As Integer = 20
-
 #End Region
 
 #Region " Properties Window Methods "
@@ -35,16 +24,7 @@ Public Class CountHowMany
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
-        Dim current As PropertyEnumerator
-
-        current = propGrid.AppendProperty(parent, 12, "Picture", Me, "MyPicture", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
-        current.Property.Comment = "To select or modify the picture, click the ellipsis button to display the Picture Editor."
-        current = propGrid.AppendProperty(parent, 2, "Picture Size", Me, "ImageSize", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        current.Property.Tag = PropertyTagEnumeration.Refresh
-        current.Property.Comment = "Sets the size of each picture in pixels. Valid values: 10 to 60."
-
+        AppendPictureRows(propGrid, parent)
         AppendHighLow(propGrid, parent, "Count", "RangeHigh", "RangeLow", "value range", "1 to 100")
 
         GetFinalProperties(propGrid)
@@ -60,7 +40,6 @@ Public Class CountHowMany
         Name = "Count How Many"
         Instructions.Text = "Count the pictures and write how many in the box."
         HasAnswerBank = True
-        KeepsOrder = True
         NumberOfExercises = 6
     End Sub
 
@@ -97,20 +76,6 @@ Public Class CountHowMany
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As CountHowManyExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
     End Sub
-
-    ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>
-    Public Overrides Function EditElement1() As Boolean
-        Using pictureEditor As New FormPictureEditor()
-            pictureEditor.OriginalImage = ImageUtilities.GetClonedImage(CurrentImage)
-            If pictureEditor.ShowDialog() = DialogResult.OK AndAlso pictureEditor.ModifiedOriginalImage IsNot Nothing Then
-                CurrentImage = ImageUtilities.GetClonedImage(pictureEditor.ModifiedOriginalImage)
-                CreateExercises()
-                CreateStructure()
-                Return True
-            End If
-        End Using
-        Return False
-    End Function
 
 #End Region
 

@@ -1,6 +1,4 @@
-Imports System.ComponentModel
 Imports System.Xml.XPath
-Imports ZallaLor.MathResourceStudio6.DocData
 Imports VisualHint.SmartPropertyGrid
 
 ''' <summary>
@@ -8,7 +6,7 @@ Imports VisualHint.SmartPropertyGrid
 ''' ValueSets(i) backs Items(i); every value set shows the set's picture.
 ''' </summary>
 Public Class PictorialAddition
-    Inherits ValueSetExerciseSet(Of PictorialAdditionValueSet, PictorialAdditionExercise)
+    Inherits PictureExerciseSet(Of PictorialAdditionValueSet, PictorialAdditionExercise)
 
 #Region " Properties "
 
@@ -18,16 +16,6 @@ Public Class PictorialAddition
 
     Public Property LimitSums As New PictorialAdditionLimitSums
 
-    ''' <summary>The picture counted in every exercise; saved with the set.</summary>
-    <Browsable(True)>
-    Public Property CurrentImage As Image = ImageUtilities.GetClonedImage(My.Resources.DefaultPicture)
-
-    ''' <summary>Text of the Picture row, whose button opens the Picture Editor.</summary>
-    Public Property MyPicture As String = String.Empty
-
-    <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 10, 60)>
-    Public Property ImageSize As Integer = 20
-
 #End Region
 
 #Region " Properties Window Methods "
@@ -36,16 +24,7 @@ Public Class PictorialAddition
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
-        Dim current As PropertyEnumerator
-
-        current = propGrid.AppendProperty(parent, 12, "Picture", Me, "MyPicture", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
-        current.Property.Comment = "To select or modify the picture, click the ellipsis button to display the Picture Editor."
-        current = propGrid.AppendProperty(parent, 2, "Picture Size", Me, "ImageSize", "")
-        current.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        current.Property.Tag = PropertyTagEnumeration.Refresh
-        current.Property.Comment = "Sets the size of each picture in pixels. Valid values: 10 to 60."
-
+        AppendPictureRows(propGrid, parent)
         Addend1.GetProperties(propGrid, parent, "First Addend")
         Addend2.GetProperties(propGrid, parent, "Second Addend")
         LimitSums.GetProperties(propGrid, parent, "Limit Sums")
@@ -63,7 +42,6 @@ Public Class PictorialAddition
         Name = "Pictorial Addition"
         Instructions.Text = "Count the pictures and write the sum in the box."
         HasAnswerBank = True
-        KeepsOrder = True
         NumberOfExercises = 6
     End Sub
 
@@ -118,20 +96,6 @@ Public Class PictorialAddition
     Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As PictorialAdditionExercise)
         exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, ImageSize)
     End Sub
-
-    ''' <summary>The Picture row's button: the Picture Editor changes the picture of every exercise.</summary>
-    Public Overrides Function EditElement1() As Boolean
-        Using pictureEditor As New FormPictureEditor()
-            pictureEditor.OriginalImage = ImageUtilities.GetClonedImage(CurrentImage)
-            If pictureEditor.ShowDialog() = DialogResult.OK AndAlso pictureEditor.ModifiedOriginalImage IsNot Nothing Then
-                CurrentImage = ImageUtilities.GetClonedImage(pictureEditor.ModifiedOriginalImage)
-                CreateExercises()
-                CreateStructure()
-                Return True
-            End If
-        End Using
-        Return False
-    End Function
 
 #End Region
 
