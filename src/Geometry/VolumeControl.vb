@@ -214,12 +214,11 @@ Public Class VolumeExercise
         'NOTE: Do not use ChrW because the fraction control cannot handle it.
         Select Case m_valueSet.Task
             Case VolumeTaskEnumeration.Volume
-                solution = "V=" & m_fractionVolume.ToString & " " & m_valueSet.MeasurementUnit & Chr(179)
+                solution = "V=" & m_fractionVolume.ToString
             Case VolumeTaskEnumeration.SurfaceArea
-                solution = "SA=" & m_fractionSurfaceArea.ToString & " " & m_valueSet.MeasurementUnit & Chr(178)
+                solution = "SA=" & m_fractionSurfaceArea.ToString
             Case VolumeTaskEnumeration.Both
-                solution = "V=" & m_fractionVolume.ToString & " " & m_valueSet.MeasurementUnit & Chr(179) & _
-                    "  SA=" & m_fractionSurfaceArea.ToString & " " & m_valueSet.MeasurementUnit & Chr(178)
+                solution = "V=" & m_fractionVolume.ToString & "  SA=" & m_fractionSurfaceArea.ToString
         End Select
 
         Return solution

@@ -151,6 +151,23 @@ Public Class ExerciseFamiliesEndTests
     End Sub
 
     ''' <summary>
+    ''' A volume answer names its cubic unit once (the volume label already carries it).
+    ''' </summary>
+    <Fact>
+    Public Sub VolumeAnswersNameTheirUnitOnce()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Volume")
+            For Each exercise As Items.Exercise In added.Items.OfType(Of Items.Exercise)()
+                Dim answer As String = exercise.AcquireFormattedSolution()
+                Assert.Equal(1, answer.Count(Function(character) character = Chr(179)))
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A division problem's dividend is its divisor times its quotient, even when the quotient's
     ''' minimum is above its maximum.
     ''' </summary>
