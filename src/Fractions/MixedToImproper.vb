@@ -151,20 +151,5 @@ Public Class MixedToImproper
 
 #End Region
 
-#Region " Xml "
-
-    ''' <summary>An edit changes the exercise's own mixed number, so that is the one written.</summary>
-    Protected Overrides Function WriteValueSets(ByVal writer As XmlTextWriter) As XmlTextWriter
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim written As New MixedToImproperValueSet With {.MixedToImproper = ValueSets(i).MixedToImproper, .MixedNumber = CType(Items(i), MixedToImproperExercise).MixedNumber}
-            writer = written.WriteXml(writer)
-        Next
-        writer.WriteEndElement() 'ValueSets
-        Return writer
-    End Function
-
-#End Region
-
 End Class
 End Namespace

@@ -364,6 +364,8 @@ Namespace Fractions
 
             If result = System.Windows.Forms.DialogResult.OK Then
                 MixedNumber = editor.AcquireEditedValues()
+                ' The value set takes the edit too, since the set saves and rebuilds from it.
+                m_valueSet.MixedNumber = MixedNumber
                 ' The mixed display must be updated before CalculateSolution recomputes the
                 ' improper fraction from the new value.
                 UpdateValues(MixedNumber)

@@ -78,6 +78,41 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A mixed number edited on the page is kept by the set, so an Undo back to the state after
+    ''' the edit (which rebuilds the exercises from the set) still shows it.
+    ''' </summary>
+    <Fact>
+    Public Sub EditedMixedNumberOutlivesAnUndo()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As Fractions.MixedToImproperEditor In Application.OpenForms.OfType(Of Fractions.MixedToImproperEditor)().ToList()
+                                            editor.Controls.Find("txtWhl1", True)(0).Text = "3"
+                                            editor.Controls.Find("txtNum1", True)(0).Text = "1"
+                                            editor.Controls.Find("txtDen1", True)(0).Text = "4"
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Mixed Numbers and Improper Fractions")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            editorFill.Start()
+            Assert.True(added.EditItem(added.Items(0)))
+            editorFill.Stop()
+            rebuild.Invoke(view, Nothing)
+            added.Instructions.Text = "Changed."
+            rebuild.Invoke(view, Nothing)
+            view.Undo()
+            Dim restored As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Assert.Equal("13/4", CType(restored.Items(0), Items.Exercise).AcquireFormattedSolution())
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NoRemaindersDividendsAreWholeMultiplesOfTheirDivisors()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
