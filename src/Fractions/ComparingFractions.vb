@@ -506,6 +506,8 @@ Public Class ComparingFractions
                 Dim exercise As ComparingFractionsExercise = TryCast(item, ComparingFractionsExercise)
                 If exercise IsNot Nothing Then
                     If exercise.Edit() Then
+                        ' The edit gives the exercise a new group; the set saves and rebuilds from FractionGroups, so they take it too.
+                        FractionGroups(exercise.ExerciseIndex) = exercise.FractionValueGroup
                         'Change Answer Bank. 
                         AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.Solution.ToString())
                         Return True

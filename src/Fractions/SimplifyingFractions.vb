@@ -494,6 +494,8 @@ Namespace Fractions
                 If editedExercise IsNot Nothing Then
                     Dim answer As Boolean = editedExercise.Edit()
                     If answer Then
+                        ' The edit gives the exercise a new fraction; the set saves and rebuilds from its own list, so the list takes it too.
+                        Fractions(editedExercise.ExerciseIndex) = editedExercise.Fraction
                         ' Replaces the answer bank entry at ExerciseIndex so it matches the edited
                         ' exercise.
                         AnswerBank.ChangeAnswerBank(editedExercise.ExerciseIndex, editedExercise.Solution.ToString)
