@@ -113,6 +113,38 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
+    ''' <summary>Comparing Fractions' editor gives the exercise a new group: the set's own list must take it.</summary>
+    <Fact>
+    Public Sub EditedFractionGroupOutlivesAnUndo()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As Fractions.ComparingFractionsEditor In Application.OpenForms.OfType(Of Fractions.ComparingFractionsEditor)().ToList()
+                                            Dim boxes As Control() = editor.Controls(0).Controls.Cast(Of Control)().ToArray()
+                                            boxes(0).Text = "9" : boxes(1).Text = "7" : boxes(2).Text = "8"
+                                            CType(editor.AcceptButton, Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Comparing Fractions")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            editorFill.Start()
+            Assert.True(added.EditItem(added.Items(0)))
+            editorFill.Stop()
+            rebuild.Invoke(view, Nothing)
+            added.Instructions.Text = "Changed."
+            rebuild.Invoke(view, Nothing)
+            view.Undo()
+            Dim restored As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Dim first As Fractions.Fraction = CType(restored.Items(0), Fractions.ComparingFractionsExercise).FractionValueGroup.Fractions(0)
+            Assert.Equal({9, 7, 8}, {first.CardinalNumber, first.Numerator, first.Denominator})
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NoRemaindersDividendsAreWholeMultiplesOfTheirDivisors()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
