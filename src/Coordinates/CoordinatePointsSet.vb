@@ -1,6 +1,4 @@
 Imports VisualHint.SmartPropertyGrid
-Imports ZallaLor.MathResourceStudio6.MyCollections
-Imports ZallaLor.MathResourceStudio6.MyMath
 
 Namespace Coordinates
 ''' <summary>
@@ -8,13 +6,13 @@ Namespace Coordinates
 ''' their coordinates, to identify (the table asks) or to plot (the table gives). The four-quadrant
 ''' and the single-quadrant sets differ only in their value-set, point and exercise classes and in
 ''' the lowest point drawn. Those classes share no base, so their own members (the value set's
-''' Coordinates, the exercise's RefreshStructureFormat and the like) are called late-bound.
+''' Coordinates, the exercise's RefreshStructureFormat and the like) are called late-bound. The
+''' set and its ValueSets element are saved in the namespace http://www.zallalor.example.
 ''' </summary>
-Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As New, TExercise As Items.Exercise)
-    Inherits DocData.ExerciseSet
+Public MustInherit Class CoordinatePointsSet(Of TValueSet As {IWriteRead, New}, TCoordinate As New, TExercise As Items.Exercise)
+    Inherits DocData.ValueSetExerciseSet(Of TValueSet, TExercise)
 
 #Region " Member Variables "
-    Private m_valueSets As New TCollection(Of TValueSet)
     ''' <summary>Points are drawn from -QuadrantPoints on four quadrants, from 0 on a single one.</summary>
     Private ReadOnly _fourQuadrants As Boolean
 #End Region
@@ -174,30 +172,16 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As
         Me.ElementName = elementName
         Me.Name = name
         _fourQuadrants = fourQuadrants
+        XmlNamespace = "http://www.zallalor.example"
         Instructions.Text = "Write the coordinates of each point."
         HasAnswerBank = False
         NumberOfExercises = 2
         GridFont = FontUtilities.GetFontClone(My.Forms.FormWorkspace.AppSettings.MyDocumentFonts.FontGridLabels)
     End Sub
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        If m_valueSets.Count = 0 Then GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
+    ''' <summary>A file with no value sets gets new ones when it is opened.</summary>
+    Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
+        If Not drawAgain AndAlso ValueSets.Count = 0 Then GenerateNewData()
     End Sub
 
 #End Region
@@ -210,7 +194,7 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As
     ''' </summary>
     Public Overrides Sub GenerateNewData()
         Dim lowest As Integer = If(_fourQuadrants, -QuadrantPoints, 0)
-        m_valueSets.Clear()
+        ValueSets.Clear()
         For i As Integer = 0 To NumberOfExercises - 1
             Dim valueSet As Object = New TValueSet
             valueSet.XAxisMaxValue = QuadrantPoints
@@ -226,48 +210,19 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As
                     valueSet.Coordinates.Add(coordinate)
                 End If
             Loop
-            m_valueSets.Add(valueSet)
+            ValueSets.Add(valueSet)
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To m_valueSets.Count - 1
-            CObj(m_valueSets(i)).CalculateSolution()
-            Dim exercise As TExercise = CType(Activator.CreateInstance(GetType(TExercise), m_valueSets(i)), TExercise)
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
-    End Sub
+    Protected Overrides Function CreateExercise(ByVal valueSet As TValueSet) As TExercise
+        CObj(valueSet).CalculateSolution()
+        Return CType(Activator.CreateInstance(GetType(TExercise), valueSet), TExercise)
+    End Function
 
-    Public Sub CreateStructure()
-        For Each exercise As Object In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As Object In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, _
-                                            GridSize, ShowAxes, Task, TableRowSpacing, TableColumns, _
-                                            GridFont, GridLineColor, AxesLineColor, GridFontColor, ShowAxesLabels)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As TExercise In Items
-            exercise.CalculateDimensions()
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-        Next
-    End Sub
-
-    Public Overrides Sub Shuffle()
-        Dim scrambler As TCollection(Of Integer) = GetScrambledIntegers(m_valueSets.Count)
-        Dim tempList As New TCollection(Of TValueSet)
-        For i As Integer = 0 To m_valueSets.Count - 1
-            tempList.Add(m_valueSets(scrambler(i)))
-        Next
-        m_valueSets = tempList
-        CreateExercises()
-        CreateStructure()
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As TExercise)
+        CObj(exercise).RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, _
+                                              GridSize, ShowAxes, Task, TableRowSpacing, TableColumns, _
+                                              GridFont, GridLineColor, AxesLineColor, GridFontColor, ShowAxesLabels)
     End Sub
 
 #End Region
@@ -288,64 +243,7 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As
     End Sub
 #End Region
 
-#Region " Read and Write "
-
-    Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.example")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.example")
-        For Each valueSet As Object In m_valueSets
-            writer = valueSet.WriteXml(writer)
-        Next
-        writer.WriteEndElement()
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
-
-        ' Each valueSet is read from an iterator over itself and its descendants, so that the
-        ' value set's ReadXml finds its coordinates element as the next node.
-        Dim valueSetsIterator As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.example", True)
-        If Not valueSetsIterator.MoveNext() Then Exit Sub
-        Dim childIterator As System.Xml.XPath.XPathNodeIterator = valueSetsIterator.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
-        m_valueSets.Clear()
-        Do While childIterator.MoveNext()
-            Dim valueSetIterator As System.Xml.XPath.XPathNodeIterator = childIterator.Current.SelectDescendants(Xml.XPath.XPathNodeType.Element, True)
-            valueSetIterator.MoveNext()
-            Dim valueSet As Object = New TValueSet
-            valueSet.ReadXml(valueSetIterator)
-            m_valueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-#End Region
-
 #Region " Other Methods "
-    Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
-        Dim exercise As TExercise = TryCast(item, TExercise)
-        If exercise IsNot Nothing Then Return exercise.Edit()
-        Return False
-    End Function
-
     Public Overrides Function EditElement1() As Boolean
         Dim form As New FormFontDialog
         form.HideColorOption = True
@@ -357,12 +255,6 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As New, TCoordinate As
         Return False
     End Function
 
-    Public Overrides Function Clone() As Object
-        Dim copy As CoordinatePointsSet(Of TValueSet, TCoordinate, TExercise) = CType(Me.MemberwiseClone, CoordinatePointsSet(Of TValueSet, TCoordinate, TExercise))
-        copy = CType(MyBase.Clone(copy), CoordinatePointsSet(Of TValueSet, TCoordinate, TExercise))
-        copy.m_valueSets = CType(m_valueSets.Clone, TCollection(Of TValueSet))
-        Return copy
-    End Function
 #End Region
 
 End Class

@@ -13,7 +13,7 @@ Namespace Coordinates
     ''' </summary>
     Public Class RectangularCoordinatesValueSet
 
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         Private _yAxisMaxValue As Integer
         Private _xAxisMaxValue As Integer
@@ -64,7 +64,7 @@ Namespace Coordinates
         End Sub
 
         Public Function WriteXml(
-           ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+           ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
 
             ' Without a writer nothing is written and Nothing is returned.
             If writer Is Nothing Then
@@ -99,7 +99,7 @@ Namespace Coordinates
         End Function
 
 
-        Public Sub ReadXml(iterator As Xml.XPath.XPathNodeIterator)
+        Public Sub ReadXml(iterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator Is Nothing Then
                 Return
             End If

@@ -7,7 +7,7 @@ Namespace Coordinates
     ''' valueSet element.
     ''' </summary>
     Public Class SingleRectangularCoordinatesValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
         Public Property XAxisMaxValue As Integer
         Public Property YAxisMaxValue As Integer
@@ -23,7 +23,7 @@ Namespace Coordinates
             Next
         End Sub
 
-        Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
+        Public Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter Implements IWriteRead.WriteXml
             If writer Is Nothing Then Return writer
 
             writer.WriteStartElement("valueSet")
@@ -44,7 +44,7 @@ Namespace Coordinates
         ''' The iterator must be on the valueSet element, with the coordinates element as its next
         ''' node.
         ''' </summary>
-        Public Sub ReadXml(ByVal iterator As Xml.XPath.XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator Is Nothing Then Return
 
             iterator.Current.MoveToFirstAttribute()

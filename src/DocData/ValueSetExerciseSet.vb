@@ -25,6 +25,9 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
 
     ''' <summary>Set by an activity whose exercises keep their order: Shuffle leaves them as they are.</summary>
     Protected Property KeepsOrder As Boolean
+
+    ''' <summary>The namespace of the set's element and of its ValueSets element.</summary>
+    Protected Property XmlNamespace As String = "http://www.zallalor.com"
 #End Region
 
 #Region "Hooks"
@@ -125,8 +128,12 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
         Next
     End Sub
 
+    ''' <summary>
+    ''' Called late-bound, so that an exercise whose CreateStructure shadows Item's (Single
+    ''' Rectangular Coordinates) builds with its own.
+    ''' </summary>
     Public Sub CreateStructure()
-        For Each item As Items.Item In Items
+        For Each item As Object In Items
             item.CreateStructure()
         Next
     End Sub
@@ -172,7 +179,7 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
 #Region "Xml"
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
+        writer.WriteStartElement(ElementName, XmlNamespace)
         writer = WriteOptions(writer)
         writer = WriteValueSets(writer)
         writer.WriteEndElement()
@@ -181,7 +188,7 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
 
     ''' <summary>Writes the ValueSets element; a set with more data writes that first.</summary>
     Protected Overridable Function WriteValueSets(ByVal writer As XmlTextWriter) As XmlTextWriter
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
+        writer.WriteStartElement("ValueSets", XmlNamespace)
         For Each valueSet As TValueSet In ValueSets
             writer = valueSet.WriteXml(writer)
         Next
@@ -210,13 +217,14 @@ Public MustInherit Class ValueSetExerciseSet(Of TValueSet As {IWriteRead, New}, 
     ''' Every child element of ValueSets is one value set.
     ''' </summary>
     Protected Overridable Sub ReadValueSets(ByVal iterator As XPathNodeIterator)
-        Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
+        Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", XmlNamespace, True)
         If Not valueSetsIterator.MoveNext() Then Exit Sub
         Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
         ValueSets.Clear()
         Do While childIterator.MoveNext()
-            ' A value set may leave its iterator on an attribute, so it gets one of its own.
-            Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
+            ' A value set may leave its iterator on an attribute, so it gets one of its own: on its
+            ' element, then on the elements inside it.
+            Dim valueSetIterator As XPathNodeIterator = childIterator.Current.SelectDescendants(XPathNodeType.Element, True)
             valueSetIterator.MoveNext()
             Dim valueSet As New TValueSet
             valueSet.ReadXml(valueSetIterator)
