@@ -1,10 +1,7 @@
 Imports System.ComponentModel
-Imports System.Xml
-Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.Items
-Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports ZallaLor.MathResourceStudio6.MyMath
 Imports VisualHint.SmartPropertyGrid
 
@@ -15,21 +12,9 @@ Namespace Numeration
 ''' beyond Exercise, so their own members (RefreshStructureFormat and the like) are called late-bound.
 ''' </summary>
 Public MustInherit Class NumberPairExerciseSet(Of TValueSet As {NumberPairValueSet, New}, TExercise As Exercise)
-    Inherits ExerciseSet
-
-#Region " Class Variables "
-
-    Private _valueSets As New TCollection(Of TValueSet)
-
-#End Region
+    Inherits ValueSetExerciseSet(Of TValueSet, TExercise)
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of TValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     <Browsable(True), PropertyValidator(GetType(PropertyValidatorMinMax), 1, 9999)>
     Public Property RangeHigh() As Integer
@@ -75,27 +60,12 @@ Public MustInherit Class NumberPairExerciseSet(Of TValueSet As {NumberPairValueS
 
 #Region " Methods "
 
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        ' Only the two numbers are read from the file; the solutions are worked out again.
+    ''' <summary>Only the two numbers are read from the file; the solutions are worked out again.</summary>
+    Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
+        If drawAgain Then Exit Sub
         For Each valueSet As TValueSet In ValueSets
             valueSet.CalculateSolution()
         Next
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overloads Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
     End Sub
 
     Public Overrides Sub GenerateNewData()
@@ -136,29 +106,17 @@ Public MustInherit Class NumberPairExerciseSet(Of TValueSet As {NumberPairValueS
         Return False
     End Function
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As TExercise = CType(Activator.CreateInstance(GetType(TExercise), ValueSets(i)), TExercise)
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    Protected Overrides Function CreateExercise(ByVal valueSet As TValueSet) As TExercise
+        Return CType(Activator.CreateInstance(GetType(TExercise), valueSet), TExercise)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As TExercise)
+        CObj(exercise).RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As Object In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        For Each exercise As Exercise In Items
-            exercise.CalculateDimensions()
-        Next
+    ''' <summary>The exercises take their answer lines when they are fitted to the column.</summary>
+    Protected Overrides Sub MeasureExercise(ByVal exercise As TExercise)
+        exercise.CalculateDimensions()
     End Sub
 
     Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
@@ -178,89 +136,11 @@ Public MustInherit Class NumberPairExerciseSet(Of TValueSet As {NumberPairValueS
         Next
     End Sub
 
+    ''' <summary>The shuffled exercises are formatted at once.</summary>
     Public Overrides Sub Shuffle()
-        Dim shuffledIntegers As TCollection(Of Integer) = Utilities.GetScrambledIntegers(ValueSets.Count)
-        Dim tempList As New TCollection(Of TValueSet)
-        For i As Integer = 0 To ValueSets.Count - 1
-            tempList.Add(ValueSets(shuffledIntegers(i)))
-        Next
-        ValueSets.Clear()
-        For Each valueSet As TValueSet In tempList
-            ValueSets.Add(valueSet)
-        Next
-        ' The exercises are rebuilt on the shuffled value sets, so an edit reaches the saved values.
-        CreateExercises()
-        CreateStructure()
+        MyBase.Shuffle()
         RefreshStructure()
     End Sub
-
-#End Region
-
-#Region " Xml "
-
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As TValueSet In ValueSets
-            writer = valueSet.WriteXml(writer)
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
-        writer = MyBase.WriteOptions(writer)
-        Return writer
-    End Function
-
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadElement(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Dim valueSet As TValueSet
-        Do While iter.MoveNext
-            valueSet = New TValueSet
-            valueSet.ReadXml(iter.Current.SelectChildren(XPathNodeType.Element))
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        XmlUtilities.ReadProperties(iterator, Me, "General")
-        MyBase.ReadOptions(iterator)
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As TExercise = TryCast(item, TExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
-#End Region
-
-#Region " Clone "
-
-    Public Overrides Function Clone() As Object
-        Dim cln As NumberPairExerciseSet(Of TValueSet, TExercise) = CType(MemberwiseClone(), NumberPairExerciseSet(Of TValueSet, TExercise))
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of TValueSet))
-        cln = CType(MyBase.Clone(cln), NumberPairExerciseSet(Of TValueSet, TExercise))
-        Return cln
-    End Function
 
 #End Region
 

@@ -4,7 +4,7 @@ Namespace Numeration
 ''' solution. Only the two numbers are saved, as a valueSet element.
 ''' </summary>
 Public MustInherit Class NumberPairValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Public Property Value1 As Integer
     Public Property Value2 As Integer
@@ -25,7 +25,7 @@ Public MustInherit Class NumberPairValueSet
         Return a
     End Function
 
-    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
         writer.WriteStartElement("valueSet")
         writer.WriteElementString("value1", CStr(Value1))
         writer.WriteElementString("value2", CStr(Value2))
@@ -34,9 +34,9 @@ Public MustInherit Class NumberPairValueSet
     End Function
 
     ''' <summary>
-    ''' Reads the child elements of one valueSet element, by name.
+    ''' Reads the elements inside one valueSet element, by name.
     ''' </summary>
-    Public Sub ReadXml(ByVal iterator As System.Xml.XPath.XPathNodeIterator)
+    Public Sub ReadXml(ByVal iterator As System.Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         While iterator.MoveNext()
             Select Case iterator.Current.Name
                 Case "value1"
