@@ -1,6 +1,4 @@
 Imports System.ComponentModel
-Imports System.Xml
-Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.Items
@@ -15,12 +13,10 @@ Namespace WordProblems
     ''' leaves out. The operations' value sets and exercises share no base type, so the members they
     ''' have in common are called late bound.
     ''' </summary>
-    Public MustInherit Class BasicOpsProblems(Of TValueSet As {Class, ICloneable, New}, TExercise As Exercise)
-        Inherits ExerciseSet
+    Public MustInherit Class BasicOpsProblems(Of TValueSet As {Class, ICloneable, IWriteRead, New}, TExercise As Exercise)
+        Inherits ValueSetExerciseSet(Of TValueSet, TExercise)
 
 #Region " Member Variables "
-
-        Private _valueSets As New TCollection(Of TValueSet)
 
         ''' <summary>The grid names of the two numbers' ranges.</summary>
         Private ReadOnly _firstName As String
@@ -35,12 +31,6 @@ Namespace WordProblems
 #End Region
 
 #Region " Properties "
-
-        Public ReadOnly Property ValueSets() As TCollection(Of TValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
 
         ''' <summary>
         ''' The ranges of the two numbers drawn; each operation declares them with its own defaults
@@ -90,7 +80,7 @@ Namespace WordProblems
             GetFinalProperties(propGrid)
         End Sub
 
-        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String)
+        Private Overloads Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String)
             Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
             Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
             currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
@@ -105,25 +95,6 @@ Namespace WordProblems
 #End Region
 
 #Region " Methods "
-
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
-        End Sub
 
         ''' <summary>
         ''' Each problem takes a random active template (the safety template when none is), two
@@ -182,30 +153,12 @@ Namespace WordProblems
             Return {first, second}
         End Function
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As TExercise = CType(Activator.CreateInstance(GetType(TExercise), Me.ValueSets(i)), TExercise)
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
+        Protected Overrides Function CreateExercise(ByVal valueSet As TValueSet) As TExercise
+            Return CType(Activator.CreateInstance(GetType(TExercise), valueSet), TExercise)
+        End Function
 
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
-
-        Public Sub RefreshStructure()
-            For Each exercise As TExercise In Items
-                CObj(exercise).RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-            Next
-            For Each exercise As TExercise In Items
-                exercise.CalculateDimensions()
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As TExercise)
+            CObj(exercise).RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
         End Sub
 
         ''' <summary>
@@ -218,85 +171,6 @@ Namespace WordProblems
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of TValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As TExercise = TryCast(item, TExercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-            Return False
-        End Function
-
-#End Region
-
-#Region " Xml "
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As Object In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set: its problem text and solution.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
-                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
-                valueSetIterator.MoveNext()
-                Dim valueSet As New TValueSet
-                CObj(valueSet).ReadXml(valueSetIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-#End Region
-
-#Region " Clone "
-
-        Public Overrides Function Clone() As Object
-            Dim activity As BasicOpsProblems(Of TValueSet, TExercise) = CType(Me.MemberwiseClone, BasicOpsProblems(Of TValueSet, TExercise))
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of TValueSet))
-            Return MyBase.Clone(activity)
-        End Function
 
 #End Region
 

@@ -7,7 +7,7 @@ Namespace WordProblems
 ''' Solution built from them.
 ''' </summary>
 Public Class ProblemsAdditionValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Private _itemIndex As Integer
     Private _value1 As Integer
@@ -178,7 +178,7 @@ Public Class ProblemsAdditionValueSet
     ''' Only the finished text and answer are written; the numbers, template, names and format are
     ''' not. Nothing is written for a null writer.
     ''' </summary>
-    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
 
         If writer Is Nothing = False Then
             writer.WriteStartElement("valueSet")
@@ -190,7 +190,7 @@ Public Class ProblemsAdditionValueSet
         Return writer
     End Function
 
-    Public Sub ReadXml(ByVal myIterator As XPathNodeIterator)
+    Public Sub ReadXml(ByVal myIterator As XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator Is Nothing = False Then
             ' The first attribute is read before the loop because MoveToNextAttribute would step
             ' past it.

@@ -219,7 +219,7 @@ Namespace WordProblems
 #Region "ProblemsDivisionValueSet"
 
     Public Class ProblemsDivisionValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
 #Region "fields"
 
@@ -271,7 +271,7 @@ Namespace WordProblems
             Me.Value1, Me.Value2, Me.Result, Me.ProblemTemplate, _
             Me.Name1, Me.Name2, Me.NameMale1, Me.NameMale2, Me.NameFemale1, Me.NameFemale2, Me.SingularObject, Me.PluralObject, Me.NumberFormat)
         End Sub
-        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
+        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
             If writer IsNot Nothing Then
                 ' Only the text and the answer are written. Values, template, names and format are
                 ' not, so a loaded set cannot be rebuilt with CreateQuestion.
@@ -283,7 +283,7 @@ Namespace WordProblems
             Return writer
         End Function
 
-        Public Sub ReadXml(ByVal iterator As XPathNodeIterator)
+        Public Sub ReadXml(ByVal iterator As XPathNodeIterator) Implements IWriteRead.ReadXml
             If iterator IsNot Nothing Then
                 ' The first attribute is checked before the loop because MoveToNextAttribute
                 ' advances past it. If there are no attributes, the element's own name is tested,

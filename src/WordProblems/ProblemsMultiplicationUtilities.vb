@@ -199,7 +199,7 @@ Module ProblemsMultiplicationUtilities
 End Module
 
 Public Class ProblemsMultiplicationValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Private _value1 As Integer
     Private _value2 As Integer
@@ -372,7 +372,7 @@ Public Class ProblemsMultiplicationValueSet
     ''' so a loaded set cannot rebuild its question. A Nothing writer writes nothing and is returned
     ''' as is.
     ''' </summary>
-    Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
+    Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
         If writer IsNot Nothing Then
             writer.WriteStartElement("valueSet")
             writer.WriteAttributeString("problemText", ProblemText)
@@ -387,7 +387,7 @@ Public Class ProblemsMultiplicationValueSet
     ''' The iterator's current navigator is moved onto the attributes and left there. Names are
     ''' matched case-insensitively and unknown attributes are ignored.
     ''' </summary>
-    Public Sub ReadXml(ByVal myIterator As XPath.XPathNodeIterator)
+    Public Sub ReadXml(ByVal myIterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator IsNot Nothing Then
             ' With no attributes the move fails and the element's own name is tested, which
             ' matches neither case.

@@ -337,7 +337,7 @@ End Module
 ''' </summary>
 ''' <remarks></remarks>
 Public Class ProblemsSubtractionValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Public Property [ItemIndex] As Integer
     Public Property [Value1] As Integer
@@ -361,7 +361,7 @@ Public Class ProblemsSubtractionValueSet
         Me.ProblemText = ProblemsSubtractionUtilities.GetProblemText(Me.Value1, Me.Value2, Me.Result, Me.ProblemTemplate, Me.Name1, Me.Name2, Me.NameMale1, Me.NameMale2, Me.NameFemale1, Me.NameFemale2, Me.SingularObject, Me.PluralObject, Me.NumberFormat)
     End Sub
 
-    Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
+    Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
         If writer IsNot Nothing Then
             With writer
                 .WriteStartElement("valueSet")
@@ -376,7 +376,7 @@ Public Class ProblemsSubtractionValueSet
         Return writer
     End Function
 
-    Sub ReadXml(ByVal myIterator As System.Xml.XPath.XPathNodeIterator)
+    Sub ReadXml(ByVal myIterator As System.Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
         If myIterator IsNot Nothing Then
             Dim attributeName As String
 
