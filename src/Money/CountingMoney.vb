@@ -1,9 +1,7 @@
 Imports System.ComponentModel
-Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
 Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports ZallaLor.MathResourceStudio6.MyMath
 Imports VisualHint.SmartPropertyGrid
@@ -15,15 +13,7 @@ Namespace Money
     ''' count and no exercise is made.
     ''' </summary>
     Public Class CountingMoney
-        Inherits ExerciseSet
-
-        Private _valueSets As New TCollection(Of CountingMoneyValueSet)
-
-        Public ReadOnly Property ValueSets() As TCollection(Of CountingMoneyValueSet)
-            Get
-                Return _valueSets
-            End Get
-        End Property
+        Inherits ValueSetExerciseSet(Of CountingMoneyValueSet, CountingMoneyExercise)
 
         ''' <summary>
         ''' How many coins and notes each exercise shows.
@@ -75,18 +65,6 @@ Namespace Money
             GetFinalProperties(propGrid)
         End Sub
 
-        Private Sub AppendRange(propGrid As PropertyGrid, parent As PropertyEnumerator, category As String, minName As String, maxName As String, comment As String)
-            Dim currentCategory As PropertyEnumerator = propGrid.AppendSubCategory(parent, 1, category)
-            Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(currentCategory, 5, "Minimum", Me, minName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the smallest value of " & comment
-            currentProperty = propGrid.AppendProperty(currentCategory, 5, "Maximum", Me, maxName, "")
-            currentProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            currentProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-            currentProperty.Property.Comment = "Sets the largest value of " & comment
-        End Sub
-
         Private Sub AppendRadio(propGrid As PropertyGrid, parent As PropertyEnumerator, label As String, name As String, tag As PropertyTagEnumeration, comment As String)
             Dim currentProperty As PropertyEnumerator = propGrid.AppendProperty(parent, 3, label, Me, name, "")
             currentProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
@@ -102,25 +80,6 @@ Namespace Money
             Instructions.Text = "Count the money."
             HasAnswerBank = True
             NumberOfExercises = 5
-        End Sub
-
-        Public Overrides Sub ExerciseSetGenerate()
-            GenerateNewData()
-            CreateExercises()
-            CreateStructure()
-            MyBase.ExerciseSetGenerate()
-        End Sub
-
-        Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-            CreateExercises()
-            CreateStructure()
-            RefreshStructure()
-            MyBase.SetupAfterOpen(width)
-        End Sub
-
-        Public Overrides Sub Refresh()
-            MyBase.Refresh()
-            RefreshStructure()
         End Sub
 
         ''' <summary>
@@ -151,7 +110,6 @@ Namespace Money
                 Next
                 Me.ValueSets.Add(valueSet)
             Next
-            SetSolutions()
         End Sub
 
         ''' <summary>
@@ -168,9 +126,11 @@ Namespace Money
         End Function
 
         ''' <summary>
-        ''' The answers take the chosen currency symbol or cents.
+        ''' The answers take the chosen currency symbol or cents when the set is generated or
+        ''' updated; an opened set keeps the answers it saved.
         ''' </summary>
-        Private Sub SetSolutions()
+        Protected Overrides Sub ApplyOptions(ByVal drawAgain As Boolean)
+            If Not drawAgain Then Exit Sub
             For Each valueSet As CountingMoneyValueSet In Me.ValueSets
                 valueSet.CurrencyDisplay = Me.CurrencyDisplay
                 valueSet.AnswerAsCents = Me.AnswerAsCents
@@ -178,36 +138,17 @@ Namespace Money
             Next
         End Sub
 
-        Public Overrides Sub ExerciseSetUpdate()
-            SetSolutions()
-            MyBase.ExerciseSetUpdate()
+        Protected Overrides Function CreateExercise(ByVal valueSet As CountingMoneyValueSet) As CountingMoneyExercise
+            Return New CountingMoneyExercise(valueSet)
+        End Function
+
+        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As CountingMoneyExercise)
+            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, MoneySize, ShowUnitLines)
         End Sub
 
-        Public Sub CreateExercises()
-            Me.Items.Clear()
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                Dim exercise As New CountingMoneyExercise(Me.ValueSets(i))
-                exercise.ExerciseIndex = i
-                Me.Items.Add(exercise)
-            Next
-        End Sub
-
-        Public Sub CreateStructure()
-            For Each exercise As Exercise In Items
-                exercise.CreateStructure()
-            Next
-        End Sub
-
-        Public Sub RefreshStructure()
-            For Each exercise As CountingMoneyExercise In Items
-                exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor, MoneySize, ShowUnitLines)
-                exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-            Next
-            For Each exercise As CountingMoneyExercise In Items
-                exercise.CalculateDimensions()
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-                exercise.SetUnitLineVisibility(ShowUnitLines)
-            Next
+        Protected Overrides Sub MeasureExercise(ByVal exercise As CountingMoneyExercise)
+            MyBase.MeasureExercise(exercise)
+            exercise.SetUnitLineVisibility(ShowUnitLines)
         End Sub
 
         ''' <summary>
@@ -220,78 +161,6 @@ Namespace Money
                 exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
-
-        Public Overrides Sub Shuffle()
-            Dim scrambledIntegers As TCollection(Of Integer) = GetScrambledIntegers(Me.ValueSets.Count)
-            Dim scrambledValueSets As New TCollection(Of CountingMoneyValueSet)
-            For i As Integer = 0 To Me.ValueSets.Count - 1
-                scrambledValueSets.Add(Me.ValueSets(scrambledIntegers(i)))
-            Next
-            _valueSets = scrambledValueSets
-            CreateExercises()
-            CreateStructure()
-        End Sub
-
-        Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each valueSet As CountingMoneyValueSet In Me.ValueSets
-                writer = valueSet.WriteXml(writer)
-            Next
-            writer.WriteEndElement()
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-            If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer = MyBase.WriteOptions(writer)
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' Every child element of ValueSets is one value set: its answer and its units.
-        ''' </summary>
-        Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadElement(iterator)
-            Dim valueSetsIterator As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-            If Not valueSetsIterator.MoveNext() Then Exit Sub
-            Dim childIterator As XPathNodeIterator = valueSetsIterator.Current.SelectChildren(XPathNodeType.Element)
-            Me.ValueSets.Clear()
-            Do While childIterator.MoveNext()
-                ' ReadXml leaves its iterator on an attribute, so it gets one of its own.
-                Dim valueSetIterator As XPathNodeIterator = childIterator.Current.Select(".")
-                valueSetIterator.MoveNext()
-                Dim valueSet As New CountingMoneyValueSet
-                valueSet.ReadXml(valueSetIterator)
-                Me.ValueSets.Add(valueSet)
-            Loop
-        End Sub
-
-        Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-            If iterator Is Nothing Then Exit Sub
-            XmlUtilities.ReadProperties(iterator, Me, "General")
-            MyBase.ReadOptions(iterator)
-        End Sub
-
-        Public Overrides Function EditItem(ByVal item As Item) As Boolean
-            Dim exercise As CountingMoneyExercise = TryCast(item, CountingMoneyExercise)
-            If exercise IsNot Nothing Then Return exercise.Edit()
-            Return False
-        End Function
-
-        Public Overrides Function Clone() As Object
-            Dim activity As CountingMoney = CType(Me.MemberwiseClone, CountingMoney)
-            activity._valueSets = CType(Me.ValueSets.Clone, TCollection(Of CountingMoneyValueSet))
-            activity = CType(MyBase.Clone(activity), CountingMoney)
-            Return activity
-        End Function
 
     End Class
 End Namespace

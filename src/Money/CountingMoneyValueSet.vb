@@ -8,7 +8,7 @@ Namespace Money
     ''' Holds the units counted in one exercise and the formatted total shown as its answer.
     ''' </summary>
     Public Class CountingMoneyValueSet
-        Implements ICloneable
+        Implements ICloneable, IWriteRead
 
 #Region "Properties"
 
@@ -132,7 +132,7 @@ Namespace Money
 
 #End Region
 #Region "XmlSerial"
-        Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter
+        Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
             If writer Is Nothing Then Return Nothing
             writer.WriteStartElement("valueSet")
             writer.WriteAttributeString("solution", Solution)
@@ -141,7 +141,7 @@ Namespace Money
             Return writer
         End Function
 
-        Public Sub ReadXml(myIterator As XPathNodeIterator)
+        Public Sub ReadXml(myIterator As XPathNodeIterator) Implements IWriteRead.ReadXml
             If myIterator Is Nothing Then Exit Sub
             Dim key As String
             ' Only the first attribute is checked; if it is not "solution", Solution is not
