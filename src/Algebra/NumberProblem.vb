@@ -20,13 +20,26 @@ End Class
 
 ''' <summary>
 ''' One number problem on the page: the problem text with its numbers filled in, and the number
-''' that solves it.
+''' that solves it, saved as the attributes of a valueSet element.
 ''' </summary>
 Public Class NumberProblemsValueSet
-    Implements ICloneable
+    Implements ICloneable, IWriteRead
 
     Public Property ProblemText As String = String.Empty
     Public Property ProblemSolution As String = String.Empty
+
+    Public Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter Implements IWriteRead.WriteXml
+        writer.WriteStartElement("valueSet")
+        writer.WriteAttributeString("problem", ProblemText)
+        writer.WriteAttributeString("solution", ProblemSolution)
+        writer.WriteEndElement()
+        Return writer
+    End Function
+
+    Public Sub ReadXml(ByVal iterator As System.Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
+        ProblemText = iterator.Current.GetAttribute("problem", String.Empty)
+        ProblemSolution = iterator.Current.GetAttribute("solution", String.Empty)
+    End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
         Return MemberwiseClone()

@@ -4,7 +4,6 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
-Imports ZallaLor.MathResourceStudio6.Items
 Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports ZallaLor.MathResourceStudio6.Properties.TypeConverters
 Imports VisualHint.SmartPropertyGrid
@@ -14,25 +13,18 @@ Namespace Algebra
 ''' <summary>
 ''' Worksheet of number problems: a sentence about an unknown number ("Twice a number increased
 ''' by 5 is 19.") and the number to find. Problems(i) are the forms drawn from, each on or
-''' off; ValueSets(i) backs Items(i).
+''' off; ValueSets(i) backs Items(i). The exercises keep their order.
 ''' </summary>
 Public Class NumberProblems
-    Inherits ExerciseSet
+    Inherits ValueSetExerciseSet(Of NumberProblemsValueSet, NumberProblemsExercise)
 
 #Region " Class Variables "
 
-    Private _valueSets As New TCollection(Of NumberProblemsValueSet)
     Private _problems As New TCollection(Of NumberProblem)
 
 #End Region
 
 #Region " Properties "
-
-    Public ReadOnly Property ValueSets() As TCollection(Of NumberProblemsValueSet)
-        Get
-            Return _valueSets
-        End Get
-    End Property
 
     Public ReadOnly Property Problems() As TCollection(Of NumberProblem)
         Get
@@ -103,6 +95,7 @@ Public Class NumberProblems
         HasAnswerBank = True
         NumberOfExercises = 8
         ExercisesPerRow = "1"
+        KeepsOrder = True
         AddProblem("The sum of a number and [a] is [b].", 1, 1, True)
         AddProblem("A number decreased by [a] is [b].", 1, -1, True)
         AddProblem("Twice a number increased by [a] is [b].", 2, 1, True)
@@ -118,25 +111,6 @@ Public Class NumberProblems
 #End Region
 
 #Region " Methods "
-
-    Public Overrides Sub ExerciseSetGenerate()
-        GenerateNewData()
-        CreateExercises()
-        CreateStructure()
-        MyBase.ExerciseSetGenerate()
-    End Sub
-
-    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        CreateExercises()
-        CreateStructure()
-        RefreshStructure()
-        MyBase.SetupAfterOpen(width)
-    End Sub
-
-    Public Overrides Sub Refresh()
-        MyBase.Refresh()
-        RefreshStructure()
-    End Sub
 
     ''' <summary>
     ''' Each exercise takes an active problem at random, a number x and a given number a from their
@@ -165,59 +139,27 @@ Public Class NumberProblems
         Next
     End Sub
 
-    Public Sub CreateExercises()
-        Items.Clear()
-        For i As Integer = 0 To ValueSets.Count - 1
-            Dim exercise As New NumberProblemsExercise(ValueSets(i))
-            exercise.ExerciseIndex = i
-            Items.Add(exercise)
-        Next
+    Protected Overrides Function CreateExercise(ByVal valueSet As NumberProblemsValueSet) As NumberProblemsExercise
+        Return New NumberProblemsExercise(valueSet)
+    End Function
+
+    Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As NumberProblemsExercise)
+        exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
     End Sub
 
-    Public Sub CreateStructure()
-        For Each exercise As Exercise In Items
-            exercise.CreateStructure()
-        Next
-    End Sub
-
-    Public Sub RefreshStructure()
-        For Each exercise As NumberProblemsExercise In Items
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-            exercise.RefreshExerciseNumber(Numbering.MyFont, Numbering.MyColor)
-        Next
-        Dim maxWidth As Integer
-        For Each exercise As NumberProblemsExercise In Items
-            maxWidth = Math.Max(maxWidth, exercise.AcquireAnswerLabelWidth())
-        Next
-        For Each exercise As NumberProblemsExercise In Items
-            exercise.AnswerLineWidth = maxWidth
-            exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-            exercise.CalculateDimensions()
-        Next
+    ''' <summary>Every answer line is as wide as the widest answer.</summary>
+    Protected Overrides Sub MeasureExercise(ByVal exercise As NumberProblemsExercise)
+        exercise.AnswerLineWidth = Items.OfType(Of NumberProblemsExercise)().Max(Function(e) e.AcquireAnswerLabelWidth())
+        exercise.SetAnswerLineOptions(Appearance.AnswerLines)
+        exercise.CalculateDimensions()
     End Sub
 
 #End Region
 
 #Region " Xml "
 
-    Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
-        writer = WriteOptions(writer)
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each valueSet As NumberProblemsValueSet In ValueSets
-            writer.WriteStartElement("valueSet")
-            writer.WriteAttributeString("problem", valueSet.ProblemText)
-            writer.WriteAttributeString("solution", valueSet.ProblemSolution)
-            writer.WriteEndElement()
-        Next
-        writer.WriteEndElement() 'ValueSets
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        If writer Is Nothing Then Throw New ArgumentNullException("writer")
+    ''' <summary>The General properties, then whether each form is on.</summary>
+    Protected Overrides Function WriteOwnOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer.WriteStartElement("Problems", "http://www.zallalor.com")
         For Each problem As NumberProblem In Problems
@@ -226,26 +168,11 @@ Public Class NumberProblems
             writer.WriteEndElement()
         Next
         writer.WriteEndElement() 'Problems
-        Return MyBase.WriteOptions(writer)
+        Return writer
     End Function
 
-    Public Overrides Sub ReadElement(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
-        ReadOptions(iterator)
-        Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
-        iter.MoveNext()
-        iter = iter.Current.SelectChildren(XPathNodeType.Element)
-        Do While iter.MoveNext
-            Dim valueSet As New NumberProblemsValueSet
-            valueSet.ProblemText = iter.Current.GetAttribute("problem", String.Empty)
-            valueSet.ProblemSolution = iter.Current.GetAttribute("solution", String.Empty)
-            ValueSets.Add(valueSet)
-        Loop
-    End Sub
-
     ''' <summary>The forms are read back in order; each saved flag turns its form on or off.</summary>
-    Public Overrides Sub ReadOptions(ByVal iterator As XPathNodeIterator)
-        If iterator Is Nothing Then Exit Sub
+    Protected Overrides Sub ReadOwnOptions(ByVal iterator As XPathNodeIterator)
         XmlUtilities.ReadProperties(iterator, Me, "General")
         Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("Problems", "http://www.zallalor.com", True)
         If iter.MoveNext() Then
@@ -256,7 +183,6 @@ Public Class NumberProblems
                 index += 1
             Loop
         End If
-        MyBase.ReadOptions(iterator)
     End Sub
 
     ''' <summary>The selector ticks the problems in place; OK draws a new worksheet from the ticked ones.</summary>
@@ -268,26 +194,13 @@ Public Class NumberProblems
         Return True
     End Function
 
-    Public Overrides Function EditItem(ByVal item As Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim exercise As NumberProblemsExercise = TryCast(item, NumberProblemsExercise)
-            If exercise IsNot Nothing AndAlso exercise.Edit() Then
-                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution())
-                Return True
-            End If
-        End If
-        Return False
-    End Function
-
 #End Region
 
 #Region " Clone "
 
     Public Overrides Function Clone() As Object
-        Dim cln As NumberProblems = CType(MemberwiseClone(), NumberProblems)
-        cln._valueSets = CType(ValueSets.Clone(), TCollection(Of NumberProblemsValueSet))
+        Dim cln As NumberProblems = CType(MyBase.Clone(), NumberProblems)
         cln._problems = CType(Problems.Clone(), TCollection(Of NumberProblem))
-        cln = CType(MyBase.Clone(cln), NumberProblems)
         Return cln
     End Function
 
