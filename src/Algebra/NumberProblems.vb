@@ -56,7 +56,6 @@ Public Class NumberProblems
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
-        Dim current As PropertyEnumerator
         Dim visitor As PropertyEnumerator
 
         visitor = propGrid.AppendProperty(parent, PropertyIdEnumeration.ButtonEditElement1, "Edit Problems", Me, "EditProblems", "")
@@ -64,21 +63,8 @@ Public Class NumberProblems
         visitor.Property.Tag = PropertyTagEnumeration.Refresh
         visitor.Property.Comment = "Opens the list of problems to choose which ones the worksheet draws from."
 
-        current = propGrid.AppendSubCategory(parent, 1, "Unknown Number")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "NumberRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the range of the number to find. Valid values: 1 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "NumberRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the range of the number to find. Valid values: 1 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-
-        current = propGrid.AppendSubCategory(parent, 1, "Given Number")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "GivenRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the range of the number given in each problem. Valid values: 1 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "GivenRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the range of the number given in each problem. Valid values: 1 to 999."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        AppendHighLow(propGrid, parent, "Unknown Number", "NumberRangeHigh", "NumberRangeLow", "range of the number to find", "1 to 999")
+        AppendHighLow(propGrid, parent, "Given Number", "GivenRangeHigh", "GivenRangeLow", "range of the number given in each problem", "1 to 999")
 
         GetFinalProperties(propGrid)
     End Sub
