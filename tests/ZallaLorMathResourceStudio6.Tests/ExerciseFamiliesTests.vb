@@ -79,23 +79,18 @@ Public Class ExerciseFamiliesTests
     End Sub
 
     ''' <summary>
-    ''' A mixed number edited on the page is kept by the set, so an Undo back to the state after
-    ''' the edit (which rebuilds the exercises from the set) still shows it.
+    ''' Adds the activity, edits its first exercise in the editor that fill completes, then changes
+    ''' the instructions and undoes that change: the set as the Undo (which rebuilds the exercises
+    ''' from the set's own data) gives it back.
     ''' </summary>
-    <Fact>
-    Public Sub EditedMixedNumberOutlivesAnUndo()
-        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim editorFill As New Timer With {.Interval = 200}
-        AddHandler editorFill.Tick, Sub()
-                                        For Each editor As Fractions.MixedToImproperEditor In Application.OpenForms.OfType(Of Fractions.MixedToImproperEditor)().ToList()
-                                            editor.Controls.Find("txtWhl1", True)(0).Text = "3"
-                                            editor.Controls.Find("txtNum1", True)(0).Text = "1"
-                                            editor.Controls.Find("txtDen1", True)(0).Text = "4"
-                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                        Next
-                                    End Sub
-        Try
-            Dim added As ExerciseSet = AddFromMenu(workspace, "Mixed Numbers and Improper Fractions")
+    Private Shared Function EditThenUndo(Of TEditor As Form)(workspace As FormWorkspace, listName As String, fill As Action(Of TEditor)) As ExerciseSet
+        Using editorFill As New Timer With {.Interval = 200}
+            AddHandler editorFill.Tick, Sub()
+                                            For Each editor As TEditor In Application.OpenForms.OfType(Of TEditor)().ToList()
+                                                fill(editor)
+                                            Next
+                                        End Sub
+            Dim added As ExerciseSet = AddFromMenu(workspace, listName)
             Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             editorFill.Start()
@@ -105,10 +100,24 @@ Public Class ExerciseFamiliesTests
             added.Instructions.Text = "Changed."
             rebuild.Invoke(view, Nothing)
             view.Undo()
-            Dim restored As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+        End Using
+    End Function
+
+    ''' <summary>A mixed number edited on the page is kept by the set, so it outlives an Undo.</summary>
+    <Fact>
+    Public Sub EditedMixedNumberOutlivesAnUndo()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim restored As ExerciseSet = EditThenUndo(Of Fractions.MixedToImproperEditor)(workspace, "Mixed Numbers and Improper Fractions",
+                Sub(editor)
+                    editor.Controls.Find("txtWhl1", True)(0).Text = "3"
+                    editor.Controls.Find("txtNum1", True)(0).Text = "1"
+                    editor.Controls.Find("txtDen1", True)(0).Text = "4"
+                    CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                End Sub)
             Assert.Equal("13/4", CType(restored.Items(0), Items.Exercise).AcquireFormattedSolution())
         Finally
-            editorFill.Dispose()
             workspace.Dispose()
         End Try
     End Sub
@@ -117,30 +126,16 @@ Public Class ExerciseFamiliesTests
     <Fact>
     Public Sub EditedFractionGroupOutlivesAnUndo()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim editorFill As New Timer With {.Interval = 200}
-        AddHandler editorFill.Tick, Sub()
-                                        For Each editor As Fractions.ComparingFractionsEditor In Application.OpenForms.OfType(Of Fractions.ComparingFractionsEditor)().ToList()
-                                            Dim boxes As Control() = editor.Controls(0).Controls.Cast(Of Control)().ToArray()
-                                            boxes(0).Text = "9" : boxes(1).Text = "7" : boxes(2).Text = "8"
-                                            CType(editor.AcceptButton, Button).PerformClick()
-                                        Next
-                                    End Sub
         Try
-            Dim added As ExerciseSet = AddFromMenu(workspace, "Comparing Fractions")
-            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
-            Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-            editorFill.Start()
-            Assert.True(added.EditItem(added.Items(0)))
-            editorFill.Stop()
-            rebuild.Invoke(view, Nothing)
-            added.Instructions.Text = "Changed."
-            rebuild.Invoke(view, Nothing)
-            view.Undo()
-            Dim restored As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Dim restored As ExerciseSet = EditThenUndo(Of Fractions.ComparingFractionsEditor)(workspace, "Comparing Fractions",
+                Sub(editor)
+                    Dim boxes As Control() = editor.Controls(0).Controls.Cast(Of Control)().ToArray()
+                    boxes(0).Text = "9" : boxes(1).Text = "7" : boxes(2).Text = "8"
+                    CType(editor.AcceptButton, Button).PerformClick()
+                End Sub)
             Dim first As Fractions.Fraction = CType(restored.Items(0), Fractions.ComparingFractionsExercise).FractionValueGroup.Fractions(0)
             Assert.Equal({9, 7, 8}, {first.CardinalNumber, first.Numerator, first.Denominator})
         Finally
-            editorFill.Dispose()
             workspace.Dispose()
         End Try
     End Sub
