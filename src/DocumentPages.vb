@@ -634,6 +634,7 @@ Public Class DocumentPages
         ' Runs after the header and footer are attached; InitialTop is read only after this call.
         currentPage.SetInitialVerticalPositioning()
 
+        currentPage.Index = Pages.Count
         Pages.Add(currentPage)
         ' Layout methods compare against this to tell that a column or segment sits at the top of
         ' a fresh page.

@@ -596,7 +596,7 @@ Public Class FooterProperties : Implements IDisposable, ICloneable
             ' The Footer element holds only this object's own properties. Fields, Line and Picture
             ' are written after it as sibling sections, and ReadProperties finds them by the same
             ' dotted names.
-            writer.WriteStartElement("Footer", "http://www.mathpublisher.example")
+            writer.WriteStartElement("Footer", "http://www.zallalor.com")
             writer = XmlUtilities.WriteProperties(writer, Me, String.Empty)
             writer.WriteEndElement()
 

@@ -248,4 +248,45 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>A set added while a later page is shown lands on that page, and the view stays there.</summary>
+    <Fact>
+    Public Sub AddedSetOnALaterPageKeepsTheViewOnItsPage()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            While view.DocumentPages.Pages.Count < 3
+                AddActivity(workspace, "Quick Facts")
+            End While
+            AddActivity(workspace, "Fact Families")
+            Dim added As Element = Elements(view)(Elements(view).Count - 1)
+            Assert.Equal("BasicNumberOperations.FactFamilies", added.ElementName)
+            Assert.True(added.Items(0).PageNumber >= 2)
+            Assert.Equal(added.Items(0).PageNumber, view.CurrentPageIndex)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>The footer's own options (here its start page) come back when the document opens again.</summary>
+    <Fact>
+    Public Sub FooterStartPageComesBackWhenTheDocumentOpensAgain()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "footer-document.ro6")
+        Try
+            AddActivity(workspace, "Quick Facts")
+            Dim view As UDocumentView = SelectedView(workspace)
+            view.DocumentData.Properties.MyFooterProperties.StartPage = 2
+            view.FilePath = filePath
+            Assert.True(CBool(Run(view, "Save")))
+            workspace.CloseActiveDocument()
+
+            workspace.OpenDocument(filePath)
+            Application.DoEvents()
+            Assert.Equal(2, SelectedView(workspace).DocumentData.Properties.MyFooterProperties.StartPage)
+        Finally
+            workspace.Dispose()
+            File.Delete(filePath)
+        End Try
+    End Sub
+
 End Class
