@@ -37,6 +37,7 @@ Partial Class FormWorkspace
         Me.TimerSaveReminder = New System.Windows.Forms.Timer(Me.components)
         Me.MenuItemFile = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemNew = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuItemNewFromTemplate = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemOpen = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemSave = New System.Windows.Forms.ToolStripMenuItem()
         Me.MenuItemSaveAs = New System.Windows.Forms.ToolStripMenuItem()
@@ -122,6 +123,11 @@ Partial Class FormWorkspace
         Me.MenuItemNew.Text = "&New"
         Me.MenuItemNew.ShortcutKeys = CType((Keys.Control Or Keys.N), System.Windows.Forms.Keys)
         '
+        'MenuItemNewFromTemplate
+        '
+        Me.MenuItemNewFromTemplate.Name = "MenuItemNewFromTemplate"
+        Me.MenuItemNewFromTemplate.Text = "New from Te&mplate..."
+        '
         'MenuItemOpen
         '
         Me.MenuItemOpen.Name = "MenuItemOpen"
@@ -179,7 +185,7 @@ Partial Class FormWorkspace
         '
         Me.MenuItemExit.Name = "MenuItemExit"
         Me.MenuItemExit.Text = "E&xit"
-        Me.MenuItemFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItemNew, Me.MenuItemOpen, Me.MenuItemSave, Me.MenuItemSaveAs, Me.MenuItemSaveAsTemplate, Me.MenuItemRecent, Me.MenuItemClose, Me.ToolStripSeparator1, Me.MenuItemPrint, Me.MenuItemPrintPreview, Me.MenuItemQuickPrint, Me.MenuItemPageSetup, Me.ToolStripSeparator2, Me.MenuItemExit})
+        Me.MenuItemFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItemNew, Me.MenuItemNewFromTemplate, Me.MenuItemOpen, Me.MenuItemSave, Me.MenuItemSaveAs, Me.MenuItemSaveAsTemplate, Me.MenuItemRecent, Me.MenuItemClose, Me.ToolStripSeparator1, Me.MenuItemPrint, Me.MenuItemPrintPreview, Me.MenuItemQuickPrint, Me.MenuItemPageSetup, Me.ToolStripSeparator2, Me.MenuItemExit})
         '
         'MenuItemHome
         '
@@ -515,6 +521,7 @@ Partial Class FormWorkspace
     Friend WithEvents TimerSaveReminder As System.Windows.Forms.Timer
     Friend WithEvents MenuItemFile As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemNew As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuItemNewFromTemplate As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemOpen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemSave As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuItemSaveAs As System.Windows.Forms.ToolStripMenuItem

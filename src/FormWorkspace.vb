@@ -292,6 +292,24 @@ Public Class FormWorkspace
     End Sub
 
     ''' <summary>
+    ''' Opens a template in a new tab as a new document, named like New names one; it has no file
+    ''' path, so Save asks for a name and the template stays as it was.
+    ''' </summary>
+    Public Sub NewDocumentFromTemplate(ByVal filePath As String)
+        m_documentCount += 1
+        Dim view As UDocumentView = AddDocumentTab("Document" & m_documentCount)
+        view.FileName = "Document" & m_documentCount
+        If view.Open(filePath, True) Then
+            view.OpeningSavedDocument = True
+            view.SetupAfterOpenFromFile()
+            view.OpeningSavedDocument = False
+        Else
+            RemoveDocumentTab(TabControlDocuments.SelectedTab)
+        End If
+        UpdateAllButtons()
+    End Sub
+
+    ''' <summary>
     ''' Opens a document in a new tab. A document that is already open is only selected.
     ''' </summary>
     Public Sub OpenDocument(ByVal filePath As String)
@@ -501,6 +519,12 @@ Public Class FormWorkspace
 
     Private Sub MenuItemNew_Click(sender As Object, e As System.EventArgs) Handles MenuItemNew.Click
         NewDocument()
+    End Sub
+
+    Private Sub MenuItemNewFromTemplate_Click(sender As Object, e As System.EventArgs) Handles MenuItemNewFromTemplate.Click
+        Using dialog As New OpenFileDialog With {.Filter = "Math Resource Templates (*.mrd)|*.mrd", .InitialDirectory = FileUtilities.AcquireTemplatesFolder}
+            If dialog.ShowDialog(Me) = DialogResult.OK Then NewDocumentFromTemplate(dialog.FileName)
+        End Using
     End Sub
 
     Private Sub MenuItemOpen_Click(sender As Object, e As System.EventArgs) Handles MenuItemOpen.Click

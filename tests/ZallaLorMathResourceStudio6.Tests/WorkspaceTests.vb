@@ -66,6 +66,56 @@ Public Class WorkspaceTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' File > Save as Template, then File > New from Template on it. A timer answers each dialog as
+    ''' a person would: the template's name; the template's file name in the folder the open dialog
+    ''' starts in; Cancel on the dialog that Save then shows.
+    ''' </summary>
+    <Fact>
+    Public Sub NewFromTemplateStartsAnUntitledDocumentThatSaveAsksANameFor()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim templatePath As String = Path.Combine(Path.GetTempPath(), "Division Sheet.mrd")
+        FormWorkspace.AppSettings.MyDefaultFolders.Templates = Path.GetTempPath()
+        Dim shown As New List(Of String)
+        Dim answers As New Queue(Of Action(Of Form))
+        answers.Enqueue(Sub(f) f.Controls("TextBoxName").Text = "Division Sheet")
+        answers.Enqueue(Sub(f) f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = "Division Sheet.mrd")
+        Dim answerer As New Timer With {.Interval = 300}
+        AddHandler answerer.Tick, Sub()
+                                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                      If dialog Is Nothing Then Exit Sub
+                                      shown.Add(dialog.Text)
+                                      If answers.Count = 0 Then
+                                          CType(dialog.CancelButton, Button).PerformClick()
+                                      Else
+                                          answers.Dequeue()(dialog)
+                                          CType(dialog.AcceptButton, Button).PerformClick()
+                                      End If
+                                  End Sub
+        answerer.Start()
+        Try
+            CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Basic Division").PerformClick()
+            Dim fileMenu As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemFile"), ToolStripMenuItem)
+            fileMenu.DropDownItems("MenuItemSaveAsTemplate").PerformClick()
+            Dim template As Byte() = File.ReadAllBytes(templatePath)
+
+            fileMenu.DropDownItems("MenuItemNewFromTemplate").PerformClick()
+            Application.DoEvents()
+            Dim opened As UDocumentView = SelectedView(workspace)
+            Assert.Equal("Document2", opened.FileName)
+            Assert.Equal("BasicDivision", opened.DocumentData.Sections(0).DataElements(0).ElementName)
+
+            fileMenu.DropDownItems("MenuItemSave").PerformClick()
+            Assert.Equal(3, shown.Count)
+            Assert.Equal("Save As", shown(2))
+            Assert.Equal(template, File.ReadAllBytes(templatePath))
+        Finally
+            answerer.Dispose()
+            workspace.Dispose()
+            File.Delete(templatePath)
+        End Try
+    End Sub
+
     Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
         Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
         Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
