@@ -169,6 +169,7 @@ Public Class FormWorkspace
         AppSettings = New MyApplicationSettings
         AppSettings.Numbering = New NumberingProperties
         AppSettings.ReadProperties()
+        RichTextUtilities.RichTextBoxSetup()
         With AppSettings.MyLocationSize.AppWindowLocationSize
             StartPosition = FormStartPosition.Manual
             Bounds = New Rectangle(.Left, .Top, .Width, .Height)

@@ -67,7 +67,10 @@ Module RichTextUtilities
     Public Sub RichTextBoxSetup()
 
         ' Without this call the line-height box wraps at its default width, so a long line would
-        ' report the height of several lines.
+        ' report the height of several lines. The boxes are never shown, so their handles are made
+        ' here: a box without one lays out no text and reports no size on its first loads.
+        m_rtbLineHeight.CreateControl()
+        m_myRichTextBox.CreateControl()
         m_rtbLineHeight.WordWrap = False
         m_rtbLineHeight.ScrollBars = RichTextBoxScrollBars.None
         m_myRichTextBox.ShowSelectionMargin = False
