@@ -294,18 +294,4 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
-    ''' <summary>The first default custom question is too long for the column: it is laid out on more than one line.</summary>
-    <Fact(Skip:="Mono's RichTextBox never raises ContentsResized (README, Other stand-ins)")>
-    Public Sub FirstCustomQuestionWrapsAtTheColumnWidth()
-        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Try
-            Dim exercise As CustomQuestions.Custom1Exercise = CType(AddFromMenu(workspace, "Custom Questions").Items(0), CustomQuestions.Custom1Exercise)
-            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
-            Dim question As Components.XRichLabel = CType(GetType(CustomQuestions.Custom1Exercise).GetField("m_labels", flags).GetValue(exercise), Components.XRichLabelCollection)("question")
-            Assert.True(CType(GetType(Components.XRichLabel).GetField("_lines", flags).GetValue(question), Items.RichTextLineCollection).Count > 1)
-        Finally
-            workspace.Dispose()
-        End Try
-    End Sub
-
 End Class
