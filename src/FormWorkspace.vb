@@ -157,7 +157,7 @@ Public Class FormWorkspace
         ' The splash stays up until the window is shown.
         m_splash = New FormSplash
         m_splash.Show()
-        m_splash.Refresh()
+        Application.DoEvents()
 
         InitializeComponent()
         _metroColors = New MetroColorTable(StyleManager1)
@@ -629,7 +629,7 @@ Public Class FormWorkspace
         If view Is Nothing Then Exit Sub
         Select Case True
             Case sender Is MenuItemGenerateSet : view.GenerateSet()
-            Case sender Is MenuItemGenerateAll : view.GenerateSets()
+            Case sender Is MenuItemGenerateAll : view.ContextMenuStripDisplay_ItemClicked(sender, New ToolStripItemClickedEventArgs(view.GenerateAllSetsToolStripMenuItem))
             Case sender Is MenuItemShuffleSet : view.ShuffleSet()
             Case Else : view.ShowKey()
         End Select

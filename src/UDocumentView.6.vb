@@ -586,6 +586,7 @@ Partial Public Class UDocumentView
 
     Private Sub UpdateAfterPagePrinterChange()
         UpdatePageSettings()
+        SetPrinterAndPageSettings()
 
         BuildDocument()
         ' If the rebuild leaves fewer pages, the view returns to the first page rather than the

@@ -178,7 +178,7 @@ Partial Public Class UDocumentView
 
 #Region "Context Menu"
 
-    Private Sub ContextMenuStripDisplay_ItemClicked(
+    Friend Sub ContextMenuStripDisplay_ItemClicked(
         sender As Object,
         e As ToolStripItemClickedEventArgs) Handles ContextMenuStripDisplay.ItemClicked
 

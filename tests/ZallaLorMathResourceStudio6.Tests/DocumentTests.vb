@@ -248,4 +248,49 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Home > Generate All Sets asks first, as the page's menu does; the question closed without a
+    ''' Yes leaves the values as they were.
+    ''' </summary>
+    <Fact>
+    Public Sub GenerateAllSetsFromTheMenuAsksFirst()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim shown As New List(Of String)
+        Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(shown)
+        Try
+            AddActivity(workspace, "Quick Facts")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim before As String() = Solutions(Elements(view)(0))
+            CType(CType(workspace.MainMenuStrip.Items("MenuItemHome"), ToolStripMenuItem).DropDownItems("MenuItemGenerateAll"), ToolStripMenuItem).PerformClick()
+            Assert.Contains("Yes No", Assert.Single(shown))
+            Assert.Equal(before, Solutions(Elements(view)(0)))
+        Finally
+            closer.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' File > Page Setup... OK'd with no change leaves the page a printable area for a "Printable
+    ''' area" background to fill, though the printer here reports it as 0 by 0.
+    ''' </summary>
+    <Fact>
+    Public Sub PageSetupKeepsThePrintableArea()
+        Dim workspace As FormWorkspace = StartWorkspace()
+        Try
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim presser As New Timer With {.Interval = 1000}
+            AddHandler presser.Tick, Sub()
+                                         presser.Stop()
+                                         Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Modal).AcceptButton.PerformClick()
+                                     End Sub
+            presser.Start()
+            CType(CType(workspace.MainMenuStrip.Items("MenuItemFile"), ToolStripMenuItem).DropDownItems("MenuItemPageSetup"), ToolStripMenuItem).PerformClick()
+            Dim page As Page = view.DocumentPages.Pages(0)
+            Assert.True(page.PrintableAreaWidth > 0 AndAlso page.PrintableAreaHeight > 0)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
