@@ -199,9 +199,9 @@ Partial Public Class UDocumentView
             AddHandler fPrint.OnPrinterChanged, AddressOf OnPrinterChanged
             If fPrint.ShowDialog() = DialogResult.OK Then
                 fPrint.Refresh()
-                ' Settings are taken from the dialog through Utilities.DeepClone before the dialog
-                ' is disposed at End Using.
-                MyPrintDocument.PrinterSettings = CType(Utilities.DeepClone(fPrint.MyPrinterSettings), PrinterSettings)
+                ' The dialog's settings are taken as they are: Mono's PrinterSettings cannot be
+                ' serialized, and its Clone loses the page range and copies.
+                MyPrintDocument.PrinterSettings = fPrint.MyPrinterSettings
                 MyPrintDocument.DefaultPageSettings = CType(Utilities.DeepClone(fPrint.MyPrinterSettings.DefaultPageSettings), PageSettings)
                 If fPrint.ComboBoxItemCollating.SelectedItem Is fPrint.ComboItemCollated Then
                     MyPrintDocument.PrinterSettings.Collate = True

@@ -215,7 +215,8 @@ Public Class DocumentTests
 
     ''' <summary>
     ''' Print through the print dialog (a timer presses its Print button) reaches the PDF printer
-    ''' with the document's page.
+    ''' with the document's page, drawn: its exercises read back from the PDF. The print warning is
+    ''' off, as for a user who ticked "Do not show this message again".
     ''' </summary>
     <Fact>
     Public Sub PrintDialogSendsTheDocumentToThePrinter()
@@ -223,8 +224,9 @@ Public Class DocumentTests
         Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
         Dim workspace As FormWorkspace = StartWorkspace()
         Try
+            AddActivity(workspace, "Quick Facts")
             Dim view As UDocumentView = SelectedView(workspace)
-            Run(view, "AddDesignElement", "Text Block")
+            FormWorkspace.AppSettings.MyInfoPops.HidePrintWarning = True
             Dim presser As New Timer With {.Interval = 1000}
             AddHandler presser.Tick, Sub()
                                          presser.Stop()
@@ -242,6 +244,8 @@ Public Class DocumentTests
             Assert.Equal(1, printed.Length)
             Threading.Thread.Sleep(500)
             Assert.Equal(1, Regex.Matches(File.ReadAllText(printed(0), Text.Encoding.GetEncoding(28591)), "/Type\s*/Page[^s]").Count)
+            Dim pdfToText As New Diagnostics.ProcessStartInfo("pdftotext", """" & printed(0) & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Assert.NotEqual("", Diagnostics.Process.Start(pdfToText).StandardOutput.ReadToEnd().Trim())
             File.Delete(printed(0))
         Finally
             workspace.Dispose()
