@@ -55,6 +55,7 @@ Public Class DocumentTests
             Dim view As UDocumentView = SelectedView(workspace)
             Run(view, "AddDesignElement", "Text Block")
             CType(Elements(view)(2), TextElement).Text = "Name and date"
+            view.DocumentData.Properties.MyFooterProperties.StartPage = 2
             view.FilePath = filePath
             Assert.True(CBool(Run(view, "Save")))
             Dim names As String() = Elements(view).Cast(Of Element)().Select(Function(e) e.ElementName).ToArray()
@@ -76,6 +77,7 @@ Public Class DocumentTests
                 Assert.Equal(answers(i), Solutions(reopened))
             Next
             Assert.Equal("Name and date", CType(Elements(opened)(2), TextElement).Text)
+            Assert.Equal(2, opened.DocumentData.Properties.MyFooterProperties.StartPage)
         Finally
             workspace.Dispose()
             File.Delete(filePath)
@@ -268,28 +270,6 @@ Public Class DocumentTests
             Assert.Equal(added.Items(0).PageNumber, view.CurrentPageIndex)
         Finally
             workspace.Dispose()
-        End Try
-    End Sub
-
-    ''' <summary>The footer's own options (here its start page) come back when the document opens again.</summary>
-    <Fact>
-    Public Sub FooterStartPageComesBackWhenTheDocumentOpensAgain()
-        Dim workspace As FormWorkspace = StartWorkspace()
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "footer-document.ro6")
-        Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
-            view.DocumentData.Properties.MyFooterProperties.StartPage = 2
-            view.FilePath = filePath
-            Assert.True(CBool(Run(view, "Save")))
-            workspace.CloseActiveDocument()
-
-            workspace.OpenDocument(filePath)
-            Application.DoEvents()
-            Assert.Equal(2, SelectedView(workspace).DocumentData.Properties.MyFooterProperties.StartPage)
-        Finally
-            workspace.Dispose()
-            File.Delete(filePath)
         End Try
     End Sub
 
