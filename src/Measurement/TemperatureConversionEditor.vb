@@ -38,7 +38,7 @@ Public Class TemperatureConversionEditor
         End Select
     End Sub
 
-    Private Function IsValidEdit() As Boolean
+    Protected Overridable Function IsValidEdit() As Boolean
         Dim val As Decimal
         If Not Decimal.TryParse(Me.TextBox1.Text.Trim, val) Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, Application.ProductName)
