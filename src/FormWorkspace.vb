@@ -300,15 +300,25 @@ Public Class FormWorkspace
         m_documentCount += 1
         Dim view As UDocumentView = AddDocumentTab("Document" & m_documentCount)
         view.FileName = "Document" & m_documentCount
-        If view.Open(filePath, True) Then
-            view.OpeningSavedDocument = True
-            view.SetupAfterOpenFromFile()
-            view.OpeningSavedDocument = False
-        Else
-            RemoveDocumentTab(TabControlDocuments.SelectedTab)
-        End If
+        ReadIntoNewTab(view, filePath, True)
         UpdateAllButtons()
     End Sub
+
+    ''' <summary>
+    ''' Reads a file into the view of the tab just added and sets it up as an opened document; a
+    ''' file that cannot be read takes its tab away again.
+    ''' </summary>
+    Private Function ReadIntoNewTab(ByVal view As UDocumentView, ByVal filePath As String, ByVal isTemplate As Boolean) As Boolean
+        Dim newTab As SuperTabItem = TabControlDocuments.SelectedTab
+        If Not view.Open(filePath, isTemplate) Then
+            RemoveDocumentTab(newTab)
+            Return False
+        End If
+        view.OpeningSavedDocument = True
+        view.SetupAfterOpenFromFile()
+        view.OpeningSavedDocument = False
+        Return True
+    End Function
 
     ''' <summary>
     ''' Opens a document in a new tab. A document that is already open is only selected.
@@ -327,14 +337,9 @@ Public Class FormWorkspace
             Dim newTab As SuperTabItem = TabControlDocuments.SelectedTab
             view.FilePath = filePath
             view.FileName = FileUtilities.GetFileNameFromPath(filePath)
-            If view.Open(filePath, False) Then
+            If ReadIntoNewTab(view, filePath, False) Then
                 newTab.Tooltip = filePath
-                view.OpeningSavedDocument = True
-                view.SetupAfterOpenFromFile()
-                view.OpeningSavedDocument = False
                 RecentDocumentUtilities.AddToRecentDocuments(filePath)
-            Else
-                RemoveDocumentTab(newTab)
             End If
         Finally
             Cursor = Cursors.Default
