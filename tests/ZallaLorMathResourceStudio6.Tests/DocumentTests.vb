@@ -2,7 +2,6 @@ Imports System.Drawing.Printing
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
@@ -12,28 +11,8 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' </summary>
 Public Class DocumentTests
 
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
-    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-    End Function
-
-    Private Shared Sub AddActivity(workspace As FormWorkspace, listName As String)
-        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>Calls one of the view's Friend jobs (AddDesignElement, Save, GenerateSet).</summary>
-    Private Shared Function Run(view As UDocumentView, job As String, ParamArray args As Object()) As Object
+    Friend Shared Function Run(view As UDocumentView, job As String, ParamArray args As Object()) As Object
         Return GetType(UDocumentView).GetMethod(job, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(view, args)
     End Function
 
@@ -47,12 +26,12 @@ Public Class DocumentTests
 
     <Fact>
     Public Sub DocumentOpensAgainWithTheSameElementsAndValues()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "core-document.ro6")
         Try
-            AddActivity(workspace, "Quick Facts")
-            AddActivity(workspace, "Basic Division")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Basic Division")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Run(view, "AddDesignElement", "Text Block")
             CType(Elements(view)(2), TextElement).Text = "Name and date"
             view.DocumentData.Properties.MyFooterProperties.StartPage = 2
@@ -67,7 +46,7 @@ Public Class DocumentTests
 
             workspace.OpenDocument(filePath)
             Application.DoEvents()
-            Dim opened As UDocumentView = SelectedView(workspace)
+            Dim opened As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.NotSame(view, opened)
             Assert.Equal(names, Elements(opened).Cast(Of Element)().Select(Function(e) e.ElementName).ToArray())
             For i As Integer = 0 To 1
@@ -86,10 +65,10 @@ Public Class DocumentTests
 
     <Fact>
     Public Sub UndoTakesAnAddedElementAwayAndRedoBringsItBack()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Run(view, "AddDesignElement", "Text Block")
             Assert.Equal(2, Elements(view).Count)
 
@@ -114,10 +93,10 @@ Public Class DocumentTests
         Assert.Equal("PDF", New PrinterSettings().PrinterName)
         Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
         Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Dim facts As ExerciseSet = CType(Elements(view)(0), ExerciseSet)
             ' Wide row spacing spreads the exercises over more than one page.
             facts.Appearance.RowSpacing = 300
@@ -152,10 +131,10 @@ Public Class DocumentTests
     ''' </summary>
     <Fact>
     Public Sub PrintPreviewShowsEveryPage()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Dim facts As ExerciseSet = CType(Elements(view)(0), ExerciseSet)
             facts.Appearance.RowSpacing = 300
             facts.NumberOfExercises = 40
@@ -178,9 +157,9 @@ Public Class DocumentTests
 
     <Fact>
     Public Sub ZoomToPageWidthFitsALandscapePage()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim view As UDocumentView = SelectedView(workspace)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             view.MyPrintDocument.DefaultPageSettings.Landscape = True
             Run(view, "UpdateAfterPagePrinterChange")
             CType(CType(workspace.MainMenuStrip.Items("MenuItemView"), ToolStripMenuItem).DropDownItems("MenuItemZoomPageWidth"), ToolStripMenuItem).PerformClick()
@@ -197,9 +176,9 @@ Public Class DocumentTests
     ''' </summary>
     <Fact>
     Public Sub CutOrDeletedTextBlockComesBackByPasteOrUndo()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim view As UDocumentView = SelectedView(workspace)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Run(view, "AddDesignElement", "Text Block")
             Dim cut As DocObject = CType(Run(view, "CutSelectedObject"), DocObject)
             Run(view, "PasteObject", cut, Enumerations.PastePositionEnumeration.PasteAfter)
@@ -224,10 +203,10 @@ Public Class DocumentTests
     Public Sub PrintDialogSendsTheDocumentToThePrinter()
         Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
         Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             FormWorkspace.AppSettings.MyInfoPops.HidePrintWarning = True
             Dim presser As New Timer With {.Interval = 1000}
             AddHandler presser.Tick, Sub()
@@ -257,13 +236,13 @@ Public Class DocumentTests
     ''' <summary>A set added while a later page is shown lands on that page, and the view stays there.</summary>
     <Fact>
     Public Sub AddedSetOnALaterPageKeepsTheViewOnItsPage()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim view As UDocumentView = SelectedView(workspace)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             While view.DocumentPages.Pages.Count < 3
-                AddActivity(workspace, "Quick Facts")
+                ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
             End While
-            AddActivity(workspace, "Fact Families")
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Fact Families")
             Dim added As Element = Elements(view)(Elements(view).Count - 1)
             Assert.Equal("BasicNumberOperations.FactFamilies", added.ElementName)
             Assert.True(added.Items(0).PageNumber >= 2)
@@ -279,12 +258,12 @@ Public Class DocumentTests
     ''' </summary>
     <Fact>
     Public Sub GenerateAllSetsFromTheMenuAsksFirst()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim shown As New List(Of String)
         Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(shown)
         Try
-            AddActivity(workspace, "Quick Facts")
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Dim before As String() = Solutions(Elements(view)(0))
             CType(CType(workspace.MainMenuStrip.Items("MenuItemHome"), ToolStripMenuItem).DropDownItems("MenuItemGenerateAll"), ToolStripMenuItem).PerformClick()
             Assert.Contains("Yes No", Assert.Single(shown))
@@ -301,9 +280,9 @@ Public Class DocumentTests
     ''' </summary>
     <Fact>
     Public Sub PageSetupKeepsThePrintableArea()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim view As UDocumentView = SelectedView(workspace)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Dim presser As New Timer With {.Interval = 1000}
             AddHandler presser.Tick, Sub()
                                          presser.Stop()

@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
@@ -14,9 +13,7 @@ Public Class ExerciseFamiliesTests
         Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
         activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
         Application.DoEvents()
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-        Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+        Return CType(TimeMeasureGeometryActivityTests.SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
     End Function
 
     ''' <summary>The set as it writes itself into a saved document.</summary>
@@ -92,13 +89,12 @@ Public Class ExerciseFamiliesTests
                                         End Sub
             Dim added As ExerciseSet = AddFromMenu(workspace, listName)
             Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
-            Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             editorFill.Start()
             Assert.True(added.EditItem(added.Items(0)))
             editorFill.Stop()
-            rebuild.Invoke(view, Nothing)
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
             added.Instructions.Text = "Changed."
-            rebuild.Invoke(view, Nothing)
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
             view.Undo()
             Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
         End Using

@@ -1,19 +1,9 @@
 Imports System.Drawing
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports ZallaLor.MathResourceStudio6
 
 ''' <summary>The program's dialogs, opened without ShowDialog and read back as a person sees them.</summary>
 Public Class FormsTests
-
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
 
     Private Shared Function HasInk(picture As Image) As Boolean
         Dim bitmap As Bitmap = CType(picture, Bitmap)
@@ -27,7 +17,7 @@ Public Class FormsTests
 
     <Fact>
     Public Sub TheFooterDialogPreviewsTheFooterText()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
             Using dialog As New FormHeaderFooter
                 dialog.LoadFooter(New FooterProperties, String.Empty, "Document1")
@@ -47,14 +37,9 @@ Public Class FormsTests
     ''' </summary>
     <Fact>
     Public Sub GlobalFontAndColorReachTheActivitysExercisesInstructionsAndAnswerBank()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Quick Facts").PerformClick()
-            Application.DoEvents()
-            Dim tabs As DevComponents.DotNetBar.SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), DevComponents.DotNetBar.SuperTabControl)
-            Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-            Dim activity As DocData.ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), DocData.ExerciseSet)
+            Dim activity As DocData.ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
             Dim bigFont As New Font("DejaVu Sans", 20)
             activity.ApplyFontChange(Enumerations.FontChangeEnumeration.Exercises, bigFont)
             activity.ApplyFontChange(Enumerations.FontChangeEnumeration.Instructions, bigFont)
@@ -72,7 +57,7 @@ Public Class FormsTests
     ''' <summary>The About box shows the program's version (read from the assembly, as saved documents do).</summary>
     <Fact>
     Public Sub TheAboutBoxShowsTheVersion()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
             Using about As New FormAbout
                 about.Show()

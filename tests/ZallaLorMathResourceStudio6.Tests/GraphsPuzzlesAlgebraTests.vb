@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
@@ -11,28 +10,6 @@ Imports ZallaLor.MathResourceStudio6.Enumerations
 Public Class GraphsPuzzlesAlgebraTests
 
 #Region " Through the main window "
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
-    Private Shared Function ActiveView(workspace As FormWorkspace) As UDocumentView
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-    End Function
-
-    Private Shared Function ElementXml(element As Element) As String
-        Dim sw As New StringWriter()
-        Dim writer As New XmlTextWriter(sw)
-        element.WriteElement(writer)
-        writer.Flush()
-        Return sw.ToString()
-    End Function
-
     ''' <summary>
     ''' Chooses the activity in the Activities menu, saves the document the way Save does and opens
     ''' it again in a new tab: the opened activity writes the same exercises.
@@ -54,36 +31,32 @@ Public Class GraphsPuzzlesAlgebraTests
     <InlineData("Sudoku", "Puzzles.Sudoku")>
     <InlineData("Custom Word Problems", "CustomWordProblems.MyWordProblems")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         ' Defaults that draw repeats bring up the modal notice; left unanswered it would hold the run.
         Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(New List(Of String))
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
         Try
-            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-            Application.DoEvents()
-
-            Dim view As UDocumentView = ActiveView(workspace)
-            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Dim added As Element = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
 
             ' SaveDocument is what Save runs once the path is known; called straight, a failure
             ' shows here instead of falling back to the save-as dialog.
-            Dim xml As String = ElementXml(added)
+            Dim xml As String = NumbersActivitiesTests.ElementXml(added)
             view.FilePath = path
             Using stream As FileStream = File.Create(path)
-                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+                Assert.True(CBool(DocumentTests.Run(view, "SaveDocument", stream)))
             End Using
             GetType(UDocumentView).GetProperty("DocumentIsChanged", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(view, False)
             workspace.CloseActiveDocument()
             workspace.OpenDocument(path)
             Application.DoEvents()
 
-            Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
+            Dim opened As Element = TimeMeasureGeometryActivityTests.SelectedView(workspace).DocumentData.Sections(0).DataElements(0)
             Assert.NotSame(added, opened)
             Assert.Equal(added.Items.Count, opened.Items.Count)
-            Assert.Equal(xml, ElementXml(opened))
+            Assert.Equal(xml, NumbersActivitiesTests.ElementXml(opened))
         Finally
             closer.Dispose()
             workspace.Dispose()
@@ -93,15 +66,8 @@ Public Class GraphsPuzzlesAlgebraTests
 #End Region
 
 #Region " Rules "
-    Private Shared Function AddActivity(workspace As FormWorkspace, listName As String) As ExerciseSet
-        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-        Application.DoEvents()
-        Return CType(ActiveView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
-    End Function
-
     Private Shared Function Written(element As Element) As XDocument
-        Return XDocument.Parse(ElementXml(element))
+        Return XDocument.Parse(NumbersActivitiesTests.ElementXml(element))
     End Function
 
     ''' <summary>
@@ -131,9 +97,9 @@ Public Class GraphsPuzzlesAlgebraTests
 
     <Fact>
     Public Sub SudokuIsAFullGridWhoseHiddenCellsHaveOneSolution()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim sudoku As Puzzles.Sudoku = CType(AddActivity(workspace, "Sudoku"), Puzzles.Sudoku)
+            Dim sudoku As Puzzles.Sudoku = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Sudoku"), Puzzles.Sudoku)
             For Each level As GameLevelEnum In {GameLevelEnum.VeryEasy, GameLevelEnum.Hard}
                 sudoku.DifficultyLevel = level
                 sudoku.ExerciseSetGenerate()
@@ -158,9 +124,9 @@ Public Class GraphsPuzzlesAlgebraTests
 
     <Fact>
     Public Sub PlotLinesPointsAreWholeNumberPointsOfTheirLineInsideTheGrid()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim plotLines As Coordinates.PlotLines = CType(AddActivity(workspace, "Plot Lines"), Coordinates.PlotLines)
+            Dim plotLines As Coordinates.PlotLines = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Plot Lines"), Coordinates.PlotLines)
             plotLines.QuadrantPoints = 5
             plotLines.NumberOfPoints = 3
             plotLines.ExerciseSetGenerate()
@@ -225,9 +191,9 @@ Public Class GraphsPuzzlesAlgebraTests
 
     <Fact>
     Public Sub BarGraphValuesFollowTheRangeAndTheChosenPattern()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim bars As MakeABarGraph.BarGraphs = CType(AddActivity(workspace, "Bar Graphs"), MakeABarGraph.BarGraphs)
+            Dim bars As MakeABarGraph.BarGraphs = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Bar Graphs"), MakeABarGraph.BarGraphs)
             bars.RangeLow = 20
             bars.RangeHigh = 60
             For Each pattern As String In {"Ascending", "Descending"}
@@ -255,7 +221,7 @@ Public Class GraphsPuzzlesAlgebraTests
     ''' </summary>
     <Fact>
     Public Sub UntickedNumberProblemKindsAreNotGenerated()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim untick As New Timer With {.Interval = 200}
         AddHandler untick.Tick, Sub()
                                     For Each selector As Algebra.ProblemSelector In Application.OpenForms.OfType(Of Algebra.ProblemSelector)().ToList()
@@ -266,7 +232,7 @@ Public Class GraphsPuzzlesAlgebraTests
                                     Next
                                 End Sub
         Try
-            Dim problems As Algebra.NumberProblems = CType(AddActivity(workspace, "Number Problems"), Algebra.NumberProblems)
+            Dim problems As Algebra.NumberProblems = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Number Problems"), Algebra.NumberProblems)
             untick.Start()
             Assert.True(problems.EditItem(PropertyIdEnumeration.ButtonEditElement1))
             Assert.Equal(problems.NumberOfExercises, problems.ValueSets.Count)

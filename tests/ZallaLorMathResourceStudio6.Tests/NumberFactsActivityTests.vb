@@ -1,6 +1,4 @@
-Imports System.Reflection
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
@@ -9,20 +7,6 @@ Imports ZallaLor.MathResourceStudio6.DocData
 ''' saved and opened again.
 ''' </summary>
 Public Class NumberFactsActivityTests
-
-    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-    End Function
-
-    ''' <summary>The Sections part of the document as the view saves it: everything the exercises are.</summary>
-    Private Shared Function SavedSections(view As UDocumentView, filePath As String) As String
-        Using stream As FileStream = File.Create(filePath)
-            Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
-        End Using
-        Dim text As String = File.ReadAllText(filePath)
-        Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
-    End Function
 
     ''' <summary>
     ''' The activity's menu entry puts its exercises on the page; the saved document opens with the
@@ -52,22 +36,18 @@ Public Class NumberFactsActivityTests
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "act8-" & elementName & ".mrd")
         Try
-            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-            Application.DoEvents()
-
-            Dim view As UDocumentView = SelectedView(workspace)
-            Dim added As ExerciseSet = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
-            Dim saved As String = SavedSections(view, filePath)
+            Dim saved As String = TimeMeasureGeometryActivityTests.SavedSections(view, filePath)
 
             workspace.OpenDocument(filePath)
             Application.DoEvents()
-            Dim opened As UDocumentView = SelectedView(workspace)
+            Dim opened As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.NotSame(view, opened)
             Assert.Equal(added.Items.Count, opened.DocumentData.Sections(0).DataElements(0).Items.Count)
-            Assert.Equal(saved, SavedSections(opened, filePath))
+            Assert.Equal(saved, TimeMeasureGeometryActivityTests.SavedSections(opened, filePath))
         Finally
             workspace.Dispose()
             File.Delete(filePath)

@@ -1,6 +1,4 @@
-Imports System.Reflection
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
@@ -20,21 +18,7 @@ Public Class NumbersActivitiesTests
     End Sub
 
 #Region " Through the main window "
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
-    Private Shared Function ActiveView(workspace As FormWorkspace) As UDocumentView
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-    End Function
-
-    Private Shared Function ElementXml(element As Element) As String
+    Friend Shared Function ElementXml(element As Element) As String
         Dim sw As New StringWriter()
         Dim writer As New XmlTextWriter(sw)
         element.WriteElement(writer)
@@ -68,26 +52,22 @@ Public Class NumbersActivitiesTests
     <InlineData("Number Lines - Fractions", "NumberLines.NumberLinesFractions")>
     <InlineData("Mean Median Mode Range", "MeanMedianMode")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), elementName & ".mrd")
         Try
-            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-            Application.DoEvents()
-
-            Dim view As UDocumentView = ActiveView(workspace)
-            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Dim added As Element = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
 
             ' Written as Save writes it (Save itself falls back to the Save As dialog on failure).
             Using stream As FileStream = File.Create(path)
-                Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+                Assert.True(CBool(DocumentTests.Run(view, "SaveDocument", stream)))
             End Using
             workspace.OpenDocument(path)
             Application.DoEvents()
 
-            Dim opened As Element = ActiveView(workspace).DocumentData.Sections(0).DataElements(0)
+            Dim opened As Element = TimeMeasureGeometryActivityTests.SelectedView(workspace).DocumentData.Sections(0).DataElements(0)
             Assert.NotSame(added, opened)
             Assert.Equal(added.Items.Count, opened.Items.Count)
             Assert.Equal(ElementXml(added), ElementXml(opened))

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
@@ -18,17 +17,10 @@ Public Class TimeMeasureGeometryActivityTests
     ''' <summary>The Sections part of the document as the view saves it.</summary>
     Friend Shared Function SavedSections(view As UDocumentView, filePath As String) As String
         Using stream As FileStream = File.Create(filePath)
-            Assert.True(CBool(GetType(UDocumentView).GetMethod("SaveDocument", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {stream})))
+            Assert.True(CBool(DocumentTests.Run(view, "SaveDocument", stream)))
         End Using
         Dim text As String = File.ReadAllText(filePath)
         Return text.Substring(text.IndexOf("<Sections"), text.IndexOf("</Sections>") - text.IndexOf("<Sections"))
-    End Function
-
-    Friend Shared Function AddActivity(workspace As FormWorkspace, listName As String) As ExerciseSet
-        Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-        activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
-        Application.DoEvents()
-        Return CType(SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
     End Function
 
     ''' <summary>
@@ -68,7 +60,7 @@ Public Class TimeMeasureGeometryActivityTests
         Dim closer As Timer = CloseMessageBoxes(New List(Of String))
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "act11-" & elementName & ".mrd")
         Try
-            Dim added As ExerciseSet = AddActivity(workspace, listName)
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Dim view As UDocumentView = SelectedView(workspace)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
@@ -106,12 +98,12 @@ Public Class TimeMeasureGeometryActivityTests
                                     End Sub
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "money-edit-" & afterUndo & ".mrd")
         Try
-            Dim added As ExerciseSet = AddActivity(workspace, "Money in Words")
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Money in Words")
             Dim view As UDocumentView = SelectedView(workspace)
             If afterUndo Then
                 ' Changed instructions put the document on the undo stack.
                 added.Instructions.Text = "Write the amounts in words."
-                GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)
+                DocumentTests.Run(view, "RefreshActiveElementAndBuild")
                 view.Undo()
                 added = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
             Else
@@ -150,7 +142,7 @@ Public Class TimeMeasureGeometryActivityTests
                                     Next
                                 End Sub
         Try
-            Dim added As TimeConversions = CType(AddActivity(workspace, "Time Conversions"), TimeConversions)
+            Dim added As TimeConversions = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Time Conversions"), TimeConversions)
             choose.Start()
             Assert.True(added.EditElement1())
             Assert.Equal({"Days to Weeks"}, added.TimeConversionUnits.Cast(Of TimeConversionUnit)().Select(Function(u) u.Name).ToArray())

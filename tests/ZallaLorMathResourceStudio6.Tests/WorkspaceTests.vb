@@ -1,35 +1,14 @@
-Imports System.Reflection
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
 Public Class WorkspaceTests
 
-    ''' <summary>
-    ''' Shows My.Forms.FormWorkspace, the instance that My.Application makes the main form and that
-    ''' the other files call.
-    ''' </summary>
-    Private Shared Function StartWorkspace() As FormWorkspace
-        Dim myProject As Type = GetType(FormWorkspace).Assembly.GetType("ZallaLor.MathResourceStudio6.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim workspace As FormWorkspace = CType(forms.GetType().GetProperty("FormWorkspace").GetValue(forms), FormWorkspace)
-        workspace.Show()
-        Application.DoEvents()
-        Return workspace
-    End Function
-
     <Fact>
     Public Sub ChoosingAnActivityFromTheListPutsItOnThePage()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
-            activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Advanced Addition").PerformClick()
-            Application.DoEvents()
-
-            Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-            Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-            Dim added As Element = view.DocumentData.Sections(0).DataElements(0)
+            Dim added As Element = ExerciseFamiliesTests.AddFromMenu(workspace, "Advanced Addition")
             Assert.Equal("AdvancedAddition", added.ElementName)
             Assert.True(added.Items.Count > 0)
             ' With no licence the activity is not active in the edition: it prints obscured.
@@ -46,17 +25,17 @@ Public Class WorkspaceTests
     <Fact>
     Public Sub FileNamedOnTheCommandLineOpensWhenTheWindowShows()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), "command-line.mrd")
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Try
-            CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Quick Facts").PerformClick()
-            Dim view As UDocumentView = SelectedView(workspace)
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             view.FilePath = filePath
-            Assert.True(CBool(GetType(UDocumentView).GetMethod("Save", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, Nothing)))
+            Assert.True(CBool(DocumentTests.Run(view, "Save")))
             workspace.Dispose()
 
             MyGlobalVariables.OpenWithFilePath = filePath
-            workspace = StartWorkspace()
-            Dim opened As UDocumentView = SelectedView(workspace)
+            workspace = NumberFactsRuleTests.StartWorkspace()
+            Dim opened As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.Equal(filePath, opened.FilePath)
             Assert.Equal("QuickFacts", opened.DocumentData.Sections(0).DataElements(0).ElementName)
         Finally
@@ -73,7 +52,7 @@ Public Class WorkspaceTests
     ''' </summary>
     <Fact>
     Public Sub NewFromTemplateStartsAnUntitledDocumentThatSaveAsksANameFor()
-        Dim workspace As FormWorkspace = StartWorkspace()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim templatePath As String = Path.Combine(Path.GetTempPath(), "Division Sheet.mrd")
         FormWorkspace.AppSettings.MyDefaultFolders.Templates = Path.GetTempPath()
         Dim shown As New List(Of String)
@@ -94,14 +73,14 @@ Public Class WorkspaceTests
                                   End Sub
         answerer.Start()
         Try
-            CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Basic Division").PerformClick()
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Basic Division")
             Dim fileMenu As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemFile"), ToolStripMenuItem)
             fileMenu.DropDownItems("MenuItemSaveAsTemplate").PerformClick()
             Dim template As Byte() = File.ReadAllBytes(templatePath)
 
             fileMenu.DropDownItems("MenuItemNewFromTemplate").PerformClick()
             Application.DoEvents()
-            Dim opened As UDocumentView = SelectedView(workspace)
+            Dim opened As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
             Assert.Equal("Document2", opened.FileName)
             Assert.Equal("BasicDivision", opened.DocumentData.Sections(0).DataElements(0).ElementName)
 
@@ -115,10 +94,5 @@ Public Class WorkspaceTests
             File.Delete(templatePath)
         End Try
     End Sub
-
-    Private Shared Function SelectedView(workspace As FormWorkspace) As UDocumentView
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Return CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-    End Function
 
 End Class
