@@ -24,6 +24,17 @@ Public Class DocumentTests
         Return element.Items.Cast(Of Items.Exercise)().Select(Function(exercise) exercise.AcquireFormattedSolution()).ToArray()
     End Function
 
+    ''' <summary>The PDFs the printer writes besides the earlier ones, waited for (30 s at the most) until there are as many as expected.</summary>
+    Private Shared Function PrintedFiles(pdfFolder As String, earlier As HashSet(Of String), expected As Integer) As String()
+        Dim printed As String() = {}
+        For wait As Integer = 1 To 60
+            printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
+            If printed.Length = expected Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Return printed
+    End Function
+
     <Fact>
     Public Sub DocumentOpensAgainWithTheSameElementsAndValues()
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
@@ -107,12 +118,7 @@ Public Class DocumentTests
 
             view.QuickPrint()
 
-            Dim printed As String() = {}
-            For wait As Integer = 1 To 60
-                printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
-                If printed.Length = 2 Then Exit For
-                Threading.Thread.Sleep(500)
-            Next
+            Dim printed As String() = PrintedFiles(pdfFolder, earlier, 2)
             Assert.Equal(2, printed.Length)
             For Each pdf As String In printed
                 Threading.Thread.Sleep(500)
@@ -216,12 +222,7 @@ Public Class DocumentTests
             presser.Start()
             view.Print()
 
-            Dim printed As String() = {}
-            For wait As Integer = 1 To 60
-                printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
-                If printed.Length = 1 Then Exit For
-                Threading.Thread.Sleep(500)
-            Next
+            Dim printed As String() = PrintedFiles(pdfFolder, earlier, 1)
             Assert.Equal(1, printed.Length)
             Threading.Thread.Sleep(500)
             Assert.Equal(1, Regex.Matches(File.ReadAllText(printed(0), Text.Encoding.GetEncoding(28591)), "/Type\s*/Page[^s]").Count)

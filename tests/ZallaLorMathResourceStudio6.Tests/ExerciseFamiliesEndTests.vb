@@ -27,11 +27,11 @@ Public Class ExerciseFamiliesEndTests
             Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
-            Dim saved As String = ExerciseFamiliesTests.Written(added)
+            Dim saved As String = NumbersActivitiesTests.ElementXml(added)
 
             Dim opened As ExerciseSet = ExerciseFamiliesTests.ReadBack(added, saved)
             Assert.Equal(added.Items.Count, opened.Items.Count)
-            Assert.Equal(saved, ExerciseFamiliesTests.Written(opened))
+            Assert.Equal(saved, NumbersActivitiesTests.ElementXml(opened))
         Finally
             workspace.Dispose()
         End Try
@@ -49,7 +49,7 @@ Public Class ExerciseFamiliesEndTests
         Try
             Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Dim document As New XmlDocument()
-            document.LoadXml(ExerciseFamiliesTests.Written(added))
+            document.LoadXml(NumbersActivitiesTests.ElementXml(added))
             Dim valueSets As XmlNodeList = document.SelectNodes("//*[local-name()='valueSet']")
             Assert.Equal(added.Items.Count, valueSets.Count)
             For Each valueSet As XmlNode In valueSets
@@ -262,15 +262,15 @@ Public Class ExerciseFamiliesEndTests
             Dim added As Money.CountingMoney = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Counting Money"), Money.CountingMoney)
             Assert.True(added.Items.Count > 0)
             Dim document As New XmlDocument()
-            document.LoadXml(ExerciseFamiliesTests.Written(added))
+            document.LoadXml(NumbersActivitiesTests.ElementXml(added))
             For Each valueSet As XmlNode In document.SelectNodes("//*[local-name()='valueSet']")
                 Dim values As List(Of Decimal) = valueSet.SelectNodes(".//*[local-name()='Value']").Cast(Of XmlNode)().Select(Function(v) CDec(v.InnerText)).ToList()
                 Assert.InRange(values.Count, added.MinUnits, added.MaxUnits)
                 Assert.DoesNotContain(1D, values)
                 Assert.Equal("$" & values.Sum().ToString("N2"), valueSet.Attributes("solution").Value)
             Next
-            Dim saved As String = ExerciseFamiliesTests.Written(added)
-            Assert.Equal(saved, ExerciseFamiliesTests.Written(ExerciseFamiliesTests.ReadBack(added, saved)))
+            Dim saved As String = NumbersActivitiesTests.ElementXml(added)
+            Assert.Equal(saved, NumbersActivitiesTests.ElementXml(ExerciseFamiliesTests.ReadBack(added, saved)))
         Finally
             FormWorkspace.AppSettings.MyFilePaths.CurrentCurrencyCollectionFilePath = previous
             workspace.Dispose()

@@ -16,16 +16,6 @@ Public Class ExerciseFamiliesTests
         Return CType(TimeMeasureGeometryActivityTests.SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
     End Function
 
-    ''' <summary>The set as it writes itself into a saved document.</summary>
-    Friend Shared Function Written(element As ExerciseSet) As String
-        Using text As New StringWriter()
-            Using writer As New XmlTextWriter(text)
-                element.WriteElement(writer)
-            End Using
-            Return text.ToString()
-        End Using
-    End Function
-
     ''' <summary>A new set of the saved class, as opening a document makes it, read from what the set wrote.</summary>
     Friend Shared Function ReadBack(element As ExerciseSet, xml As String) As ExerciseSet
         Dim opened As ExerciseSet = CType(Activator.CreateInstance(element.GetType()), ExerciseSet)
@@ -65,11 +55,11 @@ Public Class ExerciseFamiliesTests
             Dim added As ExerciseSet = AddFromMenu(workspace, listName)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
-            Dim saved As String = Written(added)
+            Dim saved As String = NumbersActivitiesTests.ElementXml(added)
 
             Dim opened As ExerciseSet = ReadBack(added, saved)
             Assert.Equal(added.Items.Count, opened.Items.Count)
-            Assert.Equal(saved, Written(opened))
+            Assert.Equal(saved, NumbersActivitiesTests.ElementXml(opened))
         Finally
             workspace.Dispose()
         End Try
