@@ -11,7 +11,7 @@ Public Class ComponentsTests
     ''' <summary>
     ''' Runs body with the current culture set to cultureName and puts the old one back.
     ''' </summary>
-    Private Shared Sub WithCulture(cultureName As String, body As Action)
+    Friend Shared Sub WithCulture(cultureName As String, body As Action)
         Dim previous As CultureInfo = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo(cultureName)
         Try

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Threading
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.MyCollections
@@ -8,19 +7,9 @@ Imports MathUtilities = ZallaLor.MathResourceStudio6.MyMath.Utilities
 
 Public Class MyMathTests
 
-    Private Shared Sub WithCulture(cultureName As String, body As Action)
-        Dim previous As CultureInfo = Thread.CurrentThread.CurrentCulture
-        Thread.CurrentThread.CurrentCulture = New CultureInfo(cultureName)
-        Try
-            body()
-        Finally
-            Thread.CurrentThread.CurrentCulture = previous
-        End Try
-    End Sub
-
     <Fact>
     Public Sub PrimeNumberSolutionListsThePrimeFactors()
-        WithCulture("en-US",
+        ComponentsTests.WithCulture("en-US",
             Sub()
                 Dim valueSet As New PrimeNumbersValueSet With {.NumericValue = 12}
                 valueSet.CalculateSolution()
@@ -33,7 +22,7 @@ Public Class MyMathTests
 
     <Fact>
     Public Sub AdvancedAdditionDrawsEachAddendInItsRangeAndAddsThem()
-        WithCulture("en-US",
+        ComponentsTests.WithCulture("en-US",
             Sub()
                 Dim activity As New AdvancedAddition With {.NumberOfExercises = 12, .Decimals = "2"}
                 activity.Addend1.RangeLow = 10
@@ -61,7 +50,7 @@ Public Class MyMathTests
 
     <Fact>
     Public Sub FactorsLeaveOutOneAndTheNumberWhenAsked()
-        WithCulture("en-US",
+        ComponentsTests.WithCulture("en-US",
             Sub()
                 Dim valueSet As New FactorsValueSet With {.NumericValue = 12, .IncludeOneAndNumber = True}
                 valueSet.CalculateSolution()
@@ -133,7 +122,7 @@ Public Class MyMathTests
 
     <Fact>
     Public Sub NumbersFormatInTheCurrentCulture()
-        WithCulture("de-DE",
+        ComponentsTests.WithCulture("de-DE",
             Sub()
                 Dim number As New Number With {.ModifiedValue = 123450, .DecimalPlaces = 2, .DecimalPadding = True}
                 number.SetDecimalFormatting()
@@ -146,7 +135,7 @@ Public Class MyMathTests
                 Assert.Equal(",37", MathUtilities.GetDecimalValue(37, 2))
                 Assert.Equal("0,50", MathUtilities.FormatNumber(0.5D, 2, True))
             End Sub)
-        WithCulture("en-US",
+        ComponentsTests.WithCulture("en-US",
             Sub()
                 Dim number As New Number With {.ModifiedValue = 250, .DecimalPlaces = 2, .Currency = True}
                 number.SetDecimalFormatting()
@@ -161,7 +150,7 @@ Public Class MyMathTests
         Dim grouping As Boolean = settings.DigitGrouping
         Dim division As Integer = settings.HorizontalDivisionFormat
         Try
-            WithCulture("de-DE",
+            ComponentsTests.WithCulture("de-DE",
                 Sub()
                     settings.DigitGrouping = True
                     Assert.Equal("1.234,5", MathUtilities.NumberToCurrentCultureFormat(1234.5D))
@@ -178,7 +167,7 @@ Public Class MyMathTests
 
     <Fact>
     Public Sub SavedNumbersReadTheSameInEveryCulture()
-        WithCulture("de-DE",
+        ComponentsTests.WithCulture("de-DE",
             Sub()
                 Assert.Equal(-1234, MathUtilities.IntegerStringToInvariantInteger("-1234"))
                 Assert.Equal(-1234, "-1234".IntegerStringToInvariantInteger())
