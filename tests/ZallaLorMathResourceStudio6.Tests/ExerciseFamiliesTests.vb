@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports DevComponents.DotNetBar
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
@@ -14,19 +13,7 @@ Public Class ExerciseFamiliesTests
         Dim activities As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem)
         activities.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = listName).PerformClick()
         Application.DoEvents()
-        Dim tabs As SuperTabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), SuperTabControl)
-        Dim view As UDocumentView = CType(tabs.SelectedTab.AttachedControl.Controls(0), UDocumentView)
-        Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
-    End Function
-
-    ''' <summary>The set as it writes itself into a saved document.</summary>
-    Friend Shared Function Written(element As ExerciseSet) As String
-        Using text As New StringWriter()
-            Using writer As New XmlTextWriter(text)
-                element.WriteElement(writer)
-            End Using
-            Return text.ToString()
-        End Using
+        Return CType(TimeMeasureGeometryActivityTests.SelectedView(workspace).DocumentData.Sections(0).DataElements(0), ExerciseSet)
     End Function
 
     ''' <summary>A new set of the saved class, as opening a document makes it, read from what the set wrote.</summary>
@@ -68,11 +55,11 @@ Public Class ExerciseFamiliesTests
             Dim added As ExerciseSet = AddFromMenu(workspace, listName)
             Assert.Equal(elementName, added.ElementName)
             Assert.True(added.Items.Count > 0)
-            Dim saved As String = Written(added)
+            Dim saved As String = NumbersActivitiesTests.ElementXml(added)
 
             Dim opened As ExerciseSet = ReadBack(added, saved)
             Assert.Equal(added.Items.Count, opened.Items.Count)
-            Assert.Equal(saved, Written(opened))
+            Assert.Equal(saved, NumbersActivitiesTests.ElementXml(opened))
         Finally
             workspace.Dispose()
         End Try
@@ -92,13 +79,12 @@ Public Class ExerciseFamiliesTests
                                         End Sub
             Dim added As ExerciseSet = AddFromMenu(workspace, listName)
             Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
-            Dim rebuild As Reflection.MethodInfo = GetType(UDocumentView).GetMethod("RefreshActiveElementAndBuild", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             editorFill.Start()
             Assert.True(added.EditItem(added.Items(0)))
             editorFill.Stop()
-            rebuild.Invoke(view, Nothing)
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
             added.Instructions.Text = "Changed."
-            rebuild.Invoke(view, Nothing)
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
             view.Undo()
             Return CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
         End Using
