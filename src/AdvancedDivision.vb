@@ -333,7 +333,7 @@ Public Class AdvancedDivision
     Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
         If item IsNot Nothing Then
             If item.ItemType = Enumerations.ItemTypeEnumeration.Exercise Then
-                Dim ad As AdvancedDivisionExercise = TryCast(item, AdvancedDivisionExercise)
+                Dim ad As AdvancedOperationsExercise = TryCast(item, AdvancedOperationsExercise)
                 If ad IsNot Nothing Then
                     If ad.Edit() Then
                         Me.AnswerBank.ChangeAnswerBank(ad.ExerciseIndex, ad.NumberGroup.Solution.FormattedValue)

@@ -18,6 +18,9 @@ Public Class AdvancedDivisionNoRemainders
 
 #Region "Methods"
 
+    ''' <summary>
+    ''' Advanced Division's loop less its answer rounding: these quotients are whole.
+    ''' </summary>
     Public Overrides Sub CreateExercises()
         Me.Items.Clear()
         For i As Integer = 0 To NumberSet.Groups.Count - 1
@@ -27,17 +30,6 @@ Public Class AdvancedDivisionNoRemainders
             Me.Items.Add(ex)
         Next
     End Sub
-
-    Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = Enumerations.ItemTypeEnumeration.Exercise Then
-            Dim ad As AdvancedDivisionNoRemaindersExercise = TryCast(item, AdvancedDivisionNoRemaindersExercise)
-            If ad IsNot Nothing AndAlso ad.Edit() Then
-                Me.AnswerBank.ChangeAnswerBank(ad.ExerciseIndex, ad.NumberGroup.Solution.FormattedValue)
-                Return True
-            End If
-        End If
-        Return False
-    End Function
 
 #End Region
 

@@ -126,13 +126,13 @@ Public Class AdvancedMultiplication
 
         ' *** Declare Variables
         Dim i As Integer
-        Dim exercise As AdvancedMultiplicationExercise
+        Dim exercise As AdvancedOperationsExercise
 
         ' *** Add Exercises / Iterate Groups
         For i = 0 To NumberSet.Groups.Count - 1
 
             ' *** Create New Item Sub Type
-            exercise = New AdvancedMultiplicationExercise(NumberSet.Groups.Item(i))
+            exercise = CreateExercise(NumberSet.Groups.Item(i))
 
             ' *** Calculate Solution
             exercise.CalculateSolution()
@@ -146,6 +146,13 @@ Public Class AdvancedMultiplication
         Next
 
     End Sub
+
+    ''' <summary>
+    ''' The exercise that shows one group; an activity with an exercise of its own overrides it.
+    ''' </summary>
+    Protected Overridable Function CreateExercise(ByVal numberGroup As NumberGroup) As AdvancedOperationsExercise
+        Return New AdvancedMultiplicationExercise(numberGroup)
+    End Function
 
 #End Region
 
@@ -427,13 +434,13 @@ Public Class AdvancedMultiplication
         ' *** Verify Item Type
         If item.ItemType = Enumerations.ItemTypeEnumeration.Exercise Then
 
-            ' *** Try To Cast Item to AdvancedMultiplicationExercise
-            Dim exercise As AdvancedMultiplicationExercise = TryCast(item, AdvancedMultiplicationExercise)
+            ' *** Try To Cast Item to AdvancedOperationsExercise
+            Dim exercise As AdvancedOperationsExercise = TryCast(item, AdvancedOperationsExercise)
 
-            ' *** Verify exercise is AdvancedMultiplicationExercise And...
+            ' *** Verify exercise is AdvancedOperationsExercise And...
             If exercise IsNot Nothing Then
 
-                ' *** ...Call Edit Item on AdvancedMultiplicationExercise
+                ' *** ...Call Edit Item on the exercise
                 If exercise.Edit = True Then
 
                     ' *** Modify Answer Bank

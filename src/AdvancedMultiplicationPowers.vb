@@ -40,25 +40,8 @@ Public Class AdvancedMultiplicationPowers
         Next
     End Sub
 
-    Public Overrides Sub CreateExercises()
-        Me.Items.Clear()
-        For i As Integer = 0 To NumberSet.Groups.Count - 1
-            Dim ex As New AdvancedMultiplicationPowersExercise(NumberSet.Groups(i))
-            ex.CalculateSolution()
-            ex.ExerciseIndex = i
-            Me.Items.Add(ex)
-        Next
-    End Sub
-
-    Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
-        If item IsNot Nothing AndAlso item.ItemType = Enumerations.ItemTypeEnumeration.Exercise Then
-            Dim ex As AdvancedMultiplicationPowersExercise = TryCast(item, AdvancedMultiplicationPowersExercise)
-            If ex IsNot Nothing AndAlso ex.Edit() Then
-                Me.AnswerBank.ChangeAnswerBank(ex.ExerciseIndex, ex.NumberGroup.Solution.FormattedValue)
-                Return True
-            End If
-        End If
-        Return False
+    Protected Overrides Function CreateExercise(ByVal numberGroup As MyMath.NumberGroup) As AdvancedOperationsExercise
+        Return New AdvancedMultiplicationPowersExercise(numberGroup)
     End Function
 
 #End Region
