@@ -9,7 +9,7 @@ Namespace ConsumerMath
     ''' quarterly or monthly.
     ''' </summary>
     Public Class CompoundInterest
-        Inherits ValueSetExerciseSet(Of CompoundInterestValueSet, CompoundInterestExercise)
+        Inherits WordProblemExerciseSet(Of CompoundInterestValueSet, CompoundInterestExercise)
 
         ''' <summary>
         ''' The templates with the value set's SolveFor each asks for (0 interest, 4 balance).
@@ -75,9 +75,6 @@ Namespace ConsumerMath
         Public Sub New()
             ElementName = "ConsumerMath.CompoundInterest"
             Name = "Compound Interest"
-            Instructions.Text = "Solve each problem."
-            HasAnswerBank = True
-            NumberOfExercises = 5
         End Sub
 
         ''' <summary>
@@ -102,25 +99,6 @@ Namespace ConsumerMath
                 valueSet.Time = MyRandom.Next(minTime, Me.MaxTime + 1)
                 valueSet.CreateQuestion()
                 Me.ValueSets.Add(valueSet)
-            Next
-        End Sub
-
-        Protected Overrides Function CreateExercise(ByVal valueSet As CompoundInterestValueSet) As CompoundInterestExercise
-            Return New CompoundInterestExercise(valueSet)
-        End Function
-
-        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As CompoundInterestExercise)
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-        End Sub
-
-        ''' <summary>
-        ''' Each problem's text wraps to the width of its column.
-        ''' </summary>
-        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
-            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
-            For Each exercise As CompoundInterestExercise In Items
-                exercise.ReCalculateDimensions(itemColumnWidth)
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
 

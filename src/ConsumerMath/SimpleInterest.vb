@@ -8,7 +8,7 @@ Namespace ConsumerMath
     ''' principal, the time or the rate, from whole-number rates and years.
     ''' </summary>
     Public Class SimpleInterest
-        Inherits ValueSetExerciseSet(Of SimpleInterestValueSet, SimpleInterestExercise)
+        Inherits WordProblemExerciseSet(Of SimpleInterestValueSet, SimpleInterestExercise)
 
         ''' <summary>
         ''' One template per unknown, indexed by the value set's SolveFor (0 interest, 1 principal,
@@ -65,9 +65,6 @@ Namespace ConsumerMath
         Public Sub New()
             ElementName = "ConsumerMath.SimpleInterest"
             Name = "Simple Interest"
-            Instructions.Text = "Solve each problem."
-            HasAnswerBank = True
-            NumberOfExercises = 5
         End Sub
 
         ''' <summary>
@@ -91,25 +88,6 @@ Namespace ConsumerMath
                 valueSet.Time = MyRandom.Next(minTime, Me.MaxTime + 1)
                 valueSet.CreateQuestion()
                 Me.ValueSets.Add(valueSet)
-            Next
-        End Sub
-
-        Protected Overrides Function CreateExercise(ByVal valueSet As SimpleInterestValueSet) As SimpleInterestExercise
-            Return New SimpleInterestExercise(valueSet)
-        End Function
-
-        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As SimpleInterestExercise)
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-        End Sub
-
-        ''' <summary>
-        ''' Each problem's text wraps to the width of its column.
-        ''' </summary>
-        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
-            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
-            For Each exercise As SimpleInterestExercise In Items
-                exercise.ReCalculateDimensions(itemColumnWidth)
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
 

@@ -8,7 +8,7 @@ Namespace ConsumerMath
     ''' rate, the hours worked, the deduction rate or the amount deducted.
     ''' </summary>
     Public Class Wages
-        Inherits ValueSetExerciseSet(Of WagesValueSet, WagesExercise)
+        Inherits WordProblemExerciseSet(Of WagesValueSet, WagesExercise)
 
         ''' <summary>
         ''' One template per unknown, indexed by the value set's SolveFor (0 gross pay, 1 net pay,
@@ -61,9 +61,6 @@ Namespace ConsumerMath
         Public Sub New()
             ElementName = "ConsumerMath.Wages"
             Name = "Wages"
-            Instructions.Text = "Solve each problem."
-            HasAnswerBank = True
-            NumberOfExercises = 5
         End Sub
 
         ''' <summary>
@@ -93,25 +90,6 @@ Namespace ConsumerMath
                 valueSet.NameFemale1 = femaleNames(MyRandom.Next(femaleNames.Count)).Name
                 valueSet.CreateQuestion()
                 Me.ValueSets.Add(valueSet)
-            Next
-        End Sub
-
-        Protected Overrides Function CreateExercise(ByVal valueSet As WagesValueSet) As WagesExercise
-            Return New WagesExercise(valueSet)
-        End Function
-
-        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As WagesExercise)
-            exercise.RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-        End Sub
-
-        ''' <summary>
-        ''' Each problem's text wraps to the width of its column.
-        ''' </summary>
-        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
-            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
-            For Each exercise As WagesExercise In Items
-                exercise.ReCalculateDimensions(itemColumnWidth)
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
             Next
         End Sub
 

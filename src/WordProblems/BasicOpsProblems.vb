@@ -14,7 +14,7 @@ Namespace WordProblems
     ''' have in common are called late bound.
     ''' </summary>
     Public MustInherit Class BasicOpsProblems(Of TValueSet As {Class, ICloneable, IWriteRead, New}, TExercise As Exercise)
-        Inherits ValueSetExerciseSet(Of TValueSet, TExercise)
+        Inherits WordProblemExerciseSet(Of TValueSet, TExercise)
 
 #Region " Member Variables "
 
@@ -52,9 +52,6 @@ Namespace WordProblems
                           ByVal getDefaultTemplates As Func(Of TCollection(Of BasicOpsProblemTemplate)), ByVal getSafetyProblemTemplate As Func(Of BasicOpsProblemTemplate))
             Me.ElementName = elementName
             Me.Name = name
-            Instructions.Text = "Solve each problem."
-            HasAnswerBank = True
-            NumberOfExercises = 5
             _firstName = firstName
             _secondName = secondName
             _lowestValue = lowestValue
@@ -152,25 +149,6 @@ Namespace WordProblems
             Dim second As Integer = (first + 1 + MyRandom.Next(count - 1)) Mod count
             Return {first, second}
         End Function
-
-        Protected Overrides Function CreateExercise(ByVal valueSet As TValueSet) As TExercise
-            Return CType(Activator.CreateInstance(GetType(TExercise), valueSet), TExercise)
-        End Function
-
-        Protected Overrides Sub RefreshExerciseFormat(ByVal exercise As TExercise)
-            CObj(exercise).RefreshStructureFormat(Appearance.MyFont, Appearance.MyColor, Appearance.MyKeyColor)
-        End Sub
-
-        ''' <summary>
-        ''' Each problem's text wraps to the width of its column.
-        ''' </summary>
-        Public Overrides Sub AdjustQuestionsToFitColumnWidth(ByVal columnWidth As Integer, ByVal numberOfItemColumns As Integer)
-            Dim itemColumnWidth As Integer = If(numberOfItemColumns > 1, columnWidth - 8, columnWidth)
-            For Each exercise As TExercise In Items
-                exercise.ReCalculateDimensions(itemColumnWidth)
-                exercise.SetAnswerLineOptions(Appearance.AnswerLines)
-            Next
-        End Sub
 
 #End Region
 
