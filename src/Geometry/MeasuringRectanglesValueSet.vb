@@ -8,7 +8,7 @@ Namespace Geometry
     ''' the two result switches are saved; the rest is worked out from them.
     ''' </summary>
     Public Class MeasuringRectanglesValueSet
-        Implements ICloneable, IWriteRead
+        Inherits GeneralValueSet
 
         ''' <summary>
         ''' The width in inches.
@@ -69,27 +69,16 @@ Namespace Geometry
             Return result
         End Function
 
-        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
-            writer.WriteStartElement("ValueSet")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
         ''' <summary>
-        ''' The iterator must be on the ValueSet element; the measures are worked out again.
+        ''' The measures are worked out again from what is read.
         ''' </summary>
-        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
+        Public Overrides Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator)
             If iterator IsNot Nothing Then
-                XmlUtilities.ReadProperties(iterator, Me, "General")
+                MyBase.ReadXml(iterator)
                 SetDimensions()
                 CalculatePerimeterArea()
             End If
         End Sub
-
-        Public Function Clone() As Object Implements System.ICloneable.Clone
-            Return MemberwiseClone()
-        End Function
 
     End Class
 End Namespace

@@ -6,7 +6,7 @@ Namespace Geometry.Pythagorean
     ''' as properties under the "General" group.
     ''' </summary>
     Public Class PythagoreanTheoremValueSet
-        Implements ICloneable, IWriteRead
+        Inherits GeneralValueSet
 
         ''' <summary>
         ''' Where the right angle stands: bottom left (RightTriangle) or bottom right.
@@ -54,26 +54,6 @@ Namespace Geometry.Pythagorean
                 Return CDec(Math.Sqrt(CDbl(Base) * Base + CDbl(Height) * Height))
             End Get
         End Property
-
-        Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
-            writer.WriteStartElement("ValueSet")
-            writer = XmlUtilities.WriteProperties(writer, Me, "General")
-            writer.WriteEndElement()
-            Return writer
-        End Function
-
-        ''' <summary>
-        ''' The iterator must be on the ValueSet element.
-        ''' </summary>
-        Public Sub ReadXml(ByVal iterator As XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
-            If iterator IsNot Nothing Then
-                XmlUtilities.ReadProperties(iterator, Me, "General")
-            End If
-        End Sub
-
-        Public Function Clone() As Object Implements System.ICloneable.Clone
-            Return MemberwiseClone()
-        End Function
 
     End Class
 End Namespace
