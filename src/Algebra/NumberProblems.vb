@@ -146,7 +146,7 @@ Public Class NumberProblems
 
     ''' <summary>The General properties, then whether each form is on.</summary>
     Protected Overrides Function WriteOwnOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
-        writer = XmlUtilities.WriteProperties(writer, Me, "General")
+        writer = MyBase.WriteOwnOptions(writer)
         writer.WriteStartElement("Problems", "http://www.zallalor.com")
         For Each problem As NumberProblem In Problems
             writer.WriteStartElement("problem")
@@ -159,7 +159,7 @@ Public Class NumberProblems
 
     ''' <summary>The forms are read back in order; each saved flag turns its form on or off.</summary>
     Protected Overrides Sub ReadOwnOptions(ByVal iterator As XPathNodeIterator)
-        XmlUtilities.ReadProperties(iterator, Me, "General")
+        MyBase.ReadOwnOptions(iterator)
         Dim iter As XPathNodeIterator = iterator.Current.SelectDescendants("Problems", "http://www.zallalor.com", True)
         If iter.MoveNext() Then
             iter = iter.Current.SelectChildren(XPathNodeType.Element)
