@@ -11,7 +11,7 @@ Namespace Coordinates
     ''' Left and Top place it on the page.
     ''' </summary>
     Public MustInherit Class QuadrantGrid
-        Implements ICloneable
+        Inherits XDrawing
 
         Protected XMax As Integer = 1
         Protected YMax As Integer = 1
@@ -19,12 +19,6 @@ Namespace Coordinates
         Protected Font As Font
         Protected MyColor As Color = Color.Black
         Protected KeyColor As Color = Color.Red
-        Private _lines As New List(Of XLine)
-        Private _labels As New List(Of XLabel)
-        Public Property Left As Integer
-        Public Property Top As Integer
-        Public Property Width As Integer
-        Public Property Height As Integer
 
         Protected Sub SetRange(ByVal xMax As Integer, ByVal yMax As Integer)
             Me.XMax = Math.Max(1, xMax)
@@ -51,16 +45,16 @@ Namespace Coordinates
             Me.MyColor = color
             Me.KeyColor = keyColor
             Cell = Math.Max(4, gridSize \ (2 * Math.Max(XMax, YMax)))
-            _lines = New List(Of XLine)
-            _labels = New List(Of XLabel)
+            Lines = New List(Of XLine)
+            Labels = New List(Of XLabel)
             For x As Integer = -XMax To XMax
-                If x <> 0 Then _lines.Add(New XLine With {.X1 = CInt(GridX(x)), .Y1 = 0, .X2 = CInt(GridX(x)), .Y2 = CInt(GridY(-YMax)), .Color = gridLineColor})
+                If x <> 0 Then Lines.Add(New XLine With {.X1 = CInt(GridX(x)), .Y1 = 0, .X2 = CInt(GridX(x)), .Y2 = CInt(GridY(-YMax)), .Color = gridLineColor})
             Next
             For y As Integer = -YMax To YMax
-                If y <> 0 Then _lines.Add(New XLine With {.X1 = 0, .Y1 = CInt(GridY(y)), .X2 = CInt(GridX(XMax)), .Y2 = CInt(GridY(y)), .Color = gridLineColor})
+                If y <> 0 Then Lines.Add(New XLine With {.X1 = 0, .Y1 = CInt(GridY(y)), .X2 = CInt(GridX(XMax)), .Y2 = CInt(GridY(y)), .Color = gridLineColor})
             Next
-            _lines.Add(New XLine With {.X1 = CInt(GridX(0)), .Y1 = 0, .X2 = CInt(GridX(0)), .Y2 = CInt(GridY(-YMax)), .Color = axesLineColor, .Width = 2})
-            _lines.Add(New XLine With {.X1 = 0, .Y1 = CInt(GridY(0)), .X2 = CInt(GridX(XMax)), .Y2 = CInt(GridY(0)), .Color = axesLineColor, .Width = 2})
+            Lines.Add(New XLine With {.X1 = CInt(GridX(0)), .Y1 = 0, .X2 = CInt(GridX(0)), .Y2 = CInt(GridY(-YMax)), .Color = axesLineColor, .Width = 2})
+            Lines.Add(New XLine With {.X1 = 0, .Y1 = CInt(GridY(0)), .X2 = CInt(GridX(XMax)), .Y2 = CInt(GridY(0)), .Color = axesLineColor, .Width = 2})
             If showAxes Then
                 For x As Integer = -XMax To XMax
                     If x = 0 Then Continue For
@@ -90,25 +84,9 @@ Namespace Coordinates
         Private Function NewLabel(ByVal text As String, ByVal color As Color) As XLabel
             Dim label As New XLabel(text, Font, color) With {.DrawInRectangle = False, .Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
             label.CalculateDimensions()
-            _labels.Add(label)
+            Labels.Add(label)
             Return label
         End Function
-
-        Public Sub SetLocationLeft(ByVal left As Integer)
-            Me.Left = left
-        End Sub
-
-        Public Sub SetLocationTop(ByVal top As Integer)
-            Me.Top = top
-        End Sub
-
-        Public Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
-            Me.Left += leftAdjustment
-        End Sub
-
-        Public Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Me.Top += topAdjustment
-        End Sub
 
         ''' <summary>
         ''' Draws what the grid shows beyond its lines (left and top are the page offsets of the
@@ -119,12 +97,8 @@ Namespace Coordinates
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
             Dim left As Integer = CInt(offsetLeft - Me.Left * zoom)
             Dim top As Integer = CInt(offsetTop - Me.Top * zoom)
-            For Each line As XLine In _lines
-                line.Draw(graphics, left, top, zoom)
-            Next
-            For Each label As XLabel In _labels
-                label.Draw(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
-            Next
+            DrawLines(graphics, left, top, zoom)
+            DrawLabels(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
             DrawContent(graphics, -left, -top, zoom, myStringFormat, drawKey)
         End Sub
 
@@ -160,13 +134,6 @@ Namespace Coordinates
                 End If
             End Using
         End Sub
-
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Dim grid As QuadrantGrid = DirectCast(Me.MemberwiseClone(), QuadrantGrid)
-            grid._lines = _lines.Select(Function(l) DirectCast(l.Clone(), XLine)).ToList()
-            grid._labels = _labels.Select(Function(l) DirectCast(l.Clone(), XLabel)).ToList()
-            Return grid
-        End Function
 
     End Class
 

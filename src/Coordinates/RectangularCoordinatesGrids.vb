@@ -34,7 +34,7 @@ Namespace Coordinates
     ''' points. Refresh sizes the grid, so it must run before the location calls.
     ''' </summary>
     Public Class SingleRectangularCoordinatesGrid
-        Implements ICloneable
+        Inherits Components.XDrawing
 
         Private m_valueSet As SingleRectangularCoordinatesValueSet
         Private m_maxX As Integer
@@ -50,11 +50,6 @@ Namespace Coordinates
         Private m_showAxes As Boolean
         Private m_showAxesLabels As Boolean
         Private m_task As Integer
-
-        Public Property Width As Integer
-        Public Property Height As Integer
-        Public Property Left As Integer
-        Public Property Top As Integer
 
         Public Sub Build(ByVal valueSet As SingleRectangularCoordinatesValueSet)
             m_valueSet = valueSet
@@ -83,22 +78,6 @@ Namespace Coordinates
             m_margin = CInt(StringUtilities.GetBufferedStringWidth("10 ", m_font))
             Width = m_maxX * m_cellSize + 2 * m_margin
             Height = m_maxY * m_cellSize + 2 * m_margin
-        End Sub
-
-        Public Sub SetLocationLeft(ByVal left As Integer)
-            Me.Left = left
-        End Sub
-
-        Public Sub SetLocationTop(ByVal top As Integer)
-            Me.Top = top
-        End Sub
-
-        Public Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
-            Me.Left += leftAdjustment
-        End Sub
-
-        Public Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Me.Top += topAdjustment
         End Sub
 
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
@@ -161,13 +140,6 @@ Namespace Coordinates
                 End If
             End Using
         End Sub
-
-        ''' <summary>
-        ''' The grid keeps only its look and place, so a shallow copy moves on its own.
-        ''' </summary>
-        Public Function Clone() As Object Implements System.ICloneable.Clone
-            Return MemberwiseClone()
-        End Function
 
     End Class
 End Namespace

@@ -10,17 +10,11 @@ Namespace GraphPaper
     ''' the graph's own corner; Left and Top place it on the page.
     ''' </summary>
     Public MustInherit Class GraphPaperGraph
-        Implements ICloneable
+        Inherits XDrawing
 
 #Region "Properties"
-        Private _lines As New List(Of XLine)
-        Private _labels As New List(Of XLabel)
         Public Property Columns As Integer
         Public Property Rows As Integer
-        Public Property Left As Integer
-        Public Property Top As Integer
-        Public Property Width As Integer
-        Public Property Height As Integer
         Public Property KeyColor As Color
 #End Region
 
@@ -53,19 +47,19 @@ Namespace GraphPaper
             label.Alignment = StringAlignment.Center
             label.LineAlignment = StringAlignment.Center
             label.CalculateDimensions()
-            _labels.Add(label)
+            Labels.Add(label)
             Return label
         End Function
 
         Protected Sub AddLine(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal color As Color, ByVal width As Integer, ByVal lineStyle As GraphingLineStyleEnumeration)
             Dim line As New XLine With {.X1 = x1, .Y1 = y1, .X2 = x2, .Y2 = y2, .Color = color, .Width = width}
             If lineStyle = GraphingLineStyleEnumeration.Dots Then line.DashStyle = DashStyle.Dot
-            _lines.Add(line)
+            Lines.Add(line)
         End Sub
 
         Protected Sub ClearParts()
-            _lines = New List(Of XLine)
-            _labels = New List(Of XLabel)
+            Lines = New List(Of XLine)
+            Labels = New List(Of XLabel)
         End Sub
 
         ''' <summary>
@@ -179,22 +173,6 @@ Namespace GraphPaper
 #End Region
 
 #Region "Location"
-        Public Sub SetLocationLeft(ByVal left As Integer)
-            Me.Left = left
-        End Sub
-
-        Public Sub SetLocationTop(ByVal top As Integer)
-            Me.Top = top
-        End Sub
-
-        Public Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
-            Me.Left += leftAdjustment
-        End Sub
-
-        Public Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Me.Top += topAdjustment
-        End Sub
-
         ''' <summary>
         ''' Graph paper has no answers; the key colour is only kept.
         ''' </summary>
@@ -203,24 +181,13 @@ Namespace GraphPaper
         End Sub
 #End Region
 
-#Region "Draw and Clone"
+#Region "Draw"
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
             Dim left As Integer = CInt(offsetLeft - Me.Left * zoom)
             Dim top As Integer = CInt(offsetTop - Me.Top * zoom)
-            For Each line As XLine In _lines
-                line.Draw(graphics, left, top, zoom)
-            Next
-            For Each label As XLabel In _labels
-                label.Draw(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
-            Next
+            DrawLines(graphics, left, top, zoom)
+            DrawLabels(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
         End Sub
-
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Dim graph As GraphPaperGraph = DirectCast(Me.MemberwiseClone(), GraphPaperGraph)
-            graph._lines = _lines.Select(Function(l) DirectCast(l.Clone(), XLine)).ToList()
-            graph._labels = _labels.Select(Function(l) DirectCast(l.Clone(), XLabel)).ToList()
-            Return graph
-        End Function
 #End Region
 
     End Class

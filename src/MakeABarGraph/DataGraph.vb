@@ -11,7 +11,7 @@ Namespace MakeABarGraph
     ''' the graph's corner; Left and Top place it on the page.
     ''' </summary>
     Public MustInherit Class DataGraph
-        Implements ICloneable
+        Inherits XDrawing
 
 #Region "Properties"
         Protected Names As New List(Of String)
@@ -19,15 +19,9 @@ Namespace MakeABarGraph
         Protected GridLines As Integer = 3
         Protected ScaleStart As Integer
         Protected ScaleEnd As Integer
-        Protected Lines As New List(Of XLine)
-        Protected Labels As New List(Of XLabel)
         Protected RotatedLabel As XLabel
         Protected GridRectangle As Rectangle
         Protected BackgroundColor As Color = Color.White
-        Public Property Left As Integer
-        Public Property Top As Integer
-        Public Property Width As Integer
-        Public Property Height As Integer
         Public Property KeyColor As Color = Color.Red
         ''' <summary>
         ''' The page position of the top grid line.
@@ -145,50 +139,23 @@ Namespace MakeABarGraph
 #End Region
 
 #Region "Location"
-        Public Sub SetLocationLeft(ByVal left As Integer)
-            Me.Left = left
-        End Sub
-
-        Public Sub SetLocationTop(ByVal top As Integer)
-            Me.Top = top
-        End Sub
-
-        Public Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
-            Me.Left += leftAdjustment
-        End Sub
-
-        Public Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Me.Top += topAdjustment
-        End Sub
-
         Public Sub ApplyKeyColorChange(ByVal keyColor As Color)
             Me.KeyColor = keyColor
         End Sub
 #End Region
 
-#Region "Draw and Clone"
+#Region "Draw"
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
             Dim left As Integer = CInt(offsetLeft - Me.Left * zoom)
             Dim top As Integer = CInt(offsetTop - Me.Top * zoom)
             Using myBrush As New SolidBrush(BackgroundColor)
                 graphics.FillRectangle(myBrush, GridRectangle.Left * zoom - left, GridRectangle.Top * zoom - top, GridRectangle.Width * zoom, GridRectangle.Height * zoom)
             End Using
-            For Each line As XLine In Lines
-                line.Draw(graphics, left, top, zoom)
-            Next
-            For Each label As XLabel In Labels
-                label.Draw(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
-            Next
+            DrawLines(graphics, left, top, zoom)
+            DrawLabels(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
             If RotatedLabel IsNot Nothing Then RotatedLabel.DrawRotated(graphics, left, top, zoom, myStringFormat, drawKey, -90, toPrinter)
             If drawKey Then DrawValues(graphics, -left, -top, zoom)
         End Sub
-
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Dim graph As DataGraph = DirectCast(Me.MemberwiseClone(), DataGraph)
-            graph.Lines = Lines.Select(Function(l) DirectCast(l.Clone(), XLine)).ToList()
-            graph.Labels = Labels.Select(Function(l) DirectCast(l.Clone(), XLabel)).ToList()
-            Return graph
-        End Function
 #End Region
 
     End Class
@@ -197,17 +164,11 @@ Namespace MakeABarGraph
     ''' The table beside a data graph: a header row with the axis titles and one row per value.
     ''' </summary>
     Public Class DataGraphTable
-        Implements ICloneable
+        Inherits XDrawing
 
         Private _names As New List(Of String)
         Private _values As New List(Of Integer)
-        Private _labels As New List(Of XLabel)
-        Private _lines As New List(Of XLine)
         Private _background As Color = Color.White
-        Public Property Left As Integer
-        Public Property Top As Integer
-        Public Property Width As Integer
-        Public Property Height As Integer
         Public Property RowHeight As Integer
 
         Protected Sub BuildFrom(ByVal names As IEnumerable(Of String), ByVal values As IEnumerable(Of Integer))
@@ -220,8 +181,8 @@ Namespace MakeABarGraph
         ''' </summary>
         Public Sub Refresh(ByVal font As Font, ByVal color As Color, ByVal width As Integer, ByVal backgroundColor As Color, ByVal graphTitle As String, ByVal yAxisTitle As String, ByVal xAxisTitle As String, ByVal lineColor As Color)
             _background = backgroundColor
-            _labels = New List(Of XLabel)
-            _lines = New List(Of XLine)
+            Labels = New List(Of XLabel)
+            Lines = New List(Of XLine)
             Dim column1 As New List(Of String) From {xAxisTitle}
             column1.AddRange(_names)
             Dim column2 As New List(Of String) From {yAxisTitle}
@@ -236,30 +197,14 @@ Namespace MakeABarGraph
             Me.Width = width1 + width2
             Me.Height = RowHeight * column1.Count
             For row As Integer = 0 To column1.Count - 1
-                _labels.Add(New XLabel(column1(row), font, color) With {.Left = 0, .Top = row * RowHeight, .Width = width1, .Height = RowHeight, .DrawInRectangle = False, .Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
-                _labels.Add(New XLabel(column2(row), font, color) With {.Left = width1, .Top = row * RowHeight, .Width = width2, .Height = RowHeight, .DrawInRectangle = False, .Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
-                _lines.Add(New XLine With {.X1 = 0, .Y1 = row * RowHeight, .X2 = Me.Width, .Y2 = row * RowHeight, .Color = lineColor})
+                Labels.Add(New XLabel(column1(row), font, color) With {.Left = 0, .Top = row * RowHeight, .Width = width1, .Height = RowHeight, .DrawInRectangle = False, .Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
+                Labels.Add(New XLabel(column2(row), font, color) With {.Left = width1, .Top = row * RowHeight, .Width = width2, .Height = RowHeight, .DrawInRectangle = False, .Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
+                Lines.Add(New XLine With {.X1 = 0, .Y1 = row * RowHeight, .X2 = Me.Width, .Y2 = row * RowHeight, .Color = lineColor})
             Next
-            _lines.Add(New XLine With {.X1 = 0, .Y1 = Me.Height, .X2 = Me.Width, .Y2 = Me.Height, .Color = lineColor})
+            Lines.Add(New XLine With {.X1 = 0, .Y1 = Me.Height, .X2 = Me.Width, .Y2 = Me.Height, .Color = lineColor})
             For Each x As Integer In {0, width1, Me.Width}
-                _lines.Add(New XLine With {.X1 = x, .Y1 = 0, .X2 = x, .Y2 = Me.Height, .Color = lineColor})
+                Lines.Add(New XLine With {.X1 = x, .Y1 = 0, .X2 = x, .Y2 = Me.Height, .Color = lineColor})
             Next
-        End Sub
-
-        Public Sub SetLocationLeft(ByVal left As Integer)
-            Me.Left = left
-        End Sub
-
-        Public Sub SetLocationTop(ByVal top As Integer)
-            Me.Top = top
-        End Sub
-
-        Public Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
-            Me.Left += leftAdjustment
-        End Sub
-
-        Public Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Me.Top += topAdjustment
         End Sub
 
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
@@ -268,20 +213,9 @@ Namespace MakeABarGraph
             Using myBrush As New SolidBrush(_background)
                 graphics.FillRectangle(myBrush, -left, -top, Me.Width * zoom, Me.Height * zoom)
             End Using
-            For Each label As XLabel In _labels
-                label.Draw(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
-            Next
-            For Each line As XLine In _lines
-                line.Draw(graphics, left, top, zoom)
-            Next
+            DrawLabels(graphics, left, top, zoom, myStringFormat, drawKey, toPrinter)
+            DrawLines(graphics, left, top, zoom)
         End Sub
-
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Dim table As DataGraphTable = DirectCast(Me.MemberwiseClone(), DataGraphTable)
-            table._labels = _labels.Select(Function(l) DirectCast(l.Clone(), XLabel)).ToList()
-            table._lines = _lines.Select(Function(l) DirectCast(l.Clone(), XLine)).ToList()
-            Return table
-        End Function
     End Class
 
     ''' <summary>
