@@ -310,28 +310,9 @@ Namespace MakeALineGraph
 End Namespace
 
 ''' <summary>
-''' One point of a line graph: its label (XValue) and its value (YValue), saved as a value element.
+''' One point of a line graph: its label (XValue) and its value (YValue), saved as a value element
+''' just as a bar is.
 ''' </summary>
 Public Class LineGraphValue
-    Implements ICloneable
-
-    Public Property XValue As String = String.Empty
-    Public Property YValue As Integer
-
-    Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
-        writer.WriteStartElement("value")
-        writer.WriteAttributeString("x", XValue)
-        writer.WriteAttributeString("y", YValue.ToString())
-        writer.WriteEndElement()
-        Return writer
-    End Function
-
-    Public Sub ReadXml(ByVal iterator As XPathNodeIterator)
-        XValue = iterator.Current.GetAttribute("x", String.Empty)
-        YValue = CInt(iterator.Current.GetAttribute("y", String.Empty))
-    End Sub
-
-    Public Function Clone() As Object Implements ICloneable.Clone
-        Return Me.MemberwiseClone()
-    End Function
+    Inherits MakeABarGraph.BarGraphValue
 End Class
