@@ -61,6 +61,18 @@ Namespace DevComponents.DotNetBar
       If _selectedTabIndex < Me.TabPages.Count Then Me.SelectedIndex = _selectedTabIndex
     End Sub
 
+    ''' <summary>Mono's TabControl keeps the selected index when the selected page, not the last one, is
+    ''' removed: the page that moves into its place stays hidden and no SelectedIndexChanged comes. That
+    ''' page is selected again here, as a page selected anew.</summary>
+    Protected Overrides Sub OnControlRemoved(e As ControlEventArgs)
+      MyBase.OnControlRemoved(e)
+      Dim index As Integer = Me.SelectedIndex
+      If e.Control.Visible AndAlso index < Me.TabPages.Count Then
+        Me.SelectedIndex = -1
+        Me.SelectedIndex = index
+      End If
+    End Sub
+
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit
     End Sub
 

@@ -24,11 +24,11 @@ Public Class DocumentTests
         Return element.Items.Cast(Of Items.Exercise)().Select(Function(exercise) exercise.AcquireFormattedSolution()).ToArray()
     End Function
 
-    ''' <summary>The PDFs the printer writes besides the earlier ones, waited for (30 s at the most) until there are as many as expected.</summary>
+    ''' <summary>The PDFs the printer writes besides the earlier ones, waited for (30 s at the most) until there are as many as expected; the folder is made with the first job.</summary>
     Private Shared Function PrintedFiles(pdfFolder As String, earlier As HashSet(Of String), expected As Integer) As String()
         Dim printed As String() = {}
         For wait As Integer = 1 To 60
-            printed = Directory.GetFiles(pdfFolder, "*.pdf").Where(Function(f) Not earlier.Contains(f)).ToArray()
+            printed = If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}).Where(Function(f) Not earlier.Contains(f)).ToArray()
             If printed.Length = expected Then Exit For
             Threading.Thread.Sleep(500)
         Next

@@ -95,4 +95,26 @@ Public Class WorkspaceTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' File > New, then the left tab and File > Close: the other document is the selected one and
+    ''' its view shows.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingTheLeftDocumentShowsTheOtherOne()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim fileMenu As ToolStripMenuItem = CType(workspace.MainMenuStrip.Items("MenuItemFile"), ToolStripMenuItem)
+            fileMenu.DropDownItems("MenuItemNew").PerformClick()
+            Dim tabs As TabControl = CType(workspace.Controls.Find("TabControlDocuments", True)(0), TabControl)
+            tabs.SelectedIndex = 0
+            fileMenu.DropDownItems("MenuItemClose").PerformClick()
+            Application.DoEvents()
+            Dim remaining As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Assert.Equal("Document2", remaining.FileName)
+            Assert.True(remaining.Visible)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class
