@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
@@ -126,6 +127,41 @@ Public Class ExerciseFamiliesEndTests
     Private Shared Function Fraction(value As Fractions.Fraction) As Decimal
         Return value.CardinalNumber + If(value.Denominator = 0, 0D, CDec(value.Numerator) / value.Denominator)
     End Function
+
+    ''' <summary>
+    ''' The rectangle editor stays open, with a message, while a box holds no number ("1.2.3", then
+    ''' an empty height), then takes 4.5 by 1.25 inches.
+    ''' </summary>
+    <Fact>
+    Public Sub RectangleEditorStaysOpenUntilBothSidesAreNumbers()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim entries As New Queue(Of String())({New String() {"1.2.3", "1"}, New String() {"4.5", ""}, New String() {"4.5", "1.25"}})
+        Dim messages As Integer = 0
+        Dim answerer As New Timer With {.Interval = 200}
+        AddHandler answerer.Tick, Sub()
+                                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                      If TypeOf dialog Is Geometry.MeasuringRectanglesEditor AndAlso entries.Count > 0 Then
+                                          Dim entry As String() = entries.Dequeue()
+                                          dialog.Controls.Find("TextBox1", True)(0).Text = entry(0)
+                                          dialog.Controls.Find("TextBox2", True)(0).Text = entry(1)
+                                          dialog.BeginInvoke(New Action(AddressOf CType(dialog.AcceptButton, Button).PerformClick))
+                                      ElseIf dialog IsNot Nothing AndAlso Not TypeOf dialog Is Geometry.MeasuringRectanglesEditor Then
+                                          messages += 1
+                                          dialog.Close()
+                                      End If
+                                  End Sub
+        answerer.Start()
+        Try
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Measuring Rectangles")
+            Dim exercise As Items.Exercise = CType(added.Items(0), Items.Exercise)
+            Assert.True(added.EditItem(exercise))
+            Assert.Equal(2, messages)
+            Assert.Equal("W=4 1/2 H=1 1/4 P=11 1/2 A=5 5/8", exercise.AcquireFormattedSolution())
+        Finally
+            answerer.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Each simple-interest problem's answer is the value its template leaves out, worked out as
