@@ -2,6 +2,7 @@ Imports ZallaLor.MathResourceStudio6.MyCollections
 Imports ZallaLor.MathResourceStudio6.MyMath
 Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports System.Xml
+Imports System.Globalization
 
 ''' <summary>
 ''' Square grid of Cell objects plus one total per row, per column and per diagonal. Call Build
@@ -132,6 +133,8 @@ Public Class AdditionBoxValuesTable
         Columns.Clear()
         Rows.Clear()
         Cells.Clear()
+        AnswerRow.Cells.Clear()
+        AnswerColumn.Cells.Clear()
         Dim column As Column
         Dim row As Row
         Dim cell As Cell
@@ -328,9 +331,8 @@ Public Class AdditionBoxValuesTable
         Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter
             If Not writer Is Nothing Then
                 writer.WriteStartElement("cell")
-                ' CStr formats using the current culture. The same culture's decimal separator is
-                ' needed when ReadXml converts the value back.
-                writer.WriteAttributeString("value", CStr(Me.Value))
+                ' The value is written with the invariant culture, so any culture can read it back.
+                writer.WriteAttributeString("value", Me.Value.ToString(CultureInfo.InvariantCulture))
                 ' ReadXml takes the first attribute as value and the next as answer, so this write
                 ' order must stay the same.
                 writer.WriteAttributeString("answer", CStr(Me.Answer))
@@ -346,7 +348,12 @@ Public Class AdditionBoxValuesTable
                 Dim workIterator As XPath.XPathNodeIterator
                 workIterator = iterator.Current.SelectChildren(XPath.XPathNodeType.Element)
                 workIterator.Current.MoveToFirstAttribute()
-                Me.Value = CType(workIterator.Current.Value, Decimal)
+                Dim parsedValue As Decimal
+                If Decimal.TryParse(workIterator.Current.Value, NumberStyles.Float, CultureInfo.InvariantCulture, parsedValue) Then
+                    Me.Value = parsedValue
+                Else
+                    Me.Value = CType(workIterator.Current.Value, Decimal)
+                End If
                 workIterator.Current.MoveToNextAttribute()
                 Me.Answer = CType(workIterator.Current.Value, Boolean)
                 workIterator.Current.MoveToParent()
@@ -381,24 +388,34 @@ Public Class AdditionBoxValuesTable
         Dim obj As AdditionBoxValuesTable
         obj = CType(Me.MemberwiseClone, AdditionBoxValuesTable)
         'reinstantiate members
-        Dim cloneColumn As Column
-        Dim columnClones As New TCollection(Of Column)
-        For Each cloneColumn In Columns
-            columnClones.Add(CType(cloneColumn.Clone, Column))
-        Next
-        obj.Columns = columnClones
-        Dim cloneRow As Row
-        Dim rowClones As New TCollection(Of Row)
-        For Each cloneRow In Rows
-            rowClones.Add(CType(cloneRow.Clone, Row))
-        Next
-        obj.Rows = rowClones
         Dim cloneCell As Cell
         Dim cellClones As New TCollection(Of Cell)
         For Each cloneCell In Cells
             cellClones.Add(CType(cloneCell.Clone, Cell))
         Next
         obj.Cells = cellClones
+        Dim cloneColumn As Column
+        Dim columnCopy As Column
+        Dim columnClones As New TCollection(Of Column)
+        For Each cloneColumn In Columns
+            columnCopy = New Column
+            For Each cloneCell In cloneColumn.Cells
+                columnCopy.Cells.Add(cellClones(cloneCell.Index))
+            Next
+            columnClones.Add(columnCopy)
+        Next
+        obj.Columns = columnClones
+        Dim cloneRow As Row
+        Dim rowCopy As Row
+        Dim rowClones As New TCollection(Of Row)
+        For Each cloneRow In Rows
+            rowCopy = New Row
+            For Each cloneCell In cloneRow.Cells
+                rowCopy.Cells.Add(cellClones(cloneCell.Index))
+            Next
+            rowClones.Add(rowCopy)
+        Next
+        obj.Rows = rowClones
         obj.AnswerColumn = CType(AnswerColumn.Clone, Column)
         obj.AnswerRow = CType(AnswerRow.Clone, Row)
         obj.AnswerDiagonalDown = CType(AnswerDiagonalDown.Clone, Cell)
