@@ -301,7 +301,7 @@ Public Class AdvancedAdditionExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New AdvancedAdditionEditor
+        Using editor As New AdvancedAdditionEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
 
@@ -345,6 +345,7 @@ Public Class AdvancedAdditionExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object
