@@ -51,7 +51,7 @@ Public Class AdvancedDivisionRemaindersEditor
                 Return False
             End If
         Next
-        If TextBox2.Text = CStr(0) Then
+        If Decimal.Parse(TextBox2.Text) = 0D Then
             MsgBox("Divisor cannot be 0.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox2.SelectionStart = 0
             TextBox2.SelectionLength = 20
