@@ -231,6 +231,10 @@ Public Class AdvancedMultiplicationMultipliersExercise
         Next
         ' The operand sits to the left of the numbers, so its width is added.
         widthView += Labels("operand").Width
+        ' The answer row spans the whole inner width, so the width is never less than the answer's.
+        If Labels("answer").Width > widthView Then
+            widthView = Labels("answer").Width
+        End If
         Me.InnerWidth = widthView
         Me.OuterWidth = widthView + ExerciseNumberingAreaWidth
     End Sub
