@@ -58,6 +58,8 @@ Public Class FormMultipleOperationsExpressionPreview
         ' Drawn from the origin at zoom 1 with the answer key on, so the preview also shows the
         ' solution.
         expression.Draw(g, 0, 0, 1.0F, myStringFormat, True, False)
+        myStringFormat.Dispose()
+        g.Dispose()
 
         PictureBox1.Refresh()
 
