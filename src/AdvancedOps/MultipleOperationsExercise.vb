@@ -138,7 +138,7 @@ Public Class MultipleOperationsExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New MultipleOperationsEditor
+        Using editor As New MultipleOperationsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
 
         ' Take each of the parse components and update the text
@@ -167,6 +167,7 @@ Public Class MultipleOperationsExercise
             ' On cancel the expression is left unchanged.
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object
