@@ -235,6 +235,7 @@ Public Class DisplayComponent
         graphics.DrawString(Me.Value, drawFont, brush, CSng(Me.Left * zoom - offsetLeft), CSng(Me.Top * zoom - offsetTop), newStringFormat)
         brush.Dispose()
         drawFont.Dispose()
+        newStringFormat.Dispose()
 
     End Sub
 #End Region
@@ -384,8 +385,8 @@ Public Class MultipleOperationsExpression
         ' [Line 2] Loop through the list of ParseComponents
         For i As Integer = 0 To ParseComponents.Count - 1 Step 1
 
-            ' The flags record what the previous component was. beforeExponent is set by a number
-            ' appended without a "*", and each right-closer flag by its own closer. Exponents,
+            ' The flags record what the previous component was. beforeExponent is set by each
+            ' number appended, and each right-closer flag by its own closer. Exponents,
             ' openers and operators clear them all, so nothing is inserted after an operator.
             Select Case ParseComponents(i).ParseType
 
@@ -491,7 +492,7 @@ Public Class MultipleOperationsExpression
                         ParseValue += "*"
                         ' [Line 303] Append the next characters.
                         ParseValue += ParseComponents(i).Value
-                        beforeExponent = False
+                        beforeExponent = True
                     Else
                         ' [Line 304] Append the next characters.
                         ParseValue += ParseComponents(i).Value
@@ -668,6 +669,9 @@ Public Class MultipleOperationsExpression
         For Each dcom As DisplayComponent In DisplayComponents
             If Not dcom.Symbol Then
                 width += dcom.Width
+                If dcom.DisplayType = AdvancedOpsComponentTypeEnumeration.Exponent Then
+                    width += 2
+                End If
             Else
                 If dcom.DisplayType = AdvancedOpsComponentTypeEnumeration.Exponent Then
                     width += dcom.Width + 2
