@@ -371,7 +371,7 @@ Public Class AdvancedSubtraction : Inherits AdvancedOperations
                         Else
 
                             'Create a non-negative difference
-                            If k = 100 Then subtrahendNumber.GeneratedValue = minuendNumber.GeneratedValue
+                            If k = 100 Then subtrahendNumber.GeneratedValue = adjustedValue
 
                         End If
 
