@@ -328,6 +328,7 @@ Public Class AdvancedAdditionExercise
                     If n.Currency Then
                         If n.DecimalPlaces = 1 Then DecimalValue *= 10
                         If n.DecimalPlaces = 0 Then DecimalValue *= 100
+                        If n.DecimalPlaces > 2 Then DecimalValue = Decimal.Round(DecimalValue, 2, MidpointRounding.AwayFromZero)
                         n.DecimalPlaces = 2
                     End If
                     n.GeneratedValue = Utilities.RemoveDecimals(DecimalValue)

@@ -470,6 +470,7 @@ Public Class AdvancedDivisionExercise
                         ' hundredths: 3.5 becomes 35 and 4 becomes 400.
                         If number.DecimalPlaces = 1 Then decimalValue *= 10
                         If number.DecimalPlaces = 0 Then decimalValue *= 100
+                        If number.DecimalPlaces > 2 Then decimalValue = Decimal.Round(decimalValue, 2, MidpointRounding.AwayFromZero)
                         number.DecimalPlaces = 2
                     End If
 

@@ -502,6 +502,9 @@ Public Class AdvancedDivisionNoRemaindersExercise : Inherits AdvancedOperationsE
                         If xNumber.DecimalPlaces = 0 Then
                             decimalValue *= 100
                         End If
+                        If xNumber.DecimalPlaces > 2 Then
+                            decimalValue = Decimal.Round(decimalValue, 2, MidpointRounding.AwayFromZero)
+                        End If
 
                         xNumber.DecimalPlaces = 2
                     End If

@@ -511,6 +511,9 @@ Public Class AdvancedDivisionRemaindersExercise
                         If number.DecimalPlaces = 0 Then
                             tempValue = tempValue * 100
                         End If
+                        If number.DecimalPlaces > 2 Then
+                            tempValue = Decimal.Round(tempValue, 2, MidpointRounding.AwayFromZero)
+                        End If
                         number.DecimalPlaces = 2
                     End If
                     number.GeneratedValue = Utilities.RemoveDecimals(tempValue)

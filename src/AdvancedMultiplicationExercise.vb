@@ -376,6 +376,9 @@ Public Class AdvancedMultiplicationExercise
                         If myNumber.DecimalPlaces = 0 Then
                             input *= 100
                         End If
+                        If myNumber.DecimalPlaces > 2 Then
+                            input = Decimal.Round(input, 2, MidpointRounding.AwayFromZero)
+                        End If
                         myNumber.DecimalPlaces = 2
                     End If
                     myNumber.GeneratedValue = MyMath.Utilities.RemoveDecimals(input)

@@ -425,6 +425,7 @@ Public Class AdvancedMultiplicationMultipliersExercise
                     If num.Currency = True Then
                         If num.DecimalPlaces = 1 Then temp *= 10
                         If num.DecimalPlaces = 0 Then temp *= 100
+                        If num.DecimalPlaces > 2 Then temp = Decimal.Round(temp, 2, MidpointRounding.AwayFromZero)
                         num.DecimalPlaces = 2
                     End If
                     num.GeneratedValue = RemoveDecimals(temp)

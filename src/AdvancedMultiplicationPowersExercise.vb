@@ -395,6 +395,7 @@ Public Class AdvancedMultiplicationPowersExercise
                     If num.Currency Then
                         If num.DecimalPlaces = 1 Then newNum = newNum * 10
                         If num.DecimalPlaces = 0 Then newNum = newNum * 100
+                        If num.DecimalPlaces > 2 Then newNum = Decimal.Round(newNum, 2, MidpointRounding.AwayFromZero)
                         num.DecimalPlaces = 2
                     End If
                     num.GeneratedValue = Utilities.RemoveDecimals(newNum)

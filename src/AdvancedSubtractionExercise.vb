@@ -348,7 +348,7 @@ Public Class AdvancedSubtractionExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As New AdvancedSubtractionEditor
+        Using myEditor As New AdvancedSubtractionEditor
         myEditor.GroupBox1.Text = ExerciseNumber.Text
 
         Dim Index As Integer
@@ -376,6 +376,7 @@ Public Class AdvancedSubtractionExercise
                         Select Case number.DecimalPlaces
                             Case 1 : decValue = decValue * 10
                             Case 0 : decValue = decValue * 100
+                            Case Is > 2 : decValue = Decimal.Round(decValue, 2, MidpointRounding.AwayFromZero)
                         End Select
                         number.DecimalPlaces = 2
                     End If
@@ -396,6 +397,7 @@ Public Class AdvancedSubtractionExercise
         Else
             Return False
         End If
+        End Using
 
     End Function
 
