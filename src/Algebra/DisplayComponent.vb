@@ -184,6 +184,7 @@ Namespace Algebra
             graphics.DrawString(Me.Value, drawFont, brush, drawLeft, drawTop, myStringFormat2)
             brush.Dispose()
             drawFont.Dispose()
+            myStringFormat2.Dispose()
         End Sub
 
         'Interface functions
