@@ -528,7 +528,7 @@ Public Class EquationsDefinedVariable
 										If decimalValueInteger <> 0 Then Exit For
 									Next
 								Else
-									decimalValueInteger = MyRandom.Next(lowValue, highValue)
+									decimalValueInteger = MyRandom.Next(lowValue, highValue + 1)
 								End If
 								Dim decimalValue As Integer = myDecimals(MyMath.Utilities.GetDecimalCounter())
 								decimalText = GetDecimalValue(decimalValueInteger, decimalValue)
@@ -594,7 +594,7 @@ Public Class EquationsDefinedVariable
 						End If
 						If validSolution AndAlso LimitFractionalSolutions Then
 							Dim integerValue As Decimal = Decimal.Truncate(expression.SolutionValue)
-							If expression.SolutionValue - integerValue > 0 Then validSolution = False
+							If expression.SolutionValue - integerValue <> 0 Then validSolution = False
 						End If
 						If validSolution Then Exit Do 'valid solution found
 					End If
