@@ -31,11 +31,13 @@ Public Class FormDefinedVariableExpressionPreview
         sizeDPI.Width = Me.PictureBox1.Width
         sizeDPI.Height = Me.PictureBox1.Height
         Me.PictureBox1.Image = New Bitmap(sizeDPI.Width, sizeDPI.Height) ' Create new bitmap
-        Dim g As Graphics = Graphics.FromImage(Me.PictureBox1.Image)
-        ' A new bitmap is transparent; white matches the form background.
-        g.Clear(Color.White)
-        Dim myStringFormat As New StringFormat
-        expression.Draw(g, 0, 0, 1, myStringFormat, True, False)
+        Using g As Graphics = Graphics.FromImage(Me.PictureBox1.Image)
+            ' A new bitmap is transparent; white matches the form background.
+            g.Clear(Color.White)
+            Using myStringFormat As New StringFormat
+                expression.Draw(g, 0, 0, 1, myStringFormat, True, False)
+            End Using
+        End Using
         Me.PictureBox1.Refresh()
     End Sub
 End Class
