@@ -30,6 +30,8 @@ Public Class FormExpressionPreview
         g.Clear(Color.White)
         Dim myStringFormat As New StringFormat
         expression.Draw(g, 0, 0, 1, myStringFormat, True, False)
+        myStringFormat.Dispose()
+        g.Dispose()
         Me.PictureBox1.Refresh()
     End Sub
 End Class
