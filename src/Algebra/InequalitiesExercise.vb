@@ -111,12 +111,12 @@ Namespace Algebra
 
             m_inequalityWidth = 0
             For Each x As XLabel In m_inequalityLabels
-                m_inequalityWidth += x.Width
+                If x.Key <> "variableNumerator" Then m_inequalityWidth += x.Width
             Next
 
             m_answerWidth = 0
             For Each x As XLabel In m_answerLabels
-                m_answerWidth += x.Width
+                If x.Key <> "valueNumerator" Then m_answerWidth += x.Width
             Next
 
             ' Each text row is two fraction-font lines tall so a stacked fraction fits. With a
@@ -239,6 +239,7 @@ Namespace Algebra
         ''' Only the answer labels are recoloured here.
         ''' </summary>
         Public Overrides Sub ApplyKeyColorChange(keyColor As System.Drawing.Color)
+            m_keyColor = keyColor
             For Each x As XLabel In m_answerLabels
                 x.Color = keyColor
             Next
