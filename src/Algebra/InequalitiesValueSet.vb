@@ -408,6 +408,13 @@ Namespace Algebra
 					ApplyPropertyValue(myIterator.Current.Name.ToLowerInvariant(), myIterator.Current.Value)
 				End While
 				myIterator.Current.MoveToParent()
+				' The answer symbol is not saved. As when generated, it is reversed for a subtraction
+				' with the value first and for a negative multiplier or divisor.
+				If (Operation = 1 AndAlso ElementOrder = 1) OrElse (Operation > 1 AndAlso Utilities.IsNegative(LeftSideValue)) Then
+					AnswerInequalitySymbol = ReversedInequalitySymbol
+				Else
+					AnswerInequalitySymbol = InequalitySymbol
+				End If
 			End If
 		End Sub
 
