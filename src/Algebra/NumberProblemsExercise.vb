@@ -69,7 +69,7 @@ Namespace Algebra
 
         Public Overrides Sub ReCalculateDimensions(ByVal newWidth As Integer)
             'Set the width of the prompt component
-            m_labels("problem").Width = newWidth - ExerciseNumberingAreaWidth
+            m_labels("problem").Width = newWidth - ExerciseNumberingAreaWidth - AnswerLineWidth - 4
 
             'Recalculate its height
             m_labels("problem").CalculateHeight()
