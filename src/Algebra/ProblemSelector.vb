@@ -22,10 +22,11 @@ Public Class ProblemSelector
 
         _problems = problems
 
-        ' Row i mirrors problems(i), and the OK handler relies on this order to write each tick
-        ' back to the matching problem.
+        ' Row i is filled from problems(i) and keeps that index in its Tag, which the OK handler
+        ' uses to write each tick back to the matching problem.
         For i = 0 To problems.Count - 1
             DataGridView.Rows.Add()
+            DataGridView.Rows(i).Tag = i
             DataGridView.Rows(i).Cells(0).Value = problems(i).Active
             DataGridView.Rows(i).Cells(1).Value = problems(i).Value
         Next
@@ -37,19 +38,15 @@ Public Class ProblemSelector
 
     Private Sub ButtonOk_Click(sender As Object, e As EventArgs) Handles ButtonOk.Click
 
-        Dim i As Integer
-
         For Each r As DataGridViewRow In DataGridView.Rows
 
             Try
                 If r.IsNewRow Then Continue For
                 ' A cell with no value leaves that problem's Active setting unchanged.
-                If r.Cells(0).Value IsNot Nothing Then Problems(i).Active = CType(r.Cells(0).Value, Boolean)
+                If r.Cells(0).Value IsNot Nothing Then Problems(CInt(r.Tag)).Active = CType(r.Cells(0).Value, Boolean)
             Catch ex As NullReferenceException
 
             End Try
-
-            i += 1
         Next
 
     End Sub
