@@ -104,7 +104,7 @@ Public Class Angle
         Dim angleRadius As Integer = (Me.Width \ 2) * zoom
         ' Screen-space centre: the scaled left edge plus the radius, minus the scroll offset.
         Dim angleLeft As Integer = Me.Left * zoom + angleRadius - offsetLeft
-        Dim angleTop As Integer = Me.Top * zoom + angleRadius - offsetTop
+        Dim angleTop As Integer = Me.Top * zoom + CInt((Me.Height \ 2) * zoom) - offsetTop
 
         Dim centerPoint As New Point(angleLeft, angleTop)
 
