@@ -43,7 +43,7 @@ Partial Public Class AnglesEditor
             Dim tValue As Integer = CInt(TextBox1.Text)
             ' Accepts 1 to 359; zero and a full turn or more are rejected.
             Select Case tValue
-                Case 0, Is > 359
+                Case Is < 1, Is > 359
                     MsgBox("Not a valid angle value.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Application.ProductName)
                     TextBox1.SelectionStart = 0
                     TextBox1.SelectionLength = 20
