@@ -119,7 +119,7 @@ Public Class AnglesExercise
     ''' leaves everything unchanged.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim angleEditor As New AnglesEditor
+        Using angleEditor As New AnglesEditor
 
         angleEditor.GroupBox1.Text = ExerciseNumber.Text
         angleEditor.TextBox1.Text = ValueSet.AngleSweep
@@ -137,6 +137,7 @@ Public Class AnglesExercise
                 Return True
             End If
         End If
+        End Using
 
         Return False
     End Function
