@@ -475,7 +475,7 @@ Public Class BaseTenBlocksExercise : Inherits GeneralExercise
 #Region " Edit Exercise Data "
     Public Overrides Function Edit() As Boolean
         'display a custom editor for revising this exercise
-        Dim editor As New BaseTenBlocksEditor()
+        Using editor As New BaseTenBlocksEditor()
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(ValueSet.NumericValue)
         Dim exit_result As DialogResult = editor.ShowDialog()
@@ -491,6 +491,7 @@ Public Class BaseTenBlocksExercise : Inherits GeneralExercise
                 Return True
             End If
         End If
+        End Using
         Return False
     End Function
 
