@@ -295,10 +295,10 @@ Public MustInherit Class BasicOperationsExercise
 
     Private Sub CalculateInnerWidthHorizontal()
         Dim minimumWidthSansAnswer As Integer
-        ' Every label in the collection is summed, the answer included, with a 2-unit gap
-        ' after each. Example: widths 20, 10, 20, 10 and 30 give 100; InnerWidth is then 100 +
-        ' 2 + 30 = 132.
-        For i = 0 To Labels.Count - 1
+        ' Every label before the answer (the last label) is summed, with a 2-unit gap after
+        ' each. Example: widths 20, 10, 20, 10 and answer 30 give 68; InnerWidth is then 68 +
+        ' 2 + 30 = 100.
+        For i = 0 To Labels.Count - 2
             Dim tempLabel As XLabel = Labels(i)
             Dim tempWidth As Integer = tempLabel.Width
             minimumWidthSansAnswer = minimumWidthSansAnswer + tempWidth
@@ -306,7 +306,7 @@ Public MustInherit Class BasicOperationsExercise
         Next
         InnerWidthSansAnswer = minimumWidthSansAnswer
         InnerWidth = minimumWidthSansAnswer + 2 + Labels("answer").Width
-        OuterWidth = minimumWidthSansAnswer + ExerciseNumberingAreaWidth
+        OuterWidth = InnerWidth + ExerciseNumberingAreaWidth
     End Sub
 
     Private Sub CalculateInnerHeightVertical()

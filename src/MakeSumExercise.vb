@@ -198,9 +198,9 @@ Public Class MakeSumExercise : Inherits Items.Exercise
         Dim i As Integer
 
         Dim widthSansAnswer As Integer = 0
-        ' Each label adds its width plus a 2-pixel gap, matching the spacing in
-        ' SetLocationLeftHorizontal.
-        For i = 0 To Labels.Count - 1
+        ' Each label before the answer (the last label) adds its width plus a 2-pixel gap,
+        ' matching the spacing in SetLocationLeftHorizontal.
+        For i = 0 To Labels.Count - 2
             Dim labelWidth As Integer = Labels.Item(i).Width
             widthSansAnswer += labelWidth
             widthSansAnswer += 2
@@ -208,7 +208,7 @@ Public Class MakeSumExercise : Inherits Items.Exercise
         InnerWidthSansAnswer = widthSansAnswer
 
         InnerWidth = widthSansAnswer + 2 + Labels.Item("answer").Width
-        OuterWidth = widthSansAnswer + ExerciseNumberingAreaWidth
+        OuterWidth = InnerWidth + ExerciseNumberingAreaWidth
     End Sub
 
     Private Sub CalculateInnerHeightVertical()
