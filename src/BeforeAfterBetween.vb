@@ -53,7 +53,7 @@ Public Class BeforeAfterBetween
 
     Private _rangeLow As Integer = 1
     <Browsable(True)>
-    <PropertyValidatorAttribute(GetType(PropertyValidatorMinMax), -99999, 9999)>
+    <PropertyValidatorAttribute(GetType(PropertyValidatorMinMax), -9999, 9999)>
     Public Property RangeLow As Integer
         Get
             Return _rangeLow
