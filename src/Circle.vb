@@ -73,7 +73,9 @@ Public Class Circle
             Return _font
         End Get
         Set(ByVal value As Font)
-            _font = value
+            Dim oldFont As Font = _font
+            _font = DirectCast(value.Clone(), Font)
+            If oldFont IsNot Nothing Then oldFont.Dispose()
         End Set
     End Property
 
@@ -163,7 +165,7 @@ Public Class Circle
 
         ' Draw the text for the displayed value
         Dim myBrush As New SolidBrush(Me.Color)
-        Dim firstStringHeight As Integer = Utilities.GetStringHeight(Me.Value, Me.Font, circleWidth) * zoom
+        Dim firstStringHeight As Integer = Utilities.GetStringHeight(Me.Value, Me.Font, Me.Width) * zoom
         ' The box's bottom edge sits on the line's Y.
         Dim firstPoint = New Point(circleLeft, point1Y - firstStringHeight)
         Dim drawStringBounds As Rectangle
@@ -177,6 +179,7 @@ Public Class Circle
         graphics.DrawString(Me.Value, displayedFont, myBrush, drawStringBounds, endFormat)
 
         myBrush.Dispose()
+        endFormat.Dispose()
         myPen.Dispose()
         displayedFont.Dispose()
     End Sub
@@ -188,8 +191,8 @@ Public Class Circle
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                ' Clones share this Font instance through MemberwiseClone, so disposing one circle
-                ' disposes it for all of them.
+                ' Each clone holds its own copy of this Font, so disposing one circle leaves the
+                ' others usable.
                 Me._font.Dispose()
             End If
         End If
@@ -207,6 +210,7 @@ Public Class Circle
 
     Function Clone() As Object Implements ICloneable.Clone
         Dim myClone As Circle = DirectCast(MyBase.MemberwiseClone(), Circle)
+        myClone._font = DirectCast(Me._font.Clone(), Font)
 
         Return myClone
     End Function
