@@ -260,7 +260,7 @@ Public Class CircleDrillExercise
     ''' texts stay old until RefreshStructureFormat runs again.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As New CircleDrillEditor()
+        Using myEditor As New CircleDrillEditor()
         myEditor.GroupBox1.Text = Me.ExerciseNumber.Text
         myEditor.TextBox1.Text = m_valueSet.Target
         Dim DialogResult As DialogResult = myEditor.ShowDialog()
@@ -273,6 +273,7 @@ Public Class CircleDrillExercise
                 Return True
             End If
         End If
+        End Using
         Return False
     End Function
 
