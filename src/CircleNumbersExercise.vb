@@ -26,6 +26,7 @@ Public Class CircleNumbersExercise
 
     Public Overrides Sub CreateStructure()
         m_labels.Clear()
+        m_numberLines.Clear()
 
         For i As Integer = 0 To m_valueSet.Numbers.Count - 1
             Dim xLabel As New XLabel
@@ -138,9 +139,13 @@ Public Class CircleNumbersExercise
     End Sub
 
     Private Sub CalculateInnerHeightHorizontal()
-        ' Only the first label is measured, so all labels are taken to share one height. This
-        ' needs at least one label, otherwise the index fails.
-        Me.InnerHeight = m_labels(0).Height
+        ' Only the first label is measured, so all labels are taken to share one height. With
+        ' no labels the height is 0.
+        If m_labels.Count > 0 Then
+            Me.InnerHeight = m_labels(0).Height
+        Else
+            Me.InnerHeight = 0
+        End If
     End Sub
 
     ''' <summary>
@@ -241,9 +246,9 @@ Public Class CircleNumbersExercise
                 End If
             Next
 
-            ' Only the solution is recomputed here. The labels still match the old numbers until
-            ' the structure is rebuilt.
+            ' The labels and underlines are rebuilt for the new count of numbers.
             m_valueSet.CalculateSolution()
+            CreateStructure()
             Return True
         Else
             Return False
@@ -280,8 +285,8 @@ Public Class CircleNumbersExercise
 
     Public Overrides Function Clone() As Object
         Dim clonedExercise As CircleNumbersExercise = CType(MemberwiseClone(), CircleNumbersExercise)
-        ' The value set's Clone copies the collection references, so the clone and the original
-        ' share Numbers and SelectedNumbers.
+        ' The value set's Clone copies Numbers and SelectedNumbers into new collections, so the
+        ' clone and the original do not share them.
         clonedExercise.m_valueSet = CType(m_valueSet.Clone(), CircleNumbersValueSet)
         clonedExercise.m_labels = CType(m_labels.Clone, XLabelCollection)
         clonedExercise.m_numberLines = CType(m_numberLines.Clone, XLineCollection)
@@ -485,6 +490,12 @@ Public Class CircleNumbersValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim clonedSet As CircleNumbersValueSet = CType(MemberwiseClone(), CircleNumbersValueSet)
+        clonedSet._numbers = New TCollection(Of Decimal)
+        clonedSet.Copy(_numbers)
+        clonedSet._selectedNumbers = New TCollection(Of Decimal)
+        For i As Integer = 0 To _selectedNumbers.Count - 1
+            clonedSet._selectedNumbers.Add(_selectedNumbers(i))
+        Next
 
         Return clonedSet
     End Function
