@@ -634,7 +634,7 @@ Public Class Circles
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook()
         propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues().Length
-        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         propEnum.Property.Comment = "Sets the value of Pi."
 
         ' Must agree with the PropertyValidatorMinMax bounds (1, 999) on RangeHigh and RangeLow.
