@@ -187,7 +187,7 @@ Public Class CirclesExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim sCirclesEditor As New CirclesEditor
+        Using sCirclesEditor As New CirclesEditor
         sCirclesEditor.GroupBox1.Text = Me.ExerciseNumber.Text
 
         sCirclesEditor.TextBox1.Text = m_valueSet.Radius
@@ -211,6 +211,7 @@ Public Class CirclesExercise
             End If
 
         End If
+        End Using
         Return False
     End Function
 
