@@ -125,8 +125,9 @@ Partial Public Class ColorCombo
             rect.Height = e.Bounds.Height - 5
 
             ' Draw color rectangle
-            Dim brushRect As New SolidBrush(colorItem.Color)
-            grfx.FillRectangle(brushRect, rect)
+            Using brushRect As New SolidBrush(colorItem.Color)
+                grfx.FillRectangle(brushRect, rect)
+            End Using
             grfx.DrawRectangle(SystemPens.WindowText, rect)
 
             ' Determine brush for text
