@@ -520,6 +520,7 @@ Namespace Components
             myBrush.Dispose()
             myKeyBrush.Dispose()
             myFont.Dispose()
+            cellFormat.Dispose()
         End Sub
 
         Function Clone() As Object Implements ICloneable.Clone
