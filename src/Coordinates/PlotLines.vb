@@ -356,12 +356,15 @@ Public Class PlotLines
         For i = 0 To m_valueSets.Count - 1
             If m_valueSets(i).Coordinates.Count = valueSet.Coordinates.Count Then
                 Dim j As Integer
+                Dim allMatch As Boolean = True
                 For j = 0 To m_valueSets(i).Coordinates.Count - 1
-                    If m_valueSets(i).Coordinates(j).CoordinateX = valueSet.Coordinates(j).CoordinateX AndAlso _
-                            m_valueSets(i).Coordinates(j).CoordinateY = valueSet.Coordinates(j).CoordinateY Then
-                        Return True
+                    If Not (m_valueSets(i).Coordinates(j).CoordinateX = valueSet.Coordinates(j).CoordinateX AndAlso _
+                            m_valueSets(i).Coordinates(j).CoordinateY = valueSet.Coordinates(j).CoordinateY) Then
+                        allMatch = False
+                        Exit For
                     End If
                 Next
+                If allMatch Then Return True
             End If
         Next
         Return False
