@@ -843,6 +843,7 @@ Namespace Coordinates
                 If Not keyBrush Is Nothing Then keyBrush.Dispose()
                 If Not font Is Nothing Then font.Dispose()
                 If Not answerLine Is Nothing Then answerLine.Dispose()
+                If Not stringFormat Is Nothing Then stringFormat.Dispose()
 
             End Sub
 
