@@ -104,7 +104,7 @@ Namespace Coordinates
                         Me.Intercept = myIterator.Current.Value
                     Case "slope".ToLowerInvariant
                         ' An unparsable slope leaves Slope unchanged.
-                        If Single.TryParse(myIterator.Current.Value, fValue) = True Then
+                        If Single.TryParse(myIterator.Current.Value, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, fValue) = True Then
                             Me.Slope = fValue
                         End If
                 End Select
@@ -117,7 +117,7 @@ Namespace Coordinates
                         Case "intercept".ToLowerInvariant
                             Me.Intercept = myIterator.Current.Value
                         Case "slope".ToLowerInvariant
-                            If Single.TryParse(myIterator.Current.Value, fValue) = True Then
+                            If Single.TryParse(myIterator.Current.Value, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, fValue) = True Then
                                 Me.Slope = fValue
                             End If
                     End Select
