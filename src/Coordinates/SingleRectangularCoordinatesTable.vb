@@ -285,6 +285,7 @@ Namespace Coordinates
                 If keyBrush IsNot Nothing Then keyBrush.Dispose()
                 If myFont IsNot Nothing Then myFont.Dispose()
                 If penLine IsNot Nothing Then penLine.Dispose()
+                myThisStringFormat.Dispose()
             End Sub
             Public Function Clone() As Object Implements System.ICloneable.Clone
                 ' This is a shallow copy. Font and AnswerLine stay shared with the original.
