@@ -537,7 +537,7 @@ Public Class SlopeIntercept
 
     Public Overrides Function EditElement1() As Boolean
 
-        Dim myDialog As FormFontDialog = New FormFontDialog()
+        Using myDialog As FormFontDialog = New FormFontDialog()
 
         ' Color is hidden because the grid text color is set separately through GridFontColor.
         myDialog.HideColorOption = True
@@ -550,6 +550,7 @@ Public Class SlopeIntercept
         Else
             Return False
         End If
+        End Using
     End Function
 
 #End Region
