@@ -64,10 +64,13 @@ Namespace Coordinates
                 m_slopeInterceptEquationLabelX.Text = "x"
             End If
             ' The sign goes in its own text, so the intercept reads "+ 3" or "- 4" and never "+
-            ' -4". A zero intercept is hidden. This is skipped for slope 10, which already set its
-            ' own text.
+            ' -4". A zero intercept is hidden, unless the slope is also zero, when it reads "0".
+            ' This is skipped for slope 10, which already set its own text.
             If m_valueSet.Slope <> 10 Then
-                If m_valueSet.Intercept = 0 Then
+                If m_valueSet.Intercept = 0 AndAlso m_valueSet.Slope = 0 Then
+                    m_slopeInterceptEquationLabelIntercept.Text = "0"
+                    m_slopeInterceptEquationLabelIntercept.Visible = True
+                ElseIf m_valueSet.Intercept = 0 Then
                     m_slopeInterceptEquationLabelIntercept.Text = String.Empty
                     m_slopeInterceptEquationLabelIntercept.Visible = False
                 ElseIf m_valueSet.Intercept > 0 Then
