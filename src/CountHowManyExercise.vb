@@ -50,7 +50,9 @@ Public Class CountHowManyExercise
     Public Overrides Sub CalculateDimensions()
         ' measurements
         Me.InnerHeight = Me.m_Table.Height
-        Me.InnerWidth = Me.m_Table.Width + Me.m_Labels("equals").Width + Me.m_box.Width - 4
+        ' The table sits 4 right of the content's left, and 2 separate it from the sign and the sign
+        ' from the box.
+        Me.InnerWidth = Me.m_Table.Width + Me.m_Labels("equals").Width + Me.m_box.Width + 8
         Me.OuterWidth = Me.InnerWidth + Me.ExerciseNumberingAreaWidth
     End Sub
 
