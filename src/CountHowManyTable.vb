@@ -81,7 +81,7 @@ Public Class CountHowManyTable
         Dim leftRemainder As Integer = value Mod 10
 
         'get the Count of rows to be created
-        If leftRemainder = 0 Then
+        If leftRemainder <= 0 Then
             selectedCellNumber = value \ 10
         Else
             selectedCellNumber = (value \ 10) + 1
