@@ -68,7 +68,7 @@ Public Class CountingTableExercise
     End Function
     '------------------------------------------------------------
     Public Overrides Function Edit() As Boolean
-    Dim editor As New CountingTableEditor
+    Using editor As New CountingTableEditor
     editor.GroupBox1.Text = ExerciseNumber.Text
     editor.TextBox1.Text = CStr(MyValuesTable.CountFrom)
     editor.TextBox2.Text = CStr(MyValuesTable.CountBy)
@@ -88,6 +88,7 @@ Public Class CountingTableExercise
 
       End If
     End If
+    End Using
     Return False
 
   End Function
