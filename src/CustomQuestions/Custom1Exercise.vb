@@ -81,9 +81,9 @@ Public Class Custom1Exercise
         'ANSWER LABEL
         m_labels("answer").Text = m_valueSet.AnswerText
         m_labels("answer").Rtf = m_valueSet.AnswerRtf
-        m_labels("answer").CalculateInitialDimensions()
         m_labels("answer").Color = keyColor
         m_labels("answer").Font = New Font(myFont.Name, myFont.Size, myFont.Style)
+        m_labels("answer").CalculateInitialDimensions()
 
         'Hide the label if there is no text 
         If m_valueSet.AnswerText.Trim = String.Empty Then
