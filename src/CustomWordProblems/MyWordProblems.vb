@@ -679,7 +679,7 @@ Namespace CustomWordProblems
         Public Overrides Function EditElement1() As Boolean
             ' The dialog works on a clone, so Cancel leaves the templates unchanged. Names and
             ' objects are passed without cloning.
-            Dim templatesDialog As New WordProblemsTemplateEditor(DirectCast(ProblemTemplates.Clone, TCollection(Of WordProblemTemplate)), NumberFormat, ProblemNames, ProblemObjects)
+            Using templatesDialog As New WordProblemsTemplateEditor(DirectCast(ProblemTemplates.Clone, TCollection(Of WordProblemTemplate)), NumberFormat, ProblemNames, ProblemObjects)
             Dim res As DialogResult = templatesDialog.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
                 ' On OK the whole worksheet is regenerated, which replaces every problem and any
@@ -690,10 +690,11 @@ Namespace CustomWordProblems
             Else
                 Return False
             End If
+            End Using
         End Function
 
         Public Overrides Function EditElement2() As Boolean
-            Dim objectsDialog As New ProblemObjectsEditor(DirectCast(ProblemObjects.Clone, TCollection(Of ProblemObject)))
+            Using objectsDialog As New ProblemObjectsEditor(DirectCast(ProblemObjects.Clone, TCollection(Of ProblemObject)))
             Dim res As DialogResult = objectsDialog.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
                 ' Same pattern as the templates editor: edit a clone, then on OK replace the
@@ -704,10 +705,11 @@ Namespace CustomWordProblems
             Else
                 Return False
             End If
+            End Using
         End Function
 
         Public Overrides Function EditElement3() As Boolean
-            Dim namesDialog As New ProblemNamesEditor(DirectCast(ProblemNames.Clone, TCollection(Of ProblemName)))
+            Using namesDialog As New ProblemNamesEditor(DirectCast(ProblemNames.Clone, TCollection(Of ProblemName)))
             Dim res As DialogResult = namesDialog.ShowDialog
             If res = Windows.Forms.DialogResult.OK Then
                 ' Same pattern as the templates editor: edit a clone, then on OK replace the
@@ -718,6 +720,7 @@ Namespace CustomWordProblems
             Else
                 Return False
             End If
+            End Using
         End Function
 
         Public Overrides Function Clone() As Object
