@@ -34,7 +34,7 @@ Module WordProblemsUtilities
 
         pt = New ZallaLor.MathResourceStudio6.CustomWordProblems.WordProblemTemplate
         pt.QuestionTemplate = "If <nm1> wanted to pour a rectangular concrete area that is <num1(50-75)> feet by <num2(50-75)> feet by <num3(4-8)> inches deep to surround a circular pool that is <num4(8-12)> yds in diameter, how many cubic yards of concrete will <nm1> need?"
-        pt.Formula = "(((<num1>*<num2>)-((p*(<num4>/<2>)^<2>)*<9>))*<12>*<num3>)/<1296>"
+        pt.Formula = "(((<num1>*<num2>)-((p*(<num4>/<2>)^<2>)*<9>))*<num3>)/<324>"
         pt.AnswerTemplate = "<nm1> will need <ans(0:1)> cubic yards of concrete."
         pt.Active = True
         templates.Add(pt)
@@ -291,13 +291,13 @@ Module WordProblemsUtilities
         myOptions = Nothing
         myOptions = RegexOptions.IgnoreCase
         If gender = "male" Then
+            newText = Regex.Replace(newText, "\bher's\b", "his", myOptions)
             newText = Regex.Replace(newText, "\bher\b", "him", myOptions)
             newText = Regex.Replace(newText, "\bshe\b", "he", myOptions)
-            newText = Regex.Replace(newText, "\bher's\b", "his", myOptions)
         Else
             newText = Regex.Replace(newText, "\bhim\b", "her", myOptions)
             newText = Regex.Replace(newText, "\bhe\b", "she", myOptions)
-            newText = Regex.Replace(newText, "\bhis\b", "her's", myOptions)
+            newText = Regex.Replace(newText, "\bhis\b", "her", myOptions)
         End If
         Return newText
     End Function
