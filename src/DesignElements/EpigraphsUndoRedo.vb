@@ -70,9 +70,9 @@ Public Class EpigraphsUndoRedo
     ''' redo or edit.
     ''' </summary>
     Public Function UndoPull() As MyCollections.TCollection(Of Epigraph)
-        RedoStack.Add(CurrentData)
-
         If UndoStack.Count = 0 Then Return Nothing
+
+        RedoStack.Add(CurrentData)
 
         Dim temp As MyCollections.TCollection(Of Epigraph) = DirectCast(UndoStack(UndoStack.Count - 1), ZallaLor.MathResourceStudio6.MyCollections.TCollection(Of Epigraph))
         _currentData = temp
