@@ -56,7 +56,7 @@ Public Class MetricMeasureEditor
         End If
         ' The minus key is blocked while typing, but a pasted negative value still reaches this
         ' check.
-        If Me.TextBox1.Text.Substring(0, 1) = "-" Then
+        If Me.TextBox1.Text.Trim.Substring(0, 1) = "-" Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             Me.TextBox1.SelectionStart = 0
             Me.TextBox1.SelectionLength = 0

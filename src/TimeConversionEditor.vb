@@ -47,7 +47,7 @@ Public Class TimeConversionEditor
             Me.TextBox1.SelectionLength = 0
             Me.TextBox1.Focus()
             Return False
-        ElseIf Me.TextBox1.Text.Substring(0, 1) = "-" Then
+        ElseIf Me.TextBox1.Text.Trim.Substring(0, 1) = "-" Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             Me.TextBox1.SelectionStart = 0
             Me.TextBox1.SelectionLength = 0

@@ -51,7 +51,7 @@ Public Class MetricConversionEditor
         End If
         ' A typed minus sign is rejected in KeyPress, so this check only catches one that arrives
         ' by preset or pasted text.
-        If Me.TextBox1.Text.Substring(0, 1) = "-" Then
+        If Me.TextBox1.Text.Trim.Substring(0, 1) = "-" Then
             MsgBox("Value cannot be negative.",
                    MsgBoxStyle.Exclamation,
                    Application.ProductName)
