@@ -296,6 +296,7 @@ Public Class DigitalClock
         mySolidBrush.Dispose()
         myPen.Dispose()
         drawFont.Dispose()
+        properStringFormat.Dispose()
 
     End Sub
 
