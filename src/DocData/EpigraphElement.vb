@@ -343,7 +343,7 @@ Public Class EpigraphElement
   End Function
 
   Private Function EditFont() As Boolean
-    Dim frm As New FormFontDialog
+    Using frm As New FormFontDialog
     ' Text colour is edited through MyColor, so the dialog's colour option is hidden.
     frm.HideColorOption = True
     frm.MyFont = Me.MyFont
@@ -355,6 +355,7 @@ Public Class EpigraphElement
       result = False
     End If
     Return result
+    End Using
   End Function
 
   Public Overrides Function Clone() As Object
