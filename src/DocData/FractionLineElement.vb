@@ -391,7 +391,11 @@ Namespace DocData
             If applyChangeTo = FontChangeEnumeration.NumberLineLabels Then 'labels below the number line
                 ' A copy is taken because Dispose later disposes LineLabelsFont, and the caller's
                 ' font must not go with it.
+                Dim oldFont As Font = LineLabelsFont
                 LineLabelsFont = FontUtilities.GetFontClone(newFont)
+                If oldFont IsNot Nothing Then
+                    oldFont.Dispose()
+                End If
             End If
         End Sub
 #End Region
@@ -527,16 +531,19 @@ Namespace DocData
         ''' <returns>Returns True if font was changed; otherwise, False.</returns>
         Private Function EditFont() As Boolean
             'Open the font dialog
-            Dim fontDialog As New FormFontDialog With {
+            Using fontDialog As New FormFontDialog With {
                 .HideColorOption = True
             }
             ' The dialog opens on the current label font. Cancel returns False and leaves the font
             ' unchanged.
             fontDialog.MyFont = LineLabelsFont
             If fontDialog.ShowDialog() = DialogResult.OK Then
+                Dim oldFont As Font = LineLabelsFont
                 LineLabelsFont = fontDialog.MyFont
+                If oldFont IsNot Nothing AndAlso oldFont IsNot LineLabelsFont Then oldFont.Dispose()
                 Return True
             End If
+            End Using
             Return False
         End Function
 #End Region
