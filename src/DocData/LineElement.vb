@@ -179,12 +179,12 @@ Public Class LineElement
     Public Property MyColor As Color = Color.Black
 
     ''' <summary>
-    ''' The grid validator limits this to 1 through 10. The property has no initializer, so it
-    ''' starts at 0 until it is set.
+    ''' The grid validator limits this to 1 through 10. The property starts at 1, the minimum,
+    ''' until it is set.
     ''' </summary>
     <Browsable(True)>
     <PropertyValidator(GetType(PropertyValidatorMinMax), 1, 10)>
-    Public Property LineWidth As Integer
+    Public Property LineWidth As Integer = 1
 #End Region
 
     ''' <summary>
