@@ -255,7 +255,11 @@ Public Class NumberLineElement : Inherits DesignElement
 #Region " Public Methods - Apply Font/Color Change "
 
     Public Overrides Sub ApplyFontChange(ByVal applyChangeTo As FontChangeEnumeration, ByVal newFont As Font)
-        If applyChangeTo = FontChangeEnumeration.NumberLineLabels Then LineLabelsFont = FontUtilities.GetFontClone(newFont)
+        If applyChangeTo = FontChangeEnumeration.NumberLineLabels Then
+            Dim oldFont As Font = _lineLabelsFont
+            LineLabelsFont = FontUtilities.GetFontClone(newFont)
+            If oldFont IsNot Nothing AndAlso oldFont IsNot _lineLabelsFont Then oldFont.Dispose()
+        End If
     End Sub
 
     Public Overrides Sub ApplyColorChange(ByVal applyChangeTo As ColorChangeEnumeration, ByVal newColor As Color)
@@ -344,18 +348,21 @@ Public Class NumberLineElement : Inherits DesignElement
 #Region " Private Methods - EditFont "
 
     Private Function EditFont() As Boolean
-        Dim dialog As New FormFontDialog
-        dialog.HideColorOption = True
-        dialog.MyFont = LineLabelsFont
+        Using dialog As New FormFontDialog
+            dialog.HideColorOption = True
+            dialog.MyFont = LineLabelsFont
 
-        ' Returns True only when the user confirms with OK. Otherwise the font is left unchanged
-        ' and False is returned.
-        If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-            LineLabelsFont = dialog.MyFont
-            Return True
-        Else
-            Return False
-        End If
+            ' Returns True only when the user confirms with OK. Otherwise the font is left unchanged
+            ' and False is returned.
+            If dialog.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim oldFont As Font = _lineLabelsFont
+                LineLabelsFont = dialog.MyFont
+                If oldFont IsNot Nothing AndAlso oldFont IsNot _lineLabelsFont Then oldFont.Dispose()
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
 #End Region
