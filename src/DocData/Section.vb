@@ -129,7 +129,7 @@ Public MustInherit Class Section
         ' The last element cannot move down. For example, with active index 2 the element is
         ' removed, the clone is inserted after the element that shifted into position 2, and the
         ' index becomes 3.
-        If ActiveDataElementIndex = DataElements.Count - 1 Then Return False
+        If ActiveDataElementIndex >= DataElements.Count - 1 Then Return False
 
         Dim element As Element = DirectCast(DataElements.Item(ActiveDataElementIndex).Clone, Element)
         DataElements.RemoveAt(ActiveDataElementIndex)
