@@ -129,12 +129,11 @@ Public Class TitleGroupEpigraph
             Return _myFont
         End Get
         Set(ByVal value As Font)
-            ' When the built description differs from the stored one, the EditMyFont setter
-            ' replaces _myFont with the font parsed from that text. The font kept can therefore be
-            ' a different object from value.
+            ' The description is written to the field directly, so the font kept is the same
+            ' object as value and is not replaced by a font parsed from that text.
             _myFont = value
             If _myFont IsNot Nothing Then
-                EditMyFont = _myFont.Name & ", " & CStr(_myFont.Size) & ", " & _myFont.Style.ToString
+                _editMyFont = _myFont.Name & ", " & CStr(_myFont.Size) & ", " & _myFont.Style.ToString
             Else
                 ' With a Nothing font, the description ends up empty on either path of the
                 ' EditMyFont setter.
