@@ -460,7 +460,9 @@ Public Class LineProperties
         Dim tagItr As XPathNodeIterator = myIterator.Current.SelectDescendants(prefix, "http://www.zallalor.com", False)
 
         ' There are all our first level children
-        tagItr.MoveNext()
+        If Not tagItr.MoveNext() Then
+            Return True
+        End If
         tagItr = tagItr.Current.SelectChildren(Xml.XPath.XPathNodeType.Element) ' Nodes Of Interest (NOIs)
 
         ' With no child elements the loop is skipped and every line setting keeps its current
@@ -689,6 +691,9 @@ Public Class PictureProperties
         ' picture settings loads with the picture hidden. It does not keep whatever this
         ' instance held. The reset image is DefaultPicture, not the Coloring1 image a new
         ' instance starts with.
+        If _image IsNot Nothing Then
+            _image.Dispose()
+        End If
         Image = ImageUtilities.GetClonedImage(My.Resources.DefaultPicture)
 
         ' Set default to hide the current image
@@ -725,6 +730,10 @@ Public Class PictureProperties
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                If _image IsNot Nothing Then
+                    _image.Dispose()
+                    _image = Nothing
+                End If
             End If
 
         End If
