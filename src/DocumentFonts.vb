@@ -180,8 +180,9 @@ Public Class DocumentFonts
         ' The editor font takes the face and style of the system message box font, but its size is
         ' fixed at 9.75 points, so editor text keeps the same size whatever the system font size
         ' is.
-        Dim defaultEditorFontSystem As Font = SystemFonts.MessageBoxFont
-        DefaultEditorFont = New Font(defaultEditorFontSystem.Name, 9.75, defaultEditorFontSystem.Style)
+        Using defaultEditorFontSystem As Font = SystemFonts.MessageBoxFont
+            DefaultEditorFont = New Font(defaultEditorFontSystem.Name, 9.75, defaultEditorFontSystem.Style)
+        End Using
 
         ' DefaultFont must be set before the lines below, because every other document font copies
         ' its name and style.
