@@ -393,7 +393,7 @@ Public Class DocumentPages
                     m_rollbackSectionSegment.Finish()
                     elementSegment = GetNewTwoColumnRollBackElementSegment(displayElement, rollBackColumnIndex, rowCounter)
                 End If
-                elementSegment.AddItemRow(displayRow, m_currentPage.Index)
+                elementSegment.AddItemRow(displayRow, m_rollbackPage.Index)
                 rowCounter += 1
             Next
             FinishRollbackElementSegment(elementSegment) 'Update the container with the available space and element listing
