@@ -112,8 +112,7 @@ Public Module Exceptions
     ''' Get inner exception
     ''' </summary>
     Private Function GetInnerException(ByVal ex As Exception) As String
-        ' Only the first inner exception's stack is trimmed, and that text is repeated under every
-        ' level of the chain.
+        ' Each level of the chain shows its own trimmed stack.
         Dim stackTrace As String = String.Empty
         Try
             If ex.InnerException IsNot Nothing Then stackTrace = ex.InnerException.StackTrace Else Return String.Empty
@@ -160,7 +159,7 @@ Public Module Exceptions
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION {0}: {1}{2}", CStr(innerExceptionCount), myInnerException.GetType, vbNewLine)
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION MESSAGE: {0}{1}", myInnerException.Message, vbNewLine)
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION SOURCE: {0}{1}", myInnerException.Source, vbNewLine)
-            errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION STACK: {0}{1}{1}", stackBuilder, vbNewLine)
+            errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION STACK: {0}{1}{1}", If(innerExceptionCount = 1, stackBuilder.ToString(), TrimStackTrace(myInnerException.StackTrace)), vbNewLine)
 
             myInnerException = myInnerException.InnerException
             ' At most 10 levels of the chain are written.
@@ -168,6 +167,35 @@ Public Module Exceptions
         End While
 
         Return errorString
+    End Function
+
+    ''' <summary>
+    ''' Trims the path part of each stack line, as done for the first inner exception.
+    ''' </summary>
+    Private Function TrimStackTrace(ByVal stackTrace As String) As String
+        If stackTrace = String.Empty Then Return String.Empty
+        Dim original As String = stackTrace
+        Dim stackBuilder As New System.Text.StringBuilder
+        Try
+            For j As Integer = 1 To 100
+                Dim dirI As Integer = stackTrace.IndexOf("\", System.StringComparison.OrdinalIgnoreCase)
+                If dirI <> -1 Then
+                    stackBuilder.Append(stackTrace.Substring(0, dirI - 2))
+                    stackTrace = stackTrace.Substring(dirI, stackTrace.Length - dirI)
+                End If
+                Dim colonI As Integer = stackTrace.IndexOf(":", System.StringComparison.OrdinalIgnoreCase)
+                If colonI <> -1 Then
+                    stackTrace = stackTrace.Substring(colonI, stackTrace.Length - colonI)
+                End If
+                If stackTrace.IndexOfAny("\".ToCharArray) = -1 Then stackBuilder.Append(stackTrace)
+                If stackTrace.IndexOfAny("\".ToCharArray) <= 0 Then Exit For
+            Next
+        Catch nullE As System.ArgumentNullException
+            Return original
+        Catch rangeE As System.ArgumentOutOfRangeException
+            Return original
+        End Try
+        Return stackBuilder.ToString()
     End Function
 
 #End Region
