@@ -39,8 +39,7 @@ Public Class ExpandedNotationEditor
     End Sub
 
     ''' <summary>
-    ''' A failed TryParse exits first, so the text is not empty when Substring(0, 1) checks for a
-    ''' leading minus.
+    ''' A failed TryParse exits first, so only a parsed value is checked for being negative.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
         Dim input As Decimal
@@ -53,7 +52,7 @@ Public Class ExpandedNotationEditor
             Return False
         End If
         ' make sure it is not negative
-        If (TextBox1.Text.Substring(0, 1) = "-") Then
+        If (input < 0) Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 0
