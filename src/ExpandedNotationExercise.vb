@@ -210,7 +210,7 @@ Public Class ExpandedNotationExercise
 
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New ExpandedNotationEditor()
+        Using editor As New ExpandedNotationEditor()
 
         ' Edit returns True only when the value changed and the solution was recalculated.
         ' Refreshing the layout is left to the caller.
@@ -226,6 +226,7 @@ Public Class ExpandedNotationExercise
                 Return True
             End If
         End If
+        End Using
 
         Return False
 
