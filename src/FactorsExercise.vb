@@ -161,7 +161,7 @@ Public Class FactorsExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New FactorsEditor
+        Using editor As New FactorsEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = _valueSet.NumericValue
@@ -177,6 +177,7 @@ Public Class FactorsExercise
                 Return True
             End If
         End If
+        End Using
 
         Return False
     End Function
