@@ -50,6 +50,7 @@ Public Class FieldProperties
                     _editFieldFont = value
                     ' Sets the backing field, not FieldFont, because the FieldFont setter writes
                     ' EditFieldFont and the two setters would otherwise call each other.
+                    If _fieldFont IsNot Nothing Then _fieldFont.Dispose()
                     _fieldFont = myFont
                 Else
                     ' Text that cannot be parsed is thrown away. The field shows the current font
