@@ -167,7 +167,11 @@ Module FileUtilities
     Public Function AcquireTemplatesFolder() As String
         Dim templatesDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.Templates
         If (templatesDirectory = String.Empty) Then
-            templatesDirectory = AcquireMathResourceStudioDocumentsFolder() & "\Templates"
+            templatesDirectory = AcquireMathResourceStudioDocumentsFolder()
+            If templatesDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            templatesDirectory &= "\Templates"
         End If
         Dim message = DirectoryExists(templatesDirectory)
         If message <> String.Empty Then
@@ -187,7 +191,11 @@ Module FileUtilities
 
         Dim serviceDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.Currency
         If serviceDirectory = String.Empty Then
-            serviceDirectory = AcquireMathResourceStudioDocumentsFolder() & "\Currency Collections"
+            serviceDirectory = AcquireMathResourceStudioDocumentsFolder()
+            If serviceDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            serviceDirectory &= "\Currency Collections"
 
         End If
 
@@ -205,7 +213,11 @@ Module FileUtilities
 
         Dim serviceDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.SmallImages
         If serviceDirectory = String.Empty Then
-            serviceDirectory = AcquireMathResourceStudioDocumentsFolder() & "\Small Image Collections"
+            serviceDirectory = AcquireMathResourceStudioDocumentsFolder()
+            If serviceDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            serviceDirectory &= "\Small Image Collections"
         End If
 
         Dim message = DirectoryExists(serviceDirectory)
@@ -226,7 +238,11 @@ Module FileUtilities
 
         Dim serviceDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.NumberWords
         If serviceDirectory = String.Empty Then
-            serviceDirectory = AcquireDataDirectory() & "\Number Words"
+            serviceDirectory = AcquireDataDirectory()
+            If serviceDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            serviceDirectory &= "\Number Words"
 
         End If
 
@@ -253,7 +269,11 @@ Module FileUtilities
     Public Function AcquireDataDirectory() As String
         Dim documentsDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.Data
         If documentsDirectory = String.Empty Then
-            documentsDirectory = AcquireMathResourceStudioDocumentsFolder() & "\Data"
+            documentsDirectory = AcquireMathResourceStudioDocumentsFolder()
+            If documentsDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            documentsDirectory &= "\Data"
         End If
         Dim message = DirectoryExists(documentsDirectory)
         If message <> String.Empty Then
@@ -269,7 +289,11 @@ Module FileUtilities
     Public Function AcquireEpigraphsFolder() As String
         Dim epigraphsDirectory As String = FormWorkspace.AppSettings.MyDefaultFolders.Epigraphs
         If epigraphsDirectory = String.Empty Then
-            epigraphsDirectory = AcquireMathResourceStudioDocumentsFolder() & "\Epigraphs"
+            epigraphsDirectory = AcquireMathResourceStudioDocumentsFolder()
+            If epigraphsDirectory = String.Empty Then
+                Return String.Empty
+            End If
+            epigraphsDirectory &= "\Epigraphs"
         End If
         Dim message = DirectoryExists(epigraphsDirectory)
         If message <> String.Empty Then
@@ -588,6 +612,8 @@ Module FileUtilities
             End While
 
             Return fileVersionInformation
+        Catch InvalidCastException As InvalidCastException
+            Return Nothing
         Finally
             If navigator IsNot Nothing Then
                 navigator = Nothing
