@@ -73,6 +73,8 @@ Public Class Footer : Implements IDisposable, ICloneable
                             m_picture.Alignment = "Center"
                             m_picture.Left = innerPageLeft + (innerPageWidth \ 2) - (picWidth \ 2)
                     End Select
+                Else
+                    m_picture.Visible = False
                 End If
             Else
                 m_picture.Visible = False
