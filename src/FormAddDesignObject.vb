@@ -47,8 +47,9 @@ Public Class FormAddDesignObject
   End Sub
 
   Private Sub TextBoxName_TextChanged(sender As Object, e As EventArgs) Handles TextBoxName.TextChanged
-    ' A name of only spaces keeps OK disabled, because OK makes no other empty-name check.
-    If TextBoxName.Text.Trim <> String.Empty Then
+    ' A name of only spaces, or one holding characters forbidden in file names (such as pasted
+    ' text), keeps OK disabled, because OK makes no other name check.
+    If TextBoxName.Text.Trim <> String.Empty AndAlso TextBoxName.Text.IndexOfAny(Path.GetInvalidFileNameChars()) < 0 Then
       ButtonOk.Enabled = True
     Else
       ButtonOk.Enabled = False
@@ -70,12 +71,12 @@ Public Class FormAddDesignObject
           Me.Close()
         Else
           ' Selecting the whole name lets the user type a different one straight away.
-          TextBoxName.SelectionLength = CInt(TextBoxName.Text.Length)
           TextBoxName.SelectionStart = 0
+          TextBoxName.SelectionLength = CInt(TextBoxName.Text.Length)
         End If
       Else
-        TextBoxName.SelectionLength = CInt(TextBoxName.Text.Length)
         TextBoxName.SelectionStart = 0
+        TextBoxName.SelectionLength = CInt(TextBoxName.Text.Length)
       End If
 
     Else
