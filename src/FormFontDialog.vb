@@ -82,6 +82,8 @@ Public Class FormFontDialog
         If Me.DialogResult = Windows.Forms.DialogResult.OK Then
             If Me.FontSizeOk = False Then
                 e.Cancel = True
+            Else
+                ShowSample()
             End If
         End If
     End Sub
@@ -105,6 +107,7 @@ Public Class FormFontDialog
             ' GetFontStyleFromString.
             ComboBoxExStyles.Items.Add(FontStyle.Bold.ToString() + ", " + FontStyle.Italic.ToString)
         End If
+        fontFam.Dispose()
         Dim bFound As Boolean
         Dim i As Integer
         For i = 0 To ComboBoxExStyles.Items.Count - 1
