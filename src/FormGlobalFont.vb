@@ -533,6 +533,7 @@ Public Class FormGlobalFont
         If CBool(family.IsStyleAvailable(FontStyle.Italic) And family.IsStyleAvailable(FontStyle.Bold)) = True Then
             ComboBoxExStyles.Items.Add(FontStyle.Bold.ToString & ", " & FontStyle.Italic.ToString)
         End If
+        family.Dispose()
 
         ' keep same font style if selected font has that style available
         Dim k As Integer
