@@ -115,7 +115,10 @@ Public Class FormNumbering
     Private Sub FormNumbering_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If Me.DialogResult = Windows.Forms.DialogResult.OK Then
             ' A size outside 4 to 144 shows a warning and keeps the dialog open.
-            If Not FontSizeOk() Then e.Cancel = True
+            If Not FontSizeOk() Then
+                e.Cancel = True
+                Return
+            End If
             ' The result is read from the sample label, so the caller gets the font last
             ' previewed; the label changes only when the size was valid.
             FontNumbering = LabelSampleText.Font
