@@ -92,9 +92,9 @@ Public Class FormOptions
         ToolTip1.SetToolTip(TextBoxEpigraphs, TextBoxEpigraphs.Text)
         TextBoxCurrency.Text = FileUtilities.AcquireCurrencyCollectionsFolder
         ToolTip1.SetToolTip(TextBoxCurrency, TextBoxCurrency.Text)
-        TextBoxNumberWords.Text = FileUtilities.AcquireNumberWordsFilePath
+        TextBoxNumberWords.Text = FileUtilities.AcquireNumberWordsFolder
         ToolTip1.SetToolTip(TextBoxNumberWords, TextBoxNumberWords.Text)
-        TextBoxSmallImages.Text = FileUtilities.AcquireSmallImageCollectionFilePath
+        TextBoxSmallImages.Text = FileUtilities.AcquireSmallImageCollectionsFolder
         ToolTip1.SetToolTip(TextBoxSmallImages, TextBoxSmallImages.Text)
         TextBoxNumberWordsFile.Text = FileUtilities.AcquireNumberWordsFilePath
         ToolTip1.SetToolTip(TextBoxNumberWordsFile, TextBoxNumberWordsFile.Text)
