@@ -297,6 +297,8 @@ Public MustInherit Class FractionExercise
         Me.Labels("operand").Left = newLeft
         newLeft += Me.Labels("operand").Width
 
+        newLeft += 2 'REFINE SPACING BEFORE DRAWING FRACTION 2
+
         'FRACTION 2
         Me.Fraction2.SetHorizontalLeft(newLeft)
         newLeft += Me.Fraction2.Width
