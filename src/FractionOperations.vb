@@ -419,6 +419,7 @@ Public Class FractionRectangle
     y1 = (CSng(Me.Top) * zoom) - topOffset
     y2 = (CSng(Me.Top + Me.Height) * zoom) - topOffset
     myGraphics.DrawLine(pen, x1, y1, x2, y2)
+    pen.Dispose()
 
     For Each row As Row In Me.Rows
       row.Draw(myGraphics, leftOffset, topOffset, zoom, drawKey, toPrinter)
@@ -552,6 +553,7 @@ Public Class FractionRectangle
       Dim y2 As Single = (CSng(Me.Top + Me.Height) * zoom) - topOffset
 
       myGraphics.DrawLine(pen, x1, y1, x2, y2)
+      pen.Dispose()
 
     End Sub
 
@@ -719,6 +721,7 @@ Public Class FractionRectangle
       Dim y2 As Single = (CSng(Me.Top) * zoom) - topOffset
 
       myGraphics.DrawLine(pen, x1, y1, x2, y2)
+      pen.Dispose()
 
       ' Only shaded cells are filled. Unshaded cells show the page background behind the
       ' outline.
@@ -739,6 +742,12 @@ Public Class FractionRectangle
     Public Function Clone() As Object Implements ICloneable.Clone
 
       Dim clonedSelf As Row = CType(Me.MemberwiseClone(), Row)
+
+      Dim clonedCells As New TCollection(Of Cell)
+      For Each cell As Cell In Me.Cells
+        clonedCells.Add(CType(cell.Clone(), Cell))
+      Next cell
+      clonedSelf.Cells = clonedCells
 
       Return (clonedSelf)
 
@@ -901,6 +910,7 @@ Public Class FractionRectangle
       Dim cellHeight As Single = CSng(Me.Height) * zoom
 
       myGraphics.FillRectangle(brush, x, y, cellWidth, cellHeight)
+      brush.Dispose()
 
     End Sub
 
