@@ -354,19 +354,20 @@ Namespace Fractions
         Public Overrides Function Edit() As Boolean
             ' opens the Editor and returns true if value selected, false otherwise
 
-            Dim comparingFractionsEditor As New ComparingFractionsEditor
-            comparingFractionsEditor.GroupBox1.Text = ExerciseNumber.Text
-            comparingFractionsEditor.Setup(FractionValueGroup)
-            Dim result As DialogResult = comparingFractionsEditor.ShowDialog()
+            Using comparingFractionsEditor As New ComparingFractionsEditor
+                comparingFractionsEditor.GroupBox1.Text = ExerciseNumber.Text
+                comparingFractionsEditor.Setup(FractionValueGroup)
+                Dim result As DialogResult = comparingFractionsEditor.ShowDialog()
 
-            If result = DialogResult.OK Then
-                FractionValueGroup = comparingFractionsEditor.AcquireEditedValues()
-                UpdateValues(FractionValueGroup)
-                CalculateSolution()
-                Return True
-            Else
-                Return False
-            End If
+                If result = DialogResult.OK Then
+                    FractionValueGroup = comparingFractionsEditor.AcquireEditedValues()
+                    UpdateValues(FractionValueGroup)
+                    CalculateSolution()
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
 
         End Function
 
