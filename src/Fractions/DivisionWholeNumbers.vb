@@ -227,7 +227,8 @@ Inherits DocData.ExerciseSet
 
                 ' Compares the new pair with every set already stored for this run.
                 For k As Integer = 0 To j - 1
-                    If fraction1 = ValueSets(k).Fraction1 And fraction2 = ValueSets(k).Fraction2 Then
+                    If (taskType = 0 AndAlso fraction1 = ValueSets(k).Fraction1 AndAlso fraction2 = ValueSets(k).Fraction2) OrElse
+                            (taskType <> 0 AndAlso fraction2 = ValueSets(k).Fraction1 AndAlso fraction1 = ValueSets(k).Fraction2) Then
                         duplicatePresent = True
                         Exit For
                     Else
