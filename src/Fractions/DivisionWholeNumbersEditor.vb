@@ -69,13 +69,13 @@ Namespace Fractions
         ''' </summary>
         Private Function IsValidEdit() As Boolean
             'Number cannot be nothing or zero
-            If txtNum.Text.Trim = "" Or txtNum.Text.Trim = CStr(0) Then
+            If txtNum.Text.Trim = "" OrElse Val(txtNum.Text.Trim) = 0 Then
                 InvalidMessage(txtNum)
                 Return False
             End If
 
             'Denominator cannot be nothing or zero
-            If txtDen.Text.Trim = "" Or txtDen.Text.Trim = CStr(0) Then
+            If txtDen.Text.Trim = "" OrElse Val(txtDen.Text.Trim) = 0 Then
                 InvalidMessage(txtDen)
                 Return False
             End If
