@@ -679,7 +679,7 @@ Public Class EquivalentFractionsExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New EquivalentFractionsEditor
+        Using editor As New EquivalentFractionsEditor
 
         With editor
             .GroupBox1.Text = ExerciseNumber.Text
@@ -700,6 +700,7 @@ Public Class EquivalentFractionsExercise
                 Return False
             End If
         End With
+        End Using
 
     End Function
 
