@@ -40,15 +40,20 @@ Public Class EquivalentFractionsEditor
 
     Private Function IsValidEdit() As Boolean
         ' The numerator is checked first, so only one message shows at a time.
-        If (txtNum1.Text = "") Or (txtNum1.Text = "0") Then
+        If Not IsPositiveInteger(txtNum1.Text) Then
             InvalidMessage(txtNum1)
             Return False
-        ElseIf (txtDen1.Text = "") Or (txtDen1.Text = "0") Then
+        ElseIf Not IsPositiveInteger(txtDen1.Text) Then
             InvalidMessage(txtDen1)
             Return False
         Else
             Return True
         End If
+    End Function
+
+    Private Shared Function IsPositiveInteger(text As String) As Boolean
+        Dim value As Integer
+        Return Integer.TryParse(text, value) AndAlso value > 0
     End Function
 
     Private Shared Sub InvalidMessage(txtBox As TextBox)
