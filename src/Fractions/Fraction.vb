@@ -291,8 +291,10 @@ Namespace Fractions
 
                     numerator = numerator Mod denominator
 
-                    If cardinalNumber = 1 And numeratorIsNegative Then cardinalNumber = 0 - cardinalNumber
+                    If numeratorIsNegative Then cardinalNumber = 0 - cardinalNumber
                 End If
+            ElseIf numeratorIsNegative Then
+                numerator = 0 - numerator
             End If
 
             Me._numerator = numerator
@@ -389,12 +391,15 @@ Namespace Fractions
         ''' </summary>
         Private Overloads Shared Function MixedNumberToImproperFraction(ByVal frac As Fraction) As Fraction
             Dim numerator, denominator As Integer
+            denominator = frac.Denominator
+            If denominator = 0 Then denominator = 1
             If frac.CardinalNumber > 0 Then
-                numerator = frac.CardinalNumber * frac.Denominator + frac.Numerator
+                numerator = frac.CardinalNumber * denominator + frac.Numerator
+            ElseIf frac.CardinalNumber < 0 Then
+                numerator = frac.CardinalNumber * denominator - frac.Numerator
             Else
                 numerator = frac.Numerator
             End If
-            denominator = frac.Denominator
             Dim improperFraction As New Fraction(numerator, denominator, 0)
             Return improperFraction
         End Function
@@ -435,6 +440,7 @@ Namespace Fractions
                     ' Integer "/" yields a Double, so the fractional part carries Double
                     ' precision: 2 1/3 gives about 2.3333.
                     result = CType(Me._numerator / Me._denominator, Decimal)
+                    If Me._cardinalNumber < 0 Then result = 0 - result
                     result += CType(Me._cardinalNumber, Decimal)
                 Else
                     result = CType(Me._cardinalNumber, Decimal)
@@ -613,7 +619,7 @@ Namespace Fractions
             Dim num2 As Long = CType(fraction2.CardinalNumber * den2 + fraction2.Numerator, Long)
 
             Dim numerator As Long = num1 * num2
-            Dim denominator As Long = den1 * den2
+            Dim denominator As Long = CType(den1, Long) * den2
 
             'Change made 7-9-2015 to reduce fraction sizes to avoid overflow
             If numerator > Integer.MaxValue OrElse denominator > Integer.MaxValue Then
@@ -646,7 +652,7 @@ Namespace Fractions
             Dim num2 As Long = CType(fraction2.CardinalNumber * den2 + fraction2.Numerator, Long)
 
             Dim numerator As Long = num1 * num2
-            Dim denominator As Long = den1 * den2
+            Dim denominator As Long = CType(den1, Long) * den2
 
             'Change made 7-9-2015 to reduce fraction sizes to avoid overflow
             If numerator > Integer.MaxValue OrElse denominator > Integer.MaxValue Then
@@ -751,7 +757,7 @@ Namespace Fractions
                 Return False
             End If
             Dim denominator, numerator1, numerator2 As Integer
-            If Not frac1._denominator = frac2._denominator Then
+            If Not frac1._denominator = frac2._denominator AndAlso frac1._denominator <> 0 AndAlso frac2._denominator <> 0 Then
                 denominator = frac1._denominator * frac2._denominator
                 numerator1 = (denominator \ frac1._denominator) * frac1._numerator
                 numerator2 = (denominator \ frac2._denominator) * frac2._numerator
@@ -789,7 +795,7 @@ Namespace Fractions
                 Return -1
             End If
             Dim denominator, numerator1, numerator2 As Integer
-            If Not frac1._denominator = frac2._denominator Then
+            If Not frac1._denominator = frac2._denominator AndAlso frac1._denominator <> 0 AndAlso frac2._denominator <> 0 Then
                 denominator = frac1._denominator * frac2._denominator
                 numerator1 = (denominator \ frac1._denominator) * frac1._numerator
                 numerator2 = (denominator \ frac2._denominator) * frac2._numerator
@@ -825,7 +831,7 @@ Namespace Fractions
                 Return False
             End If
             Dim denominator, numerator1, numerator2 As Integer
-            If Not frac1._denominator = frac2._denominator Then
+            If Not frac1._denominator = frac2._denominator AndAlso frac1._denominator <> 0 AndAlso frac2._denominator <> 0 Then
                 denominator = frac1._denominator * frac2._denominator
                 numerator1 = (denominator \ frac1._denominator) * frac1._numerator
                 numerator2 = (denominator \ frac2._denominator) * frac2._numerator
@@ -847,8 +853,8 @@ Namespace Fractions
                 Throw New ArgumentNullException(NameOf(fraction2))
             End If
 
-            ' Combines the field-wise = with the value-based <.
-            If fraction1 = fraction2 Or fraction1 < fraction2 Then Return True
+            ' Compares by value, so equal values in different forms count as equal.
+            If Compare(fraction1, fraction2) <= 0 Then Return True
 
             Return False
         End Operator
@@ -860,8 +866,8 @@ Namespace Fractions
                 Throw New ArgumentNullException(NameOf(fraction2))
             End If
 
-            ' Combines the field-wise = with the value-based >.
-            If fraction1 = fraction2 Or fraction1 > fraction2 Then Return True
+            ' Compares by value, so equal values in different forms count as equal.
+            If Compare(fraction1, fraction2) >= 0 Then Return True
 
             Return False
         End Operator
@@ -901,6 +907,8 @@ Namespace Fractions
             writer.WriteAttributeString("wholeNumber", CardinalNumber.ToString(CultureInfo.InvariantCulture))
             writer.WriteAttributeString("numerator", Numerator.ToString(CultureInfo.InvariantCulture))
             writer.WriteAttributeString("denominator", Denominator.ToString(CultureInfo.InvariantCulture))
+            ' EquivalentFractionsValueSet.ReadFraction reads the hidden flags by position, the
+            ' numerator's first. Saved files hold them in this order under these names, so keep both.
             writer.WriteAttributeString("hiddenDenominator", CStr(HiddenNumerator))
             writer.WriteAttributeString("hiddenNumerator", CStr(HiddenDenominator))
             writer.WriteEndElement()
