@@ -187,6 +187,7 @@ Namespace Fractions
             y2 = (Me.Top + Me.Height) * zoom - topOffset
 
             myGraphics.DrawLine(pen, x1, y1, x2, y2)
+            pen.Dispose()
 
             For Each row In Rows
                 row.Draw(myGraphics, leftOffset, topOffset, zoom, drawKey, toPrinter)
@@ -305,6 +306,7 @@ Namespace Fractions
                 Dim y2 As Single = (Me.Top + Me.Height) * zoom - topOffset
 
                 myGraphics.DrawLine(pen, x1, y1, x2, y2)
+                pen.Dispose()
             End Sub
 
             Public Function Clone() As Object Implements System.ICloneable.Clone
@@ -438,6 +440,7 @@ Namespace Fractions
                 ' The top line is drawn before the cells, so a shaded cell's fill is painted over
                 ' it.
                 myGraphics.DrawLine(pen, x1, y1, x2, y2)
+                pen.Dispose()
 
                 ' Unshaded cells are not filled.
                 For Each cell In Me.Cells
@@ -449,6 +452,11 @@ Namespace Fractions
 
             Public Function Clone() As Object Implements System.ICloneable.Clone
                 Dim newRectangle As Row = Me.MemberwiseClone
+                Dim newCells As New TCollection(Of Cell)
+                For Each cell In Me.Cells
+                    newCells.Add(CType(cell.Clone, Cell))
+                Next
+                newRectangle.Cells = newCells
                 Return newRectangle
             End Function
 
@@ -544,6 +552,7 @@ Namespace Fractions
                 Dim cellHeight As Single = Me.Height * zoom
 
                 myGraphics.FillRectangle(backBrush, x, y, cellWidth, cellHeight)
+                backBrush.Dispose()
             End Sub
 
             Public Function Clone() As Object Implements System.ICloneable.Clone
