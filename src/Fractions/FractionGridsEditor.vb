@@ -39,13 +39,13 @@ Public Class FractionGridsEditor
         End Select
     End Sub
     Private Function IsValidEdit() As Boolean
-        ' Empty text and a lone "0" are rejected. MaxLength 2 keeps each value below 100.
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        ' Empty text and a zero value are rejected. MaxLength 2 keeps each value below 100.
+        If txtNum1.Text = "" Or Val(txtNum1.Text) = 0 Then
             InvalidMessage(txtNum1)
             Return False
         End If
 
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text = "" Or Val(txtDen1.Text) = 0 Then
             InvalidMessage(txtDen1)
             Return False
         End If
