@@ -311,21 +311,22 @@ Public Class FractionGridsExercise
 #Region " Edit "
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New FractionGridsEditor
+        Using editor As New FractionGridsEditor
 
-        ' Setup the template.
-        editor.GroupBox1.Text = ExerciseNumber.Text
-        editor.Setup(ValueSet.Fraction)
+            ' Setup the template.
+            editor.GroupBox1.Text = ExerciseNumber.Text
+            editor.Setup(ValueSet.Fraction)
 
-        If editor.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ' The fraction is stored first, so the label is rebuilt from the value set. True tells
-            ' the caller that something changed.
-            ValueSet.Fraction = editor.AcquireEditedValues()
-            UpdateValues(ValueSet.Fraction)
-            Return True
-        Else
-            Return False
-        End If
+            If editor.ShowDialog = Windows.Forms.DialogResult.OK Then
+                ' The fraction is stored first, so the label is rebuilt from the value set. True tells
+                ' the caller that something changed.
+                ValueSet.Fraction = editor.AcquireEditedValues()
+                UpdateValues(ValueSet.Fraction)
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 #End Region
 
