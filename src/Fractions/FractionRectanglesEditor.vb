@@ -45,12 +45,12 @@ Public Class FractionRectanglesEditor
 
     Private Function IsValidEdit() As Boolean
         'test numerator
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        If txtNum1.Text = "" Or Val(txtNum1.Text) = 0 Then
             InvalidMessage(txtNum1)
             Return False
         End If
         'test denominator
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text = "" Or Val(txtDen1.Text) = 0 Then
             InvalidMessage(txtDen1)
             Return False
         End If
