@@ -278,7 +278,7 @@ Public Class FractionRectanglesExercise
 
     Public Overrides Function Edit() As Boolean
         'create a new exercise editor
-        Dim editor As FractionRectanglesEditor = New FractionRectanglesEditor()
+        Using editor As FractionRectanglesEditor = New FractionRectanglesEditor()
         'set the title of the editor form to the exercise number
         editor.GroupBox1.Text = ExerciseNumber.Text
         'set up the editor by passing the values
@@ -298,6 +298,7 @@ Public Class FractionRectanglesExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object
