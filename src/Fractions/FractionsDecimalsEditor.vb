@@ -48,12 +48,18 @@ Public Class FractionsDecimalsEditor
     End Sub
 
     Private Function IsValidEdit() As Boolean
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        Dim value As Integer
+        If txtWhl1.Text <> "" AndAlso Not Integer.TryParse(txtWhl1.Text, value) Then
+            InvalidMessage(txtWhl1)
+            Return False
+        End If
+
+        If Not Integer.TryParse(txtNum1.Text, value) OrElse value <= 0 Then
             InvalidMessage(txtNum1)
             Return False
         End If
 
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If Not Integer.TryParse(txtDen1.Text, value) OrElse value <= 0 Then
             InvalidMessage(txtDen1)
             Return False
         End If
@@ -76,8 +82,9 @@ Public Class FractionsDecimalsEditor
     End Function
 
     Private Sub MyEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing with OK is cancelled while the numerator or denominator is blank or zero, so
-        ' AcquireEditedValues only reads checked values. Closing with Cancel skips the check.
+        ' Closing with OK is cancelled while a box holds no valid number or the numerator or
+        ' denominator is blank or zero, so AcquireEditedValues only reads checked values. Closing
+        ' with Cancel skips the check.
         If Me.DialogResult = System.Windows.Forms.DialogResult.OK AndAlso Not IsValidEdit() Then e.Cancel = True
     End Sub
 End Class
