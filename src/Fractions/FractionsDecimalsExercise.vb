@@ -206,9 +206,9 @@ Public Class FractionsDecimalsExercise
     ''' </summary>
     Public Overrides Sub ApplyKeyColorChange(ByVal keyColor As Color)
         If ValueSet.FractionToDecimal Then
-            FractionDisplay.SetColor(keyColor)
-        Else
             _labels("decimal").Color = keyColor
+        Else
+            FractionDisplay.SetColor(keyColor)
         End If
     End Sub
 
