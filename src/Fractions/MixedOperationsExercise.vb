@@ -270,7 +270,7 @@ Public Class MixedOperationsExercise
 
     Public Overrides Function Clone() As Object
         ' MemberwiseClone copies references, so each part that draws is recreated below. ValueSet
-        ' is not recreated, so the clone and the original share one value set.
+        ' is copied as well, so the clone and the original each keep their own value set.
         Dim myClone As MixedOperationsExercise = CType(MemberwiseClone(), MixedOperationsExercise)
 
         'recreate all referenced objects
@@ -279,6 +279,7 @@ Public Class MixedOperationsExercise
         myClone.SolutionDisplay = CType(SolutionDisplay.Clone(), Components.XFractionLabel)
         myClone._labels = CType(_labels.Clone(), Components.XLabelCollection)
         myClone._lines = CType(_lines.Clone(), Components.XLineCollection)
+        myClone.ValueSet = CType(ValueSet.Clone(), MixedOperationsValueSet)
         ' The exercise number is cloned too, so that renumbering the clone leaves the original
         ' unchanged.
         myClone.ExerciseNumber = CType(ExerciseNumber.Clone(), Components.XLabel)
