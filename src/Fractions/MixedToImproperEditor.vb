@@ -47,16 +47,24 @@ Public Class MixedToImproperEditor
         End Select
     End Sub
     Private Function IsValidEdit() As Boolean
-        ' The whole number is not checked here, because empty stands for zero.
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        ' The whole number may be empty, because empty stands for zero.
+        Dim whole As Integer
+        If Not IsPositiveNumber(txtNum1.Text) Then
             InvalidMessage(txtNum1)
             Return False
-        ElseIf txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        ElseIf Not IsPositiveNumber(txtDen1.Text) Then
             InvalidMessage(txtDen1)
+            Return False
+        ElseIf txtWhl1.Text <> "" AndAlso Not Integer.TryParse(txtWhl1.Text, whole) Then
+            InvalidMessage(txtWhl1)
             Return False
         Else
             Return True
         End If
+    End Function
+    Private Shared Function IsPositiveNumber(ByVal text As String) As Boolean
+        Dim value As Integer
+        Return Integer.TryParse(text, value) AndAlso value > 0
     End Function
     Private Shared Sub InvalidMessage(ByVal txtBox As Windows.Forms.TextBox)
         MsgBox("Not a valid number. Must be greater than zero.", MsgBoxStyle.Exclamation, Application.ProductName)
