@@ -54,13 +54,18 @@ Public Class SimplifyingFractionsEditor
 
     Private Function IsValidEdit() As Boolean
 
-        ' Numerator and denominator must be non-empty and not "0". The whole number may be empty.
-        If CStr(txtNum1.Text) = "" Or CStr(txtNum1.Text) = CStr(0) Then
+        ' Numerator and denominator must be whole numbers other than 0. The whole number may be empty.
+        Dim value As Integer
+        If Not Integer.TryParse(txtNum1.Text, value) OrElse value = 0 Then
             InvalidMessage(txtNum1)
             Return False
 
-        ElseIf CStr(txtDen1.Text) = "" Or CStr(txtDen1.Text) = CStr(0) Then
+        ElseIf Not Integer.TryParse(txtDen1.Text, value) OrElse value = 0 Then
             InvalidMessage(txtDen1)
+            Return False
+
+        ElseIf txtWhl1.Text <> String.Empty AndAlso Not Integer.TryParse(txtWhl1.Text, value) Then
+            InvalidMessage(txtWhl1)
             Return False
 
         Else
