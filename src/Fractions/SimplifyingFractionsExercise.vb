@@ -422,7 +422,7 @@ Namespace Fractions
     End Function
 
     Public Overrides Function Edit() As Boolean
-      Dim frm As New SimplifyingFractionsEditor()
+      Using frm As New SimplifyingFractionsEditor()
       frm.GroupBox1.Text = Me.ExerciseNumber.Text
 
       'Now we need to pass current values
@@ -445,6 +445,7 @@ Namespace Fractions
       Else
         Return False
       End If
+      End Using
 
     End Function
 
