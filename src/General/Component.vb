@@ -69,6 +69,7 @@ Public Class Component
         graphics.DrawString(Value, font, solidBrush, Me.Left * zoom - offsetLeft, Me.Top * zoom - offsetTop, MyStringFormat2)
         solidBrush.Dispose()
         font.Dispose()
+        MyStringFormat2.Dispose()
 
     End Sub
 #End Region
