@@ -6,7 +6,7 @@ Namespace Geometry
         Private m_fractionHeight As New XFractionLabel
 
         Public Sub New()
-            Me.Name = "rectangularPrism"
+            Me.Name = "cylinder"
         End Sub
 
         Public Overrides Sub SetValues(ByVal valueSet As VolumeValueSet)
