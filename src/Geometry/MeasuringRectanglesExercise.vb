@@ -166,7 +166,7 @@ Namespace Geometry
         End Sub
 
         Public Overrides Function Edit() As Boolean
-            Dim editor As New MeasuringRectanglesEditor()
+            Using editor As New MeasuringRectanglesEditor()
 
             editor.GroupBox1.Text = ExerciseNumber.Text
             editor.TextBox1.Text = mValueSet.BaseWidth
@@ -193,6 +193,7 @@ Namespace Geometry
             Else
                 Return False
             End If
+            End Using
         End Function
 
         Public Overrides Function AcquireFormattedSolution() As String
