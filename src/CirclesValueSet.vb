@@ -153,7 +153,7 @@ Public Class CirclesValueSet
         ' The solutions are stored as finished text, and files keep them in whatever culture they
         ' were formatted in.
         SolutionCircumference = "C=" & circumferenceStr & " " & MeasurementUnit
-        SolutionArea = "A=" & areaStr & " " & MeasurementUnit & Chr(178)
+        SolutionArea = "A=" & areaStr & " " & MeasurementUnit & ChrW(178)
 
     End Sub
 

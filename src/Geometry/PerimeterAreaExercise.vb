@@ -85,7 +85,7 @@ Public Class PerimeterAreaExercise
 
     Public Sub RefreshStructureFormat(ByVal myFont As Font, ByVal reducedFont As Font, ByVal color As Color, ByVal keyColor As Color, ByVal lineColor As Color, ByVal showHeight As Boolean)
         If myFont Is Nothing Then
-            Font = FontUtilities.GetSafeFont("Arial", 12, FontStyle.Regular)
+            myFont = FontUtilities.GetSafeFont("Arial", 12, FontStyle.Regular)
         End If
         mShape.ShowHeightForArea = showHeight
         ' These flags are set before the shape formats itself, so its own RefreshStructureFormat
@@ -100,9 +100,9 @@ Public Class PerimeterAreaExercise
         mFractionPerimeter.Update(myFont, reducedFont, keyColor, keyColor)
         mFractionArea.Update(myFont, reducedFont, keyColor, keyColor)
         mFractionPerimeter.Unit.Text = mValueSet.MeasurementUnit
-        ' Chr converts through the ANSI code page. In Windows-1252, 178 is the superscript two, so
+        ' ChrW takes a Unicode code point, and 178 is the superscript two under any locale, so
         ' the area unit reads, for example, "cm²".
-        mFractionArea.Unit.Text = mValueSet.MeasurementUnit & Chr(178)
+        mFractionArea.Unit.Text = mValueSet.MeasurementUnit & ChrW(178)
 
         mLabelPerimeter.Text = My.Resources.LabelPerimeter
         mLabelPerimeter.Font = myFont

@@ -68,10 +68,10 @@ Public Class VolumeExercise
         m_3dShape.SetMeasurementUnit(m_valueSet.MeasurementUnit)
         m_fractionVolume.Update(font, reducedFont, keyColor, keyColor)
         m_fractionSurfaceArea.Update(font, reducedFont, keyColor, keyColor)
-        ' Chr converts through the current ANSI code page. Under Windows-1252, 179 is the
-        ' superscript three for cubic units and 178 is the superscript two for square units.
-        m_fractionVolume.Unit.Text = m_valueSet.MeasurementUnit & Chr(179)
-        m_fractionSurfaceArea.Unit.Text = m_valueSet.MeasurementUnit & Chr(178)
+        ' ChrW takes a Unicode code point: 179 is the superscript three for cubic units and 178
+        ' the superscript two for square units, under any locale.
+        m_fractionVolume.Unit.Text = m_valueSet.MeasurementUnit & ChrW(179)
+        m_fractionSurfaceArea.Unit.Text = m_valueSet.MeasurementUnit & ChrW(178)
         m_labelVolume.Text = "V ="
         m_labelVolume.Font = font
         m_labelVolume.Color = keyColor
