@@ -545,10 +545,14 @@ Public Class Polygons
 #Region " Clone "
 
     Public Overrides Function Clone() As Object
-        ' PolygonItems is not reassigned after MemberwiseClone, so the copy and the original share
-        ' one list. Toggling Active in one shows in the other.
+        ' PolygonItems is rebuilt from clones after MemberwiseClone, so the copy and the original
+        ' each keep their own list. Toggling Active in one does not show in the other.
         Dim copy As Polygons = CType(MemberwiseClone(), Polygons)
         copy._valueSets = CType(ValueSets.Clone, TCollection(Of PolygonsValueSet))
+        copy._polygonItems = New TCollection(Of PolygonItem)
+        For Each pi As PolygonItem In PolygonItems
+            copy._polygonItems.Add(CType(pi.Clone, PolygonItem))
+        Next
         copy = CType(MyBase.Clone(copy), Polygons)
         Return copy
     End Function
