@@ -76,9 +76,9 @@ Namespace Geometry.Pythagorean
             OuterWidth = myContentWidth + ExerciseNumberingAreaWidth
         End Sub
         Private Sub CalculateInnerHeight()
-            ' Stacks the shape, the answer row, the answer line thickness and a 2 px gap. For
-            ' example, 150 + 20 + 1 + 2 = 173.
-            InnerHeight = m_shape.Height + m_fractionAnswer.Height + m_lineAnswer.Width + 2
+            ' Stacks the shape, a 4 px gap, the answer row, a 4 px gap and the answer line thickness. For
+            ' example, 150 + 4 + 20 + 4 + 1 = 179.
+            InnerHeight = m_shape.Height + 4 + m_fractionAnswer.Height + 4 + m_lineAnswer.Width
         End Sub
 
         Public Overrides Sub SetLocationLeft(ByVal left As Integer, ByVal columnWidth As Integer)
