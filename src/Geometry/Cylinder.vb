@@ -277,9 +277,12 @@ Namespace Geometry
             If toPrinter Then
                 ' Assigning Transform further down replaces the page offset a printer graphics
                 ' already carries, so that offset, less the scroll offset, is folded into the
-                ' rotation matrix. On screen both stay zero.
+                ' rotation matrix. On screen only the offsets are folded in.
                 offsetLeftB = myGraphics.Transform.OffsetX - offsetLeft
                 offsetTopB = myGraphics.Transform.OffsetY - offsetTop
+            Else
+                offsetLeftB = -offsetLeft
+                offsetTopB = -offsetTop
             End If
 
             Dim gs As Drawing.Drawing2D.GraphicsState

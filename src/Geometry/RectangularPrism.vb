@@ -385,11 +385,13 @@ Namespace Geometry
             ' Assigning Graphics.Transform below replaces the whole transform, so on a printer the
             ' existing page offset is carried into the new matrix and the offsets are folded in
             ' there; the labels are then drawn with zero offsets. On screen the matrix starts with
-            ' no translation.
+            ' only the offsets as its translation.
             If toPrinter Then
                 originX = myGraphics.Transform.OffsetX - offsetLeft
                 originY = myGraphics.Transform.OffsetY - offsetTop
-
+            Else
+                originX = -offsetLeft
+                originY = -offsetTop
             End If
 
             'height

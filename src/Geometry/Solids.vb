@@ -635,11 +635,14 @@ Namespace Geometry
             'draw fractions
             Dim translateX, translateY As Single
             Dim savedGraphicsState As Drawing2D.GraphicsState
-            ' Only the printer path carries over the existing transform offset; on screen both
-            ' translations stay 0.
+            ' Only the printer path carries over the existing transform offset; on screen the
+            ' translations are the offsets alone.
             If toPrinter Then
                 translateX = myGraphics.Transform.OffsetX - offsetLeft
                 translateY = myGraphics.Transform.OffsetY - offsetTop
+            Else
+                translateX = -offsetLeft
+                translateY = -offsetTop
             End If
             savedGraphicsState = myGraphics.Save()
 

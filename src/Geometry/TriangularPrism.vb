@@ -589,9 +589,12 @@ Namespace Geometry
             If toPrinter Then
                 ' Assigning Graphics.Transform replaces the current transform instead of adding to
                 ' it. When printing, the existing offset is folded into each label matrix, minus
-                ' the draw offsets, so that it is not lost. On screen both adjustments stay 0.
+                ' the draw offsets, so that it is not lost. On screen only the offsets are folded in.
                 lastXFormAdjustX = myGraphics.Transform.OffsetX - offsetLeft
                 lastXFormAdjustY = myGraphics.Transform.OffsetY - offsetTop
+            Else
+                lastXFormAdjustX = -offsetLeft
+                lastXFormAdjustY = -offsetTop
             End If
             'Base Height
             gsState = myGraphics.Save()
