@@ -246,8 +246,8 @@ Public Class ShapeLB
 		' The right edge of the height label sits on the right line, inside the shape.
 		_fractionHeight.SetHorizontalLeft(left + Width - _fractionHeight.Width)
 		_fractionWidth.SetHorizontalLeft(left + Width \ 2 - _fractionWidth.Width \ 2)
-		' The right edge of the cut height label sits on the cut's vertical line, inside the
-		' remaining part.
+		' The right edge of the cut height label sits on the cut's vertical line, in the removed
+		' corner, as in ShapeLA, so it stays clear of the height label on the right line.
 		_fractionCutHeight.SetHorizontalLeft(left + _lengthCutHorizontal - _fractionCutHeight.Width)
 		' The cut width label is centred over the cut's horizontal line, which starts at the left
 		' edge.
