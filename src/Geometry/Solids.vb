@@ -658,6 +658,7 @@ Namespace Geometry
             myGraphics.Transform = myMatrix
             m_fractionHeight.Draw(myGraphics, 0, 0, zoom, myStringFormat, drawKey, toPrinter)
             myGraphics.Restore(savedGraphicsState)
+            myMatrix.Dispose()
 
             m_fractionDiameter.Draw(myGraphics, offsetLeft, offsetTop, zoom, myStringFormat, drawKey, toPrinter)
 
