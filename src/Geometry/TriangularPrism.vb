@@ -577,6 +577,9 @@ Namespace Geometry
                 y0 = drawTop + (drawDepth / 4) + drawHeight - 12
             End If
             myGraphics.DrawRectangle(pen1, x0, y0, 12, 12)
+            pen1.Dispose()
+            penDash.Dispose()
+            penDot.Dispose()
 
             'Draw Fractions
             Dim gsState As GraphicsState
@@ -608,6 +611,7 @@ Namespace Geometry
             m.RotateAt(270, New PointF(cx, cy))
             'Perform  Transform
             myGraphics.Transform = m
+            m.Dispose()
             m_fractionBaseHeight.Draw(myGraphics, 0, 0, zoom, myStringFormat, drawKey, toPrinter)
             ' Restoring here stops the rotation from reaching the base label, which is drawn
             ' upright with the normal offsets.
@@ -653,6 +657,7 @@ Namespace Geometry
             m.RotateAt(angle1, New PointF(cx, cy))
             'Perform  Transform
             myGraphics.Transform = m
+            m.Dispose()
 
             m_fractionHypotenuseLeft.Draw(myGraphics, 0, 0, zoom, myStringFormat, drawKey, toPrinter)
 
@@ -687,6 +692,7 @@ LABEL_SKIP_DINGUS:
                 m.RotateAt(angle, New PointF(cx, cy))
                 'Perform  Transform
                 myGraphics.Transform = m
+                m.Dispose()
 
                 m_fractionHypotenuseRight.Draw(myGraphics, 0, 0, zoom, myStringFormat, drawKey, toPrinter)
 
@@ -704,6 +710,7 @@ LABEL_SKIP_DINGUS:
             m.RotateAt(345, New PointF(cx, cy))
             'Perform  Transform
             myGraphics.Transform = m
+            m.Dispose()
             m_fractionDepth.Draw(myGraphics, 0, 0, zoom, myStringFormat, drawKey, toPrinter)
             myGraphics.Restore(gsState)
 
