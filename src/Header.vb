@@ -83,6 +83,8 @@ Implements ICloneable
                             ' 310.
                             m_picture.Left = innerPageLeft + (innerPageWidth \ 2) - (pictureWidth \ 2)
                     End Select
+                Else
+                    m_picture.Visible = False
                 End If
             Else
                 m_picture.Visible = False
