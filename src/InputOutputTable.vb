@@ -244,6 +244,7 @@ Public Class InputOutputTable
             If BackgroundColor <> Color.White Then
                 mySolidBrush = New SolidBrush(BackgroundColor)
                 graphics.FillRectangle(mySolidBrush, cellRectangle)
+                mySolidBrush.Dispose()
             End If
 
             ' The caller's format is cloned, so forcing centre alignment here does not change
@@ -510,6 +511,7 @@ Public Class InputOutputTable
         If m_answerLineVisible Then
             ' The answer-line width is used as given. Unlike the border weight, it is not
             ' multiplied by zoom.
+            myPen.Dispose()
             myPen = New Pen(m_answerLineColor, m_answerLineWidth)
             myPen.DashStyle = m_answerLineDashStyle
 
