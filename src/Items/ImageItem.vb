@@ -118,6 +118,13 @@ Namespace Items
 
         Public Overrides Function Clone() As Object
             Dim newImageItem As ImageItem = CType(MemberwiseClone(), ImageItem)
+            newImageItem.Picture = New HqPicture
+            newImageItem.Picture.Image = Picture.Image
+            newImageItem.Picture.SetImageDisplayDimensions()
+            newImageItem.Picture.SetDisplayDimensionsForHeight(Picture.DisplayHeight)
+            newImageItem.Picture.DisplayWidth = Picture.DisplayWidth
+            newImageItem.Picture.Left = Picture.Left
+            newImageItem.Picture.Top = Picture.Top
 
             Return newImageItem
 
