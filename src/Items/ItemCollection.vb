@@ -35,6 +35,7 @@ Namespace Items
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim myItemCollection As New ItemCollection
+            myItemCollection.Height = Me.Height
             Dim currentItem As Item
             For i As Integer = 0 To Count - 1
                 currentItem = Items(i)
