@@ -85,9 +85,10 @@ Namespace Items
 		Public Property EndPositionFromCharacterIndex() As Integer
 
 		Public Function Clone() As Object Implements System.ICloneable.Clone
-			' The clone shares Font, so disposing either one disposes the font the other still
-			' holds.
+			' The clone gets its own copy of Font, so disposing either one leaves the other's
+			' font usable.
 			Dim myRTCharacter As RichTextCharacter = CType(Me.MemberwiseClone, RichTextCharacter)
+			If Me.Font IsNot Nothing Then myRTCharacter.Font = CType(Me.Font.Clone, Font)
 			Return myRTCharacter
 		End Function
 
