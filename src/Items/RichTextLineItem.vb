@@ -111,6 +111,7 @@ Namespace Items
 					myTop = (Me.Top * zoom - topOffset)
 					myWidth = (myChar.Width * zoom)
 					offsetHeight = (myChar.Height * zoom)
+					If scaledFont IsNot Nothing Then scaledFont.Dispose()
 					scaledFont = New Font(myChar.Font.Name, myChar.Font.Size * zoom, myChar.Font.Style)
 					rect = New RectangleF(offsetLeft, myTop, myWidth, offsetHeight)
 					myGraphics.DrawString(myChar.Text, scaledFont, brush, rect, format)
