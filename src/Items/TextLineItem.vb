@@ -139,6 +139,7 @@ Namespace Items
             graphics.DrawString(Me.Text, myFont, mySolidBrush, rect, newStringFormat)
             mySolidBrush.Dispose()
             myFont.Dispose()
+            newStringFormat.Dispose()
         End Sub
 
         Public Overrides Function Edit() As Boolean
