@@ -734,7 +734,7 @@ Namespace MakeABarGraph
         End Function
 
         Public Overrides Function EditElement1() As Boolean
-            Dim editor As New DataItemsEditor(DataLabels)
+            Using editor As New DataItemsEditor(DataLabels)
             Dim result As DialogResult = editor.ShowDialog()
             If result = DialogResult.OK Then
                 ' The editor's collection replaces the label list. The set is then regenerated
@@ -746,6 +746,7 @@ Namespace MakeABarGraph
             Else
                 Return False
             End If
+            End Using
         End Function
 
 

@@ -991,17 +991,18 @@ Namespace MakeALineGraph
         ''' </summary>
         Public Overrides Function EditElement1() As Boolean
 
-            Dim dialog As New DataItemsEditor(DataLabels)
+            Using dialog As New DataItemsEditor(DataLabels)
 
-            Dim dr As DialogResult = dialog.ShowDialog()
+                Dim dr As DialogResult = dialog.ShowDialog()
 
-            If dr = DialogResult.OK Then
-                _dataLabels = dialog.DataLabels
-                ExerciseSetGenerate()
-                Return True
-            Else
-                Return False
-            End If
+                If dr = DialogResult.OK Then
+                    _dataLabels = dialog.DataLabels
+                    ExerciseSetGenerate()
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
 
         End Function
 
