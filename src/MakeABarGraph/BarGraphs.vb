@@ -263,11 +263,11 @@ Namespace MakeABarGraph
             propertyEnumerator = propGrid.AppendSubCategory(enumerator, 1, "Graph Size")
             lastProperty = propGrid.AppendProperty(propertyEnumerator, 5, "Width", Me, "GraphWidth", "")
             lastProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            lastProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            lastProperty.Property.Tag = PropertyTagEnumeration.Refresh
             lastProperty.Property.Comment = "Sets the width of the graph in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
             lastProperty = propGrid.AppendProperty(propertyEnumerator, 5, "Height", Me, "GraphHeight", "")
             lastProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            lastProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+            lastProperty.Property.Tag = PropertyTagEnumeration.Refresh
             lastProperty.Property.Comment = "Sets the height of the graph in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
             GetFinalProperties(propGrid)
         End Sub
@@ -752,10 +752,16 @@ Namespace MakeABarGraph
 
         Public Overrides Function Clone() As Object
             ' MemberwiseClone copies references, so the copy is given its own value set collection
-            ' here. Other reference fields, such as the labels and progressions, start out shared
+            ' and shape settings here. Other reference fields, such as the labels, start out shared
             ' with the source unless Clone(item) replaces them.
             Dim item As BarGraphs = CType(MemberwiseClone(), BarGraphs)
             item._valueSets = CType(ValueSets.Clone(), TCollection(Of BarGraphsValueSet))
+            item._graphProgressions = New GraphProgressions With {
+                .Random = _graphProgressions.Random,
+                .Arc = _graphProgressions.Arc,
+                .ReverseArc = _graphProgressions.ReverseArc,
+                .Ascending = _graphProgressions.Ascending,
+                .Descending = _graphProgressions.Descending}
             item = CType(Clone(item), BarGraphs)
             Return item
         End Function

@@ -409,12 +409,12 @@ Namespace MakeALineGraph
 
             pe = propGrid.AppendProperty(subCatEnum, 5, "Width", Me, "GraphWidth", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+            pe.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
             pe.Property.Comment = "Sets the width of the graph in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
 
             pe = propGrid.AppendProperty(subCatEnum, 5, "Height", Me, "GraphHeight", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-            pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+            pe.Property.Tag = Enumerations.PropertyTagEnumeration.Refresh
             pe.Property.Comment = "Sets the height of the graph in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
 
             ' The base class items are added around this set's own items, with
@@ -1016,6 +1016,12 @@ Namespace MakeALineGraph
 
             'clone reference types
             clonedExerciseSet._valueSets = DirectCast(Me.ValueSets.Clone(), MyCollections.TCollection(Of LineGraphsValueSet))
+            clonedExerciseSet._graphProgressions = New GraphProgressions With {
+                .Random = _graphProgressions.Random,
+                .Arc = _graphProgressions.Arc,
+                .ReverseArc = _graphProgressions.ReverseArc,
+                .Ascending = _graphProgressions.Ascending,
+                .Descending = _graphProgressions.Descending}
 
 
             'Send back to Exerciseset base for cloning and cast as needed
