@@ -190,6 +190,10 @@ Public Class MeanMedianModeTable
             Rows(index).Column2Width = averageWidth2
             Rows(index).Column3Width = averageWidth3
             Rows(index).Column4Width = averageWidth4
+            testWidth = AlignedRowWidth(Rows(index))
+            If testWidth > maxWidth Then
+                maxWidth = testWidth
+            End If
         Next
 
         ' The table height is the sum of the row heights.
@@ -202,6 +206,23 @@ Public Class MeanMedianModeTable
         Me.Width = maxWidth
         Me.Height = myHeight
     End Sub
+
+    Private Shared Function AlignedRowWidth(ByVal myRow As Row) As Integer
+        Dim total As Integer
+        For cellIndex As Integer = 0 To myRow.Cells.Count - 1
+            Select Case cellIndex
+                Case 0
+                    total += myRow.Column1Width
+                Case 1
+                    total += myRow.Column2Width
+                Case 2
+                    total += myRow.Column3Width
+                Case Else
+                    total += myRow.Column4Width
+            End Select
+        Next
+        Return total
+    End Function
 
     Public Sub ApplyKeyColorChange(ByVal keyColor As Color)
         For Each myRow As Row In Rows
@@ -871,6 +892,7 @@ Public Class MeanMedianModeTable
             keyBrush.Dispose()
             font.Dispose()
             blackPen.Dispose()
+            stringFormat.Dispose()
         End Sub
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
