@@ -78,6 +78,7 @@ Public Class MeanMedianModeValueSet
     ''' </summary>
     Public Sub LoadValues(ByVal myValues As MyCollections.TCollection(Of Decimal), ByVal operations As ArrayList)
         Values.Clear()
+        Elements.Clear()
         For i As Integer = 0 To myValues.Count - 1
             Dim myDecimal As Decimal = myValues.Item(i)
             Values.Add(myDecimal)
