@@ -272,7 +272,6 @@ Namespace Measurement
     ''' </summary>
     Public Overrides Sub ExerciseSetGenerate()
       GenerateNewData()
-      UpdateValueSets()
       CreateExercises()
       CreateStructure()
       MyBase.ExerciseSetGenerate()
@@ -323,6 +322,7 @@ Namespace Measurement
       For i As Integer = 0 To NumberOfExercises - 1
         valueSet = New ReadingThermometersValueSet
         valueSet.Activity = CInt(Activity)
+        valueSet.ScaleForTask = TaskAppropriateScale
         Select Case Scale
           Case ReadingThermometersScaleEnumeration.Fahrenheit
             valueSet.Scale = 0
@@ -337,10 +337,10 @@ Namespace Measurement
         ' last one drawn is kept, so duplicates appear when the range has fewer values than there
         ' are exercises.
         For j As Integer = 0 To 100
-          fahrenheitValue = MyRandom.Next(fahrenheitRangeLowLocal, fahrenheitRangeHighLocal)
+          fahrenheitValue = MyRandom.Next(fahrenheitRangeLowLocal, fahrenheitRangeHighLocal + 1)
           ' Both scales get a value on every attempt, so a later change of Scale through
           ' UpdateValueSets always has a temperature ready.
-          celsiusValue = MyRandom.Next(celsiusRangeLowLocal, celsiusRangeHighLocal)
+          celsiusValue = MyRandom.Next(celsiusRangeLowLocal, celsiusRangeHighLocal + 1)
           valueSet.FahrenheitValue = fahrenheitValue
           valueSet.CelsiusValue = celsiusValue
 
@@ -403,8 +403,8 @@ Namespace Measurement
 
     Private Sub UpdateValueSets()
       For Each valueSet In ValueSets
-        ' ScaleForTask is only set here, so freshly generated data depends on ExerciseSetGenerate
-        ' calling this before CreateExercises.
+        ' ScaleForTask is set here for existing data and in GenerateNewData for freshly generated
+        ' data.
         valueSet.ScaleForTask = TaskAppropriateScale
         Select Case Scale
           Case ReadingThermometersScaleEnumeration.Fahrenheit
