@@ -402,26 +402,27 @@ Public Class ReadingThermometersExercise
         Return answer
     End Function
     Public Overrides Sub ApplyKeyColorChange(ByVal keyColor As System.Drawing.Color)
-        For Each label In m_fahrenheitLabels
-            label.Color = keyColor
-        Next
+        If m_valueSet.Activity = 0 Then
+            m_answerLabel.Color = keyColor
+        End If
     End Sub
     ''' <summary>
     ''' Returns True only when the dialog is confirmed with non-empty text. The trimmed text is
     ''' stored in FahrenheitValue.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New ReadingThermometersEditor
-        editor.GroupBox1.Text = ExerciseNumber.Text
-        editor.TextBox1.Text = m_valueSet.FahrenheitValue
+        Using editor As New ReadingThermometersEditor
+            editor.GroupBox1.Text = ExerciseNumber.Text
+            editor.TextBox1.Text = m_valueSet.FahrenheitValue
 
-        Dim result As DialogResult = editor.ShowDialog
-        If result = Windows.Forms.DialogResult.OK Then
-            If editor.TextBox1.Text <> String.Empty Then
-                m_valueSet.FahrenheitValue = editor.TextBox1.Text.Trim()
-                Return True
+            Dim result As DialogResult = editor.ShowDialog
+            If result = Windows.Forms.DialogResult.OK Then
+                If editor.TextBox1.Text.Trim() <> String.Empty Then
+                    m_valueSet.FahrenheitValue = editor.TextBox1.Text.Trim()
+                    Return True
+                End If
             End If
-        End If
+        End Using
         Return False
     End Function
     Public Overrides Sub Draw(ByVal myGraphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
@@ -533,7 +534,7 @@ Public Class ReadingThermometersExercise
         Try
             If Not Me.disposedValue Then
                 If disposing Then
-                    _thermometerImage.Dispose()
+                    If _thermometerImage IsNot Nothing Then _thermometerImage.Dispose()
                 End If
             End If
             Me.disposedValue = True
