@@ -311,9 +311,9 @@ Public Class TemperatureConversion
             ' kept anyway and counted as a duplicate.
             For j As Integer = 0 To 10
                 If newValueSet.Task = TemperatureConversionTaskEnumeration.FahrenheitToCelsius Then
-                    val = MyRandom.Next(lowFahrenheit, highFahrenheit)
+                    val = MyRandom.Next(lowFahrenheit, highFahrenheit + 1)
                 Else
-                    val = MyRandom.Next(lowCelsius, highCelsius)
+                    val = MyRandom.Next(lowCelsius, highCelsius + 1)
                 End If
                 newValueSet.ConversionValue = val
                 If IsDuplicate(newValueSet) Then
