@@ -1007,7 +1007,7 @@ Public Class MetricMeasure
         Return False
     End Function
     Public Overrides Function EditElement1() As Boolean
-        Dim editor As New MetricMeasuresSelector(Measures)
+        Using editor As New MetricMeasuresSelector(Measures)
         Dim result As Windows.Forms.DialogResult
         result = editor.ShowDialog()
         If result = Windows.Forms.DialogResult.OK Then
@@ -1039,13 +1039,23 @@ Public Class MetricMeasure
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone copies field references, so _valueSets is given its own copy here.
-        ' Without it, the clone and the original would share one list.
+        ' MemberwiseClone copies field references, so _valueSets and _measures are given their own
+        ' copies here. Without them, the clone and the original would share those lists.
         Dim item As MetricMeasure = DirectCast(Me.MemberwiseClone(), MetricMeasure)
         item._valueSets = DirectCast(Me.ValueSets.Clone(), MyCollections.TCollection(Of MetricMeasureValueSet))
+        ' The categories and units are not cloneable, so each one is copied by hand.
+        item._measures = New MyCollections.TCollection(Of MetricMeasuresCategory)
+        For Each category As MetricMeasuresCategory In Me.Measures
+            Dim categoryCopy As New MetricMeasuresCategory With {.Name = category.Name, .Checked = category.Checked, .IsExpanded = category.IsExpanded}
+            For Each unit As MetricMeasuresUnit In category.Units
+                categoryCopy.Units.Add(New MetricMeasuresUnit With {.Name = unit.Name, .Abbreviation = unit.Abbreviation, .Checked = unit.Checked, .Level = unit.Level, .Value = unit.Value})
+            Next
+            item._measures.Add(categoryCopy)
+        Next
         item = DirectCast(Clone(item), MetricMeasure)
         Return item
     End Function
