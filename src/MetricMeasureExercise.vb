@@ -182,23 +182,24 @@ Public Class MetricMeasureExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim dlg As New MetricMeasureEditor
-        dlg.GroupBox1.Text = ExerciseNumber.Text
-        ' CStr here and CDec below both use the current culture, as does the dialog's TryParse.
-        dlg.TextBox1.Text = CStr(ValueSet.OriginalUnit.Value)
+        Using dlg As New MetricMeasureEditor
+            dlg.GroupBox1.Text = ExerciseNumber.Text
+            ' CStr here and CDec below both use the current culture, as does the dialog's TryParse.
+            dlg.TextBox1.Text = CStr(ValueSet.OriginalUnit.Value)
 
-        Dim result As DialogResult = dlg.ShowDialog()
-        ' Returns True only when a non-empty value was accepted and the solution recalculated. The
-        ' label texts are not updated here.
-        If result = DialogResult.OK Then
-            If dlg.TextBox1.Text <> String.Empty Then
-                ValueSet.OriginalUnit.Value = CDec(dlg.TextBox1.Text)
-                ValueSet.CalculateSolution()
-                Return True
-            Else
-                Return False
+            Dim result As DialogResult = dlg.ShowDialog()
+            ' Returns True only when a non-empty value was accepted and the solution recalculated. The
+            ' label texts are not updated here.
+            If result = DialogResult.OK Then
+                If dlg.TextBox1.Text <> String.Empty Then
+                    ValueSet.OriginalUnit.Value = CDec(dlg.TextBox1.Text)
+                    ValueSet.CalculateSolution()
+                    Return True
+                Else
+                    Return False
+                End If
             End If
-        End If
+        End Using
         Return False
     End Function
 
