@@ -112,11 +112,11 @@ Public Class MetricMeasureValueSet : Implements ICloneable
             Case 6
                 multiplier = 1000000
             ' Steps with no case here, such as 7, 8, -7, -8 or anything beyond 9, get
-            ' multiplier 1, so the value passes through unchanged.
+            ' their power of ten from Case Else.
             Case 9
                 multiplier = 1000000000
             Case Else
-                multiplier = 1
+                multiplier = CDec(Math.Pow(10, steps))
         End Select
 
         Return multiplier
