@@ -495,7 +495,7 @@ Public Class CurrencyUnit
     Function WriteXml(ByVal myWriter As XmlTextWriter) As XmlTextWriter Implements IWriteRead.WriteXml
         If myWriter IsNot Nothing Then
             myWriter.WriteStartElement("CurrencyUnit")
-            myWriter.WriteElementString("Value", CStr(Me.Value))
+            myWriter.WriteElementString("Value", Me.Value.ToString(System.Globalization.CultureInfo.InvariantCulture))
             myWriter.WriteElementString("IsActive", CStr(Me.IsActive))
             myWriter.WriteElementString("DisplaySide", CStr(Me.DisplaySide))
 
