@@ -191,7 +191,7 @@ Public Class MoneyInWordsExercise
     Public Overrides Function Edit() As Boolean
 
         'Load dialog form:
-        Dim moneyEditor As New MoneyInWordsEditor()
+        Using moneyEditor As New MoneyInWordsEditor()
         moneyEditor.GroupBox1.Text = ExerciseNumber.Text
         moneyEditor.TextBox1.Text = ValueSet.Number
 
@@ -208,6 +208,7 @@ Public Class MoneyInWordsExercise
         Else
             Return False
         End If
+        End Using
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
         If ValueSet.SolutionIsNumber Then Return ValueSet.Standard
