@@ -81,10 +81,10 @@ Namespace Money
         Private Sub CalculateInnerWidthHorizontal()
             ' Nothing assigns 0 to an Integer, so the sum starts from zero.
             Dim width As Integer = Nothing
-            width += m_labels("solution").Width
+            width += AnswerLineWidth
             width += 4 'space between the two labels
             width += m_labels("problem").Width
-            ' For example, a solution label 60 wide and a problem label 300 wide give an
+            ' For example, an answer line 60 wide and a problem label 300 wide give an
             ' InnerWidth of 364. OuterWidth then adds the numbering area on top of that.
             InnerWidth = width
             OuterWidth = width + ExerciseNumberingAreaWidth
