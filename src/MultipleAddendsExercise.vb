@@ -340,6 +340,7 @@ Public Class MultipleAddendsExercise
                         ' 700.
                         If number.DecimalPlaces = 1 Then newValue *= 10
                         If number.DecimalPlaces = 0 Then newValue *= 100
+                        If number.DecimalPlaces > 2 Then newValue = Math.Round(newValue, 2, MidpointRounding.AwayFromZero)
                         number.DecimalPlaces = 2
                     End If
                     number.GeneratedValue = MyMath.Utilities.RemoveDecimals(newValue)
@@ -352,9 +353,11 @@ Public Class MultipleAddendsExercise
                 index += 1
             Next
 
+            editor.Dispose()
             CalculateSolution()
             Return True
         Else
+            editor.Dispose()
             Return False
         End If
     End Function
