@@ -124,7 +124,7 @@ Public Class MultiplesExercise
         _labels("answer").Color = keyColor
     End Sub
     Public Overrides Function Edit() As Boolean
-        Dim dialog As New MultiplesEditor
+        Using dialog As New MultiplesEditor
         dialog.GroupBox1.Text = ExerciseNumber.Text
         dialog.TextBox1.Text = CStr(_valueSet.NumericValue)
         Dim result As DialogResult = dialog.ShowDialog()
@@ -139,6 +139,7 @@ Public Class MultiplesExercise
                 Return False
             End If
         End If
+        End Using
         Return False
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
