@@ -115,6 +115,8 @@ Public Class MultiplicationBoxValuesTable
         Columns.Clear()
         Rows.Clear()
         Cells.Clear()
+        AnswerRow.Cells.Clear()
+        AnswerColumn.Cells.Clear()
 
         Dim c As Column
         For i As Integer = 0 To boxSize + 1
@@ -271,30 +273,43 @@ Public Class MultiplicationBoxValuesTable
     End Sub
 
     ''' <summary>
-    ''' In the copy, Rows, Columns and Cells each get their own Cell objects, so a change made
-    ''' through one list does not show in the others.
+    ''' The copy gets its own Cell objects, each shared by its row, its column and Cells as in
+    ''' Build, so a change made through one list shows in the others.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
 
         Dim newTable As MultiplicationBoxValuesTable = Me.MemberwiseClone
 
+        Dim newCells As New MyCollections.TCollection(Of Cell)
+        Dim cellMap As New System.Collections.Generic.Dictionary(Of Cell, Cell)
+        For Each cell As Cell In Cells
+            Dim newCell As Cell = CType(cell.Clone, Cell)
+            cellMap(cell) = newCell
+            newCells.Add(newCell)
+        Next
+        newTable.Cells = newCells
+
         Dim newColumns As New MyCollections.TCollection(Of Column)
         For Each column As Column In Columns
-            newColumns.Add(column.Clone)
+            Dim newColumn As Column = CType(column.Clone, Column)
+            newColumn.Cells = New MyCollections.TCollection(Of Cell)
+            For Each cell As Cell In column.Cells
+                newColumn.Cells.Add(cellMap(cell))
+            Next
+            newColumns.Add(newColumn)
         Next
         newTable.Columns = newColumns
 
         Dim newRows As New MyCollections.TCollection(Of Row)
         For Each row As Row In Rows
-            newRows.Add(row.Clone)
+            Dim newRow As Row = CType(row.Clone, Row)
+            newRow.Cells = New MyCollections.TCollection(Of Cell)
+            For Each cell As Cell In row.Cells
+                newRow.Cells.Add(cellMap(cell))
+            Next
+            newRows.Add(newRow)
         Next
         newTable.Rows = newRows
-
-        Dim newCells As New MyCollections.TCollection(Of Cell)
-        For Each cell As Cell In Cells
-            newCells.Add(cell.Clone)
-        Next
-        newTable.Cells = newCells
 
         newTable.AnswerColumn = AnswerColumn.Clone
         newTable.AnswerRow = AnswerRow.Clone
