@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Xml.XPath
 
 ''' <summary>
 ''' Which one-time information messages the user chose to hide; saved with the application
@@ -22,5 +23,10 @@ Public Class InfoPops
         writer = XmlUtilities.WriteProperties(writer, Me, "InfoPops")
         Return writer
     End Function
+
+    Public Sub ReadProperties(iterator As XPathNodeIterator)
+        If iterator Is Nothing Then Exit Sub
+        XmlUtilities.ReadProperties(iterator, Me, "InfoPops")
+    End Sub
 
 End Class

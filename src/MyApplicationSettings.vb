@@ -605,7 +605,7 @@ Public Class MyApplicationSettings
         XmlUtilities.ReadProperties(myIterator, Me, "Settings")
         MyFilePaths.ReadProperties(myIterator)
         MyLocationSize.ReadProperties(myIterator)
-        MyPrintDialogSettings.ReadProperties(myIterator, "MyPrintMenuSettings")
+        MyPrintDialogSettings.ReadProperties(myIterator, "PrintMenuSettings")
         PrintSettings.ReadProperties(myIterator)
         ' The "ActivityFolders" prefix matches the one passed when writing.
         ActivityFolders.ReadProperties(myIterator, "ActivityFolders")
@@ -619,6 +619,7 @@ Public Class MyApplicationSettings
         MyBackgroundProperties.ReadProperties(myIterator)
         Numbering.ReadProperties(myIterator)
         MyDefaultFolders.ReadProperties(myIterator)
+        MyInfoPops.ReadProperties(myIterator)
 
         fileStream.Close()
     End Sub
