@@ -139,6 +139,7 @@ Public Class MyPropertyGridCollection
             If Me.CurrentObject IsNot Nothing Then
                 SavePropertyExpansion(Me.CurrentObject.ElementPropertyExpansion)
             End If
+            Me.CurrentObject = Nothing
             MyBase.Clear()
             Me.Refresh()
             Return
@@ -177,8 +178,8 @@ Public Class MyPropertyGridCollection
     End Sub
 
     ''' <summary>
-    ''' Same element switch and expansion save as LoadProperties, but GetProperties is not called
-    ''' after Clear. The empty case also skips Refresh.
+    ''' Same element switch, expansion save and property reload as LoadProperties. The empty case
+    ''' skips Refresh.
     ''' </summary>
     Public Sub LoadPropertiesPostUndoRedo(ByVal docObject As DocData.DocObject)
 
@@ -188,6 +189,7 @@ Public Class MyPropertyGridCollection
             If Me.CurrentObject IsNot Nothing Then
                 SavePropertyExpansion(Me.CurrentObject.ElementPropertyExpansion)
             End If
+            Me.CurrentObject = Nothing
             MyBase.Clear()
             Return
         End If
@@ -201,6 +203,7 @@ Public Class MyPropertyGridCollection
 
         MyBase.BeginUpdate()
         MyBase.Clear()
+        docObject.GetProperties(Me)
 
         Me.ApplyPropertyExpansion(docObject.ElementPropertyExpansion)
 
