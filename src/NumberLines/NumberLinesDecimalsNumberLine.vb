@@ -257,6 +257,9 @@ Public Class NumberLinesDecimalsNumberLine
         For Each myLabel In m_answerPointLabels
             myLabel.Color = keyColor
         Next
+        For Each myLine As XLine In m_answerPointLines
+            If myLine.Tag2 <> 0 AndAlso Not m_showPlacementPoints Then myLine.Color = keyColor
+        Next
     End Sub
     ''' <summary>
     ''' Refresh must run first, because label widths and m_answerLabelWidth set here come from it.

@@ -300,6 +300,9 @@ Namespace NumberLines
          For Each myLabel In m_answerPointLabels
             myLabel.SetColor(keyColor)
          Next
+         For Each myLine As XLine In m_answerPointLines
+            If myLine.Tag2 <> 0 AndAlso Not m_showPlacementPoints Then myLine.Color = keyColor
+         Next
       End Sub
 
       Public Sub SetLocationLeft(ByVal left As Integer)

@@ -282,6 +282,9 @@ Public Class NumberLinesIntegersNumberLine
         For Each myLabel As XLabel In m_answerPointLabels
             myLabel.Color = keyColor
         Next
+        For Each myLine As XLine In m_answerPointLines
+            If myLine.Tag2 <> 0 AndAlso Not m_showPlacementPoints Then myLine.Color = keyColor
+        Next
 
     End Sub
 
