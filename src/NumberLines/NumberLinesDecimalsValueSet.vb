@@ -280,9 +280,13 @@ Public Class NumberLinesDecimalsValueSet
         End If
     End Sub
     Public Function Clone() As Object Implements ICloneable.Clone
-        ' MemberwiseClone is shallow, so the copy shares the Points and SetPoints collections with
-        ' this instance.
+        ' MemberwiseClone is shallow, so the copy shares the Points collection with this instance;
+        ' SetPoints gets its own copies of the points.
         Dim returnValue As NumberLinesDecimalsValueSet = CType(MemberwiseClone(), NumberLinesDecimalsValueSet)
+        returnValue.SetPoints = New TCollection(Of NumberLinePoint)
+        For i = 0 To SetPoints.Count - 1
+            returnValue.SetPoints.Add(CType(SetPoints(i).Clone, NumberLinePoint))
+        Next
         Return returnValue
     End Function
 End Class
