@@ -171,7 +171,7 @@ Namespace NumberLines
             Dim position As Integer
             For i As Integer = 0 To numberOfTotalPoints
                 numberLinePoint = New NumberLinePoint
-                numberLinePoint.Value = currentValue
+                numberLinePoint.Value = CDec(Me.StartPoint) + CDec(i) / denom
                 numberLinePoint.Value = Decimal.Round(numberLinePoint.Value, 3) 'Truncate a repeating decimal.
 
                 ' Position starts at 0 and rises by one per point, so it always equals the point's
@@ -192,9 +192,8 @@ Namespace NumberLines
                 ' 8, which are the whole numbers.
                 If CDec(i) = displayedLocationValue Then
                     numberLinePoints(i).IsDisplayedPoint = True
-                    ' Rounding to whole places removes the drift only at whole-number points. For
-                    ' example, with denominator 6 the point at index 6 goes from 1.002 to 1. The
-                    ' points in between keep their accumulated values.
+                    ' Each value is computed from its index, so whole-number points are already
+                    ' exact. Rounding to whole places only drops the trailing decimal zeros.
                     numberLinePoints(i).Value = Decimal.Round(numberLinePoints(i).Value, 0) 'Truncate accumulated error
                     displayedLocationValue = displayedLocationValue + denom
                 End If
@@ -306,7 +305,7 @@ Namespace NumberLines
             Dim position As Integer
             For i As Integer = 0 To numberOfTotalPoints
                 numberLinePoint = New NumberLinePoint
-                numberLinePoint.Value = currentValue
+                numberLinePoint.Value = CDec(Me.StartPoint) + CDec(i) / denom
                 numberLinePoint.Value = Decimal.Round(numberLinePoint.Value, 3) 'Truncate a repeating decimal.
 
                 numberLinePoint.Position = position
