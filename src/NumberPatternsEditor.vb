@@ -207,20 +207,21 @@ Public Class NumberPatternsExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As New NumberPatternsEditor
-        myEditor.GroupBox1.Text = ExerciseNumber.Text
-        myEditor.TextBox1.Text = ValueSet.Pattern
-        myEditor.TextBox2.Text = ValueSet.Solution
-        Dim editResponse As DialogResult = myEditor.ShowDialog
-        If editResponse = Windows.Forms.DialogResult.OK Then
-            ' An empty pattern leaves the value set unchanged and returns False. The check runs
-            ' before Trim, so whitespace only text is accepted and saved as empty.
-            If myEditor.TextBox1.Text <> String.Empty Then
-                ValueSet.Pattern = myEditor.TextBox1.Text.Trim()
-                ValueSet.Solution = myEditor.TextBox2.Text.Trim()
-                Return True
+        Using myEditor As New NumberPatternsEditor
+            myEditor.GroupBox1.Text = ExerciseNumber.Text
+            myEditor.TextBox1.Text = ValueSet.Pattern
+            myEditor.TextBox2.Text = ValueSet.Solution
+            Dim editResponse As DialogResult = myEditor.ShowDialog
+            If editResponse = Windows.Forms.DialogResult.OK Then
+                ' An empty pattern leaves the value set unchanged and returns False. The check runs
+                ' after Trim, so whitespace only text counts as empty.
+                If myEditor.TextBox1.Text.Trim() <> String.Empty Then
+                    ValueSet.Pattern = myEditor.TextBox1.Text.Trim()
+                    ValueSet.Solution = myEditor.TextBox2.Text.Trim()
+                    Return True
+                End If
             End If
-        End If
+        End Using
         Return False
     End Function
 
