@@ -344,8 +344,18 @@ Public Class CountingPatternsTable
         Next
         myCountingPatternsTable._rows = myRows
         Dim myCells As New TCollection(Of Cell)
+        For Each myRow As Row In myRows
+            myRow.Cells.Clear()
+        Next
+        For Each myColumn As Column In columns
+            myColumn.Cells.Clear()
+        Next
+        ' Each copied cell is shared by its copied row, its copied column and the copied _cells.
         For Each myCell As Cell In _cells
-            myCells.Add(CType(myCell.Clone, Cell))
+            Dim cellCopy As Cell = CType(myCell.Clone, Cell)
+            myCells.Add(cellCopy)
+            myRows(cellCopy.RowIndex).Cells.Add(cellCopy)
+            columns(cellCopy.ColumnIndex).Cells.Add(cellCopy)
         Next
         myCountingPatternsTable._cells = myCells
         Return myCountingPatternsTable
@@ -735,6 +745,7 @@ Public Class CountingPatternsTable
             brush.Dispose()
             keyBrush.Dispose()
             myFont.Dispose()
+            stringFormat.Dispose()
         End Sub
 
         ''' <summary>
