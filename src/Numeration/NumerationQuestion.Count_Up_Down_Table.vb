@@ -206,11 +206,11 @@ Namespace Numeration
             Dim r As Integer
             Dim c As Integer
             Dim position As Integer
-            ' Hints are matched column by column, down each column first. This is unlike
-            ' ApplyValues, which follows the row-by-row cell order. With 2 rows and 3 columns,
-            ' hint 1 goes to row 1 column 0, and that cell holds value index 3.
-            For c = 0 To _columns.Count - 1
-                For r = 0 To _rows.Count - 1
+            ' Hints are matched row by row, in the same order as ApplyValues and the table cell
+            ' list. With 2 rows and 3 columns, hint 3 goes to row 1 column 0, and that cell holds
+            ' value index 3.
+            For r = 0 To _rows.Count - 1
+                For c = 0 To _columns.Count - 1
                     ' When there are fewer hints than cells, the remaining cells keep their
                     ' current Answer setting.
                     If hints.Items.Count > position Then ' hints can be less than the number of cells
@@ -223,8 +223,8 @@ Namespace Numeration
                         End If
                     End If
                     position += 1
-                Next r
-            Next c
+                Next c
+            Next r
         End Sub
 
         ''' <summary>
@@ -388,9 +388,9 @@ Namespace Numeration
         ''' Returns a clone of this CountUpDownTable instance.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            ' The columns, rows and table cell list are each cloned separately. A cell in the
-            ' copy's _cells is therefore a different object from the matching cell in a copied row
-            ' or column. The location methods work through _cells and the row and column
+            ' The table cell list is cloned, and the copied rows and columns are then given those
+            ' same copied cells, so all three lists in the copy refer to the same cells, as after
+            ' Build. The location methods work through _cells and the row and column
             ' positions, using the indexes kept in each cell.
             Dim c As CountUpDownTable = CType(MyBase.MemberwiseClone(), CountUpDownTable)
             Dim copiedColumns As New TCollection(Of Column)
@@ -408,6 +408,16 @@ Namespace Numeration
                 copiedCells.Add(CType(ce.Clone(), Cell))
             Next ce
             c._cells = copiedCells
+            For Each r As Row In copiedRows
+                r.Cells = New TCollection(Of Cell)
+            Next r
+            For Each co As Column In copiedColumns
+                co.Cells = New TCollection(Of Cell)
+            Next co
+            For Each ce As Cell In copiedCells
+                copiedRows(ce.RowIndex).Cells.Add(ce)
+                copiedColumns(ce.ColumnIndex).Cells.Add(ce)
+            Next ce
 
             Return c
         End Function
@@ -792,12 +802,12 @@ Namespace Numeration
                     Throw New ArgumentNullException("stringFormat")
                 End If
                 Try
-                    Dim black As New SolidBrush(Color)
-                    Dim keyBrush As New SolidBrush(KeyColor)
                     ' The font size scales with zoom. Font is Nothing until Refresh has run;
                     ' reading it then raises a NullReferenceException, which is caught below, and
                     ' the cell is not drawn.
                     Dim cellFont As New Font(Font.Name, Font.Size * zoom, Font.Style)
+                    Dim black As New SolidBrush(Color)
+                    Dim keyBrush As New SolidBrush(KeyColor)
                     Dim myRect As RectangleF
                     Dim aLeft As Single = Left * zoom - offsetLeft
                     Dim aTop As Single = Top * zoom - offsetTop
@@ -840,6 +850,7 @@ Namespace Numeration
                     If cellFont IsNot Nothing Then
                         cellFont.Dispose()
                     End If
+                    sFormat.Dispose()
                 Catch ex As NullReferenceException
                     ' do nothing
                 End Try
@@ -1054,6 +1065,10 @@ Namespace Numeration
         Public Function Clone() As Object Implements System.ICloneable.Clone
             Dim cuvs As CountUpDownValueSet = CType(MyBase.MemberwiseClone(), CountUpDownValueSet)
             cuvs.Hints = CType(Me.Hints.Clone(), Hints)
+            cuvs._values = New TCollection(Of Integer)
+            For Each v As Integer In _values
+                cuvs._values.Add(v)
+            Next
             Return cuvs
         End Function
     End Class
