@@ -63,6 +63,7 @@ Public Class OrderingNumbersExercise
         Next
 
         'answer lines
+        m_answerLines.Clear()
         For index As Integer = 0 To m_valueSet.OrderedNumbers.Count - 1
             line = New Components.XLine
             ' Answer lines are indexed in the same order as the ordered labels.
@@ -260,7 +261,7 @@ Public Class OrderingNumbersExercise
     ''' are not rebuilt here, so they keep the old count until CreateStructure runs again.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editDialog As New OrderingNumbersEditor
+        Using editDialog As New OrderingNumbersEditor
         Dim number As Decimal
         Dim result As DialogResult
 
@@ -288,12 +289,14 @@ Public Class OrderingNumbersExercise
             Next
             ' OrderedNumbers must be recalculated whenever Numbers changes.
             m_valueSet.CalculateSolution()
-
+            ' The labels and answer lines are rebuilt for the new count of numbers.
+            CreateStructure()
 
             Return True
         Else
             Return False
         End If
+        End Using
 
     End Function
 
