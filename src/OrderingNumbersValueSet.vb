@@ -79,8 +79,8 @@ Public Class OrderingNumbersValueSet
         Select Case Me.Order
             Case OrderingNumbersOrderEnumeration.GreatestToLeast
                 For orderedIndex As Integer = 0 To Me.Numbers.Count - 1
-                    ' A pass picks a real number only if the value is greater than -9999999.
-                    largestNumber = -9999999
+                    ' A pass starts from the first remaining value, so it always picks a real number.
+                    largestNumber = numbersInProcessCollection(0)
                     For collectionIndex As Integer = 0 To numbersInProcessCollection.Count - 1
                         number = numbersInProcessCollection(collectionIndex)
                         If number > largestNumber Then
@@ -101,8 +101,8 @@ Public Class OrderingNumbersValueSet
                 Next
             Case OrderingNumbersOrderEnumeration.LeastToGreatest
                 For orderedIndex As Integer = 0 To Me.Numbers.Count - 1
-                    ' Because of the <= test, values up to and including 9999999 are picked.
-                    smallestNumber = 9999999
+                    ' A pass starts from the first remaining value, so it always picks a real number.
+                    smallestNumber = numbersInProcessCollection(0)
                     For collectionIndex As Integer = 0 To numbersInProcessCollection.Count - 1
                         number = numbersInProcessCollection(collectionIndex)
                         If number <= smallestNumber Then
