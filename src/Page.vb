@@ -30,16 +30,17 @@ Public Class Page
     Public Property HeaderHeight As Integer
 
     Private _currentTop As Integer
+    Private _initialTop As Integer
     ''' <summary>
-    ''' InitialTop and CurrentTop share one backing field, so advancing CurrentTop also moves
-    ''' InitialTop. InitialTop therefore always reads the same value as CurrentTop.
+    ''' InitialTop and CurrentTop have separate backing fields, so advancing CurrentTop leaves
+    ''' InitialTop at the starting top.
     ''' </summary>
     Public Property InitialTop As Integer
         Get
-            Return _currentTop
+            Return _initialTop
         End Get
         Set(value As Integer)
-            _currentTop = value
+            _initialTop = value
         End Set
     End Property
     Public Property CurrentTop As Integer
@@ -161,7 +162,7 @@ Public Class Page
 
         ' On the printer path the Graphics quality settings are left as the caller set them.
         ' Only the screen path turns on smoothing and anti-aliased text.
-        Dim myStringFormat As New StringFormat()
+        Dim myStringFormat As StringFormat
 
         If toPrinter Then
             myStringFormat = StringFormat.GenericDefault
