@@ -241,7 +241,7 @@ Public Class PercentAdvancedExercise
     ''' the same one TryParse used to validate them.
     ''' </summary>
     Public Overloads Overrides Function Edit() As Boolean
-        Dim editor As New PercentAdvancedEditor
+        Using editor As New PercentAdvancedEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = _valueSet.Percent
@@ -259,6 +259,7 @@ Public Class PercentAdvancedExercise
                 Return True
             End If
         End If
+        End Using
 
         Return False
     End Function
