@@ -45,11 +45,16 @@ Public Class PercentDecimalsEditor
     Private Function IsValidEdit() As Boolean
 
         ' Numerator and denominator must be non-empty and not "0"; the whole part may be blank.
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        Dim value As Integer
+        If txtWhl1.Text <> String.Empty AndAlso Not Integer.TryParse(txtWhl1.Text, value) Then
+            InvalidMessage(txtWhl1)
+            Return False
+        End If
+        If Not Integer.TryParse(txtNum1.Text, value) OrElse value <= 0 Then
             InvalidMessage(txtNum1)
             Return False
         Else
-            If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+            If Not Integer.TryParse(txtDen1.Text, value) OrElse value <= 0 Then
                 InvalidMessage(txtDen1)
                 Return False
             Else
