@@ -353,7 +353,7 @@ Public Class PercentDecimalsExercise
     '   '  Editor  '  '
     Public Overrides Function Edit() As Boolean
         'Load up editor
-        Dim editor As New PercentDecimalsEditor
+        Using editor As New PercentDecimalsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.Setup(ValueSet.Percent)
 
@@ -370,6 +370,7 @@ Public Class PercentDecimalsExercise
             'cancel or close button was clicked - do nothing
             Return False
         End If
+        End Using
     End Function
 
 
