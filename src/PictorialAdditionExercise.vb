@@ -88,7 +88,7 @@ Public Class PictorialAdditionExercise
         ' PictorialAdditionTable.SetLocationLeft adds its own 4 pixels, so the first table starts
         ' 4 pixels after the numbering area.
         m_Table1.SetLocationLeft(left + ExerciseNumberingAreaWidth)
-        m_Labels("operand").Left = m_Table1.Left + m_Table1.Width + 4 + 3
+        m_Labels("operand").Left = m_Table1.Left + m_Table1.Width + 4
         m_Table2.SetLocationLeft(m_Labels("operand").Left + m_Labels("operand").Width + 4)
         m_Labels("equals").Left = m_Table2.Left + m_Table2.Width + 4
         m_box.Left = m_Labels("equals").Left + m_Labels("equals").Width + 4
