@@ -177,7 +177,7 @@ Public Class PlaceValueExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim e As New PlaceValueEditor
+        Using e As New PlaceValueEditor
 
         e.GroupBox1.Text = Me.ExerciseNumber.Text
         e.TextBox1.Text = CStr(Me.ValueSet.DecimalValue)
@@ -197,6 +197,7 @@ Public Class PlaceValueExercise
                 Return True
             End If
         End If
+        End Using
         Return False
 
     End Function
