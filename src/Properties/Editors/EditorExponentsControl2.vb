@@ -95,6 +95,7 @@ Public Class EditorExponentsControl2
         Next
     End Sub
     Private Sub ButtonSelectAll_KeyUp(sender As Object, e As EventArgs) Handles ButtonSelectAll.KeyUp
+        If DirectCast(e, KeyEventArgs).KeyCode <> Keys.Enter Then Return
 
         For i As Integer = 0 To arrChkBoxes.Length - 1
             arrChkBoxes(i).Checked = True
@@ -102,6 +103,7 @@ Public Class EditorExponentsControl2
 
     End Sub
     Private Sub ButtonClearAll_KeyUp(sender As Object, e As EventArgs) Handles ButtonClearAll.KeyUp
+        If DirectCast(e, KeyEventArgs).KeyCode <> Keys.Enter Then Return
         For i As Integer = 0 To arrChkBoxes.Length - 1
             arrChkBoxes(i).Checked = False
         Next
