@@ -746,6 +746,7 @@ Namespace Puzzles
                 keyColorB.Dispose()
                 disabledBackColorB.Dispose()
                 myFont.Dispose()
+                cellStringFormat.Dispose()
             End Sub
 
             Public Function Clone() As Object Implements ICloneable.Clone
