@@ -58,9 +58,17 @@ Namespace Puzzles
         End Sub
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            ' The clone shares the same Items collection, so disposing either set disposes it for
-            ' both.
+            ' The clone gets its own Items collection holding copies of the items, so each set
+            ' can be edited or disposed on its own.
             Dim clonedAcrossDownsValueSet As AcrossDownsValueSet = DirectCast(Me.MemberwiseClone(), AcrossDownsValueSet)
+            clonedAcrossDownsValueSet._items = New TCollection(Of AcrossDownItem)()
+            For Each item As AcrossDownItem In Me._items
+                Dim newItem As New AcrossDownItem()
+                newItem.NumericValue = item.NumericValue
+                newItem.StringValue = item.StringValue
+                newItem.Answer = item.Answer
+                clonedAcrossDownsValueSet._items.Add(newItem)
+            Next
 
             Return clonedAcrossDownsValueSet
         End Function
