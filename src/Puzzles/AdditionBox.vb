@@ -245,11 +245,14 @@ Public Class AdditionBox
 
   Private Function IsDuplicate(ByVal valueSet As AdditionBoxValueSet) As Boolean
     For i = 0 To ValueSets.Count - 1
+      Dim same As Boolean = True
       For c = 0 To ValueSets(i).ValuesTable.Cells.Count - 1
-        If ValueSets(i).ValuesTable.Cells(c).Value = valueSet.ValuesTable.Cells(c).Value Then
-          Return True
+        If Not (ValueSets(i).ValuesTable.Cells(c).Value = valueSet.ValuesTable.Cells(c).Value) Then
+          same = False
+          Exit For
         End If
       Next
+      If same Then Return True
     Next
     Return False
   End Function
