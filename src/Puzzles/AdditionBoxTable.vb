@@ -231,6 +231,7 @@ Namespace Puzzles
                 solidBrush.Dispose()
                 solidBrushKeyColor.Dispose()
                 scaledFont.Dispose()
+                drawFormat.Dispose()
             End Sub
 
             Public Sub DrawBorderTop(ByVal graphics As Drawing.Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single)
@@ -434,8 +435,8 @@ Namespace Puzzles
             m_cellWidth = CInt(StringUtilities.GetBufferedStringWidth(s, font)) + 8
             m_cellHeight = CInt(font.Height * 1.6)
 
-            m_valuesWidth = myRows.Count * m_cellWidth
-            m_valuesHeight = myColumns.Count * m_cellHeight
+            m_valuesWidth = myColumns.Count * m_cellWidth
+            m_valuesHeight = myRows.Count * m_cellHeight
 
             ' The two extra parts are the row holding the upward diagonal sum above the grid and
             ' the answer row below it, each one cell plus a quarter-cell gap. CInt rounds halves
