@@ -298,6 +298,7 @@ Public Class MultiplicationBoxTable
             stringBrush.Dispose()
             stringBrushKey.Dispose()
             scaledFont.Dispose()
+            myStringFormatToUse.Dispose()
         End Sub
 
         '---------------------------------------------------------------------------------------------------------------------------------------------------
@@ -524,8 +525,8 @@ Public Class MultiplicationBoxTable
         ' because both of them place items by m_cellWidth and m_cellHeight.
         m_cellHeight = CInt(font.Height * 1.6)
 
-        m_valuesWidth = myRows.Count * m_cellWidth
-        m_valuesHeight = myColumns.Count * m_cellHeight
+        m_valuesWidth = myColumns.Count * m_cellWidth
+        m_valuesHeight = myRows.Count * m_cellHeight
 
         ' The values grid gets one and a quarter cells above it, for the top diagonal plus a gap,
         ' and one and a quarter below it, for the answer row and diagonal. With m_cellHeight 20,
