@@ -168,8 +168,8 @@ Namespace Puzzles
 		End Sub
 
 		Public Overrides Sub Refresh()
-			MyBase.Refresh()
 			RefreshStructure()
+			MyBase.Refresh()
 		End Sub
 
 		Public Overrides Sub ExerciseSetUpdate()
@@ -397,7 +397,7 @@ Namespace Puzzles
 					trail = {8, 12, 13, 14, 10, 6, 7, 11, 15, 19}
 					Return trail
 				Case 7
-					trail = {8, 9, 10, 6, 5, 9, 13, 14, 15, 19}
+					trail = {8, 9, 10, 6, 7, 11, 15, 19}
 					Return trail
 				Case 8
 					trail = {0, 4, 5, 9, 10, 14, 15, 19}
