@@ -431,7 +431,7 @@ Partial Public Class AdditionSubtractionExercise
 
     Public Overrides Function Edit() As Boolean
 
-        Dim myEditor As New AdditionSubtractionEditor
+        Using myEditor As New AdditionSubtractionEditor
 
         myEditor.GroupBox1.Text = ExerciseNumber.Text
 
@@ -484,6 +484,7 @@ Partial Public Class AdditionSubtractionExercise
         Else
             Return False
         End If
+        End Using
 
     End Function
 #End Region

@@ -440,7 +440,7 @@ Public Class AdvancedDivisionExercise
         Dim counter As Integer
         Dim decimalValue As Decimal
         Dim result As DialogResult
-        Dim editor As New AdvancedDivisionEditor
+        Using editor As New AdvancedDivisionEditor
 
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
 
@@ -491,6 +491,7 @@ Public Class AdvancedDivisionExercise
         Else
             Return False
         End If
+        End Using
     End Function
 #End Region
 

@@ -461,7 +461,7 @@ Public Class AdvancedDivisionNoRemaindersExercise : Inherits AdvancedOperationsE
     ''' filled in the same order.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim exerciseEditor As New AdvancedDivisionEditor
+        Using exerciseEditor As New AdvancedDivisionEditor
         exerciseEditor.GroupBox1.Text = ExerciseNumber.Text
 
         Dim i As Integer
@@ -532,6 +532,7 @@ Public Class AdvancedDivisionNoRemaindersExercise : Inherits AdvancedOperationsE
         Else
             Return False
         End If
+        End Using
     End Function
 
 #End Region

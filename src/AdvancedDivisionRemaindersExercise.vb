@@ -477,7 +477,7 @@ Public Class AdvancedDivisionRemaindersExercise
     '######################### Edit the Exercise Values ########################
     '****************************************************************************
     Public Overrides Function Edit() As Boolean
-        Dim dialogBox As New AdvancedDivisionEditor
+        Using dialogBox As New AdvancedDivisionEditor
         dialogBox.GroupBox1.Text = ExerciseNumber.Text
         Dim i As Integer
 
@@ -533,6 +533,7 @@ Public Class AdvancedDivisionRemaindersExercise
         Else 'dialog cancelled
             Return False
         End If
+        End Using
     End Function
 
     '****************************************************************************

@@ -347,7 +347,7 @@ Public Class AdvancedMultiplicationExercise
     ''' TextBoxArray.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As New AdvancedMultiplicationEditor
+        Using myEditor As New AdvancedMultiplicationEditor
         myEditor.GroupBox1.Text = ExerciseNumber.Text
         Dim i As Integer
         Dim myNumber As MyMath.Number
@@ -398,6 +398,7 @@ Public Class AdvancedMultiplicationExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

@@ -42,7 +42,7 @@ Public Class BasicAdditionExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim novm As New BasicAdditionEditor
+        Using novm As New BasicAdditionEditor
         Dim nmbr As MyMath.Number
         Dim i As Integer
         Dim decTmpNumber As Decimal
@@ -91,6 +91,7 @@ Public Class BasicAdditionExercise
             ' On Cancel the numbers are left untouched.
             Return False
         End If
+        End Using
 
     End Function
 

@@ -38,7 +38,7 @@ Public Class BasicAdditionRegroupingExercise
 
  Public Overrides Function Edit() As Boolean
   ' Create the editor
-  Dim newExerciseEditor As New BasicAdditionEditor
+  Using newExerciseEditor As New BasicAdditionEditor
   ' Set the name of the control group box to the name of the exercise
   newExerciseEditor.GroupBox1.Text = ExerciseNumber.Text
   ' Fill the text boxes on the editor from the numbers
@@ -78,6 +78,7 @@ Public Class BasicAdditionRegroupingExercise
    ' else return false to not save any changes to the exercise
    Return False
   End If
+  End Using
  End Function
 
  Public Overrides Function Clone() As Object

@@ -34,7 +34,7 @@ Public Class BasicDivisionExercise
     ''' is refused: the old divisor is kept.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New BasicMultiplicationEditor
+        Using editor As New BasicMultiplicationEditor
         editor.Label1.Text = "Divisor:"
         editor.Label2.Text = "Dividend:"
         Dim divisor As MyMath.Number = NumberGroup.Numbers(0)
@@ -50,6 +50,7 @@ Public Class BasicDivisionExercise
         End If
         CalculateSolution()
         Return True
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

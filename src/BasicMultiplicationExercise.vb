@@ -18,10 +18,11 @@ Public Class BasicMultiplicationExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New BasicMultiplicationEditor
+        Using editor As New BasicMultiplicationEditor
         If Not EditNumbers(Me, editor, editor.GroupBox1, editor.TextBoxArray) Then Return False
         CalculateSolution()
         Return True
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

@@ -23,12 +23,13 @@ Public Class BasicSubtractionExercise
     ''' The addition editor, relabelled, takes the minuend and the subtrahend.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New BasicAdditionEditor
+        Using editor As New BasicAdditionEditor
         editor.Label1.Text = "Minuend:"
         editor.Label2.Text = "Subtrahend:"
         If Not EditNumbers(Me, editor, editor.GroupBox1, editor.TextBoxArray) Then Return False
         CalculateSolution()
         Return True
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

@@ -145,7 +145,7 @@ Public Class ComparingNumbersExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New ComparingNumbersEditor
+        Using editor As New ComparingNumbersEditor
 
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         ' The Decimal values become text in the current culture, which is the same culture that
@@ -165,6 +165,7 @@ Public Class ComparingNumbersExercise
             End If
         End If
         Return False
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

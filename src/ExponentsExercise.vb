@@ -186,7 +186,7 @@ Public Class ExponentsExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim edtr As New TwoNumberEditor With {.AllowNegative = True}
+        Using edtr As New TwoNumberEditor With {.AllowNegative = True}
 
         edtr.GroupBox1.Text = ExerciseNumber.Text 'choose exercise number to display
         edtr.TextBox1.Text = CStr(_valueSet.Base)
@@ -210,6 +210,7 @@ Public Class ExponentsExercise
         End If
 
         Return False
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

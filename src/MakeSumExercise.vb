@@ -372,7 +372,7 @@ Public Class MakeSumExercise : Inherits Items.Exercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim makeSumEditor As New BasicAdditionEditor
+        Using makeSumEditor As New BasicAdditionEditor
 
         '<adjust controls>
         makeSumEditor.GroupBox1.Text = ExerciseNumber.Text
@@ -414,6 +414,7 @@ Public Class MakeSumExercise : Inherits Items.Exercise
         End If
 
         Return False
+        End Using
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As System.Drawing.Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As System.Drawing.StringFormat, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)

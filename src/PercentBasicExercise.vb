@@ -217,7 +217,7 @@ Public Class PercentBasicExercise
     ''' already made sure both boxes parse as Int32, so the conversions here get valid text.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New PercentBasicEditor()
+        Using editor As New PercentBasicEditor()
         With editor
             .GroupBox1.Text = Me.ExerciseNumber.Text
             .TextBox1.Text = Me._valueSet.Percent
@@ -238,6 +238,7 @@ Public Class PercentBasicExercise
         End If
 
         Return False
+        End Using
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
         ' This mapping must match the one in Draw. Any other code gives an empty string.

@@ -146,7 +146,7 @@ Public Class PrimeNumbersExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
         ' Create the editor.
-        Dim myEditor As New PrimeNumbersEditor
+        Using myEditor As New PrimeNumbersEditor
 
         ' Load the editor (data -> controls).
         myEditor.GroupBox1.Text = ExerciseNumber.Text
@@ -169,6 +169,7 @@ Public Class PrimeNumbersExercise
 
         ' Let the caller know if the user changed the exercise.
         Return blnExerciseChanged
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

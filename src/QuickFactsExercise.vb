@@ -556,7 +556,7 @@ Public Class QuickFactsExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New QuickFactsEditor
+        Using editor As New QuickFactsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = _valueSet.FirstValue
         editor.TextBox2.Text = _valueSet.SecondValue
@@ -573,6 +573,7 @@ Public Class QuickFactsExercise
         End If
 
         Return False
+        End Using
 
     End Function
 

@@ -174,7 +174,7 @@ Public Class RomanNumeralsExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As RomanNumeralsEditor = New RomanNumeralsEditor
+        Using editor As RomanNumeralsEditor = New RomanNumeralsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = ValueSet.NumericValue
         If ValueSet.ArabicToRoman Then
@@ -201,6 +201,7 @@ Public Class RomanNumeralsExercise
             End If
         End If
         Return False
+        End Using
 
     End Function
 

@@ -193,7 +193,7 @@ Public Class RootsExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim dialog As New RootsEditor
+        Using dialog As New RootsEditor
 
         dialog.GroupBox1.Text = ExerciseNumber.Text
         dialog.TextBox1.Text = CStr(_valueSet.Root)
@@ -219,6 +219,7 @@ Public Class RootsExercise
         End If
 
         Return False
+        End Using
 
     End Function
 

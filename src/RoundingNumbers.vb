@@ -670,7 +670,7 @@ Public Class RoundingNumbers
     End Function
 
     Public Overrides Function EditElement1() As Boolean
-        Dim dialog As New RoundToSelector(RoundToCollection)
+        Using dialog As New RoundToSelector(RoundToCollection)
         Dim result As DialogResult = dialog.ShowDialog()
         If result = DialogResult.OK Then
             ' Dialog rows map to RoundToCollection by index. An indeterminate row leaves Active
@@ -688,6 +688,7 @@ Public Class RoundingNumbers
         Else
             Return False
         End If
+        End Using
     End Function
 
     ''' <summary>

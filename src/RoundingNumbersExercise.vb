@@ -160,7 +160,7 @@ Public Class RoundingNumbersExercise
 
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New RoundingNumbersEditor
+        Using editor As New RoundingNumbersEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.TextBox1.Text = Me.ValueSet.DecimalValue
         ' RoundTo holds the combo item text and is read back below for SetRoundToPoint.
@@ -200,6 +200,7 @@ Public Class RoundingNumbersExercise
         End If
 
         Return False
+        End Using
 
     End Function
 

@@ -256,7 +256,7 @@ Public Class ScientificNotationExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim scientificNotationEditor As New ScientificNotationEditor
+        Using scientificNotationEditor As New ScientificNotationEditor
         scientificNotationEditor.GroupBox1.Text = ExerciseNumber.Text
         ' set the textboxes
         scientificNotationEditor.TextBox1.Text = ValueSet.Number
@@ -275,6 +275,7 @@ Public Class ScientificNotationExercise
                 Return True
             End If
         End If
+        End Using
 
     End Function
 

@@ -61,9 +61,7 @@ Public Class TableDrillAdditionExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As TableDrillAdditionEditor
-
-        editor = New TableDrillAdditionEditor(Me.MyValuesTable)
+        Using editor As New TableDrillAdditionEditor(Me.MyValuesTable)
 
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
 
@@ -82,6 +80,7 @@ Public Class TableDrillAdditionExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

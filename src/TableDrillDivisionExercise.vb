@@ -57,7 +57,7 @@ Public Class TableDrillDivisionExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New TableDrillDivisionEditor(MyValuesTable)
+        Using editor As New TableDrillDivisionEditor(MyValuesTable)
 
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         Dim dlg As DialogResult = editor.ShowDialog()
@@ -70,6 +70,7 @@ Public Class TableDrillDivisionExercise
             Return True
         End If
         Return False
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

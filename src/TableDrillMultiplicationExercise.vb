@@ -95,7 +95,7 @@ Public Class TableDrillMultiplicationExercise
     ''' </summary>
     ''' <returns>True if modified.</returns>
     Public Overrides Function Edit() As Boolean
-        Dim dlg As New TableDrillMultiplicationEditor(MyValuesTable)
+        Using dlg As New TableDrillMultiplicationEditor(MyValuesTable)
         dlg.GroupBox1.Text = ExerciseNumber.Text
         Dim result As Windows.Forms.DialogResult = dlg.ShowDialog
         If result = Windows.Forms.DialogResult.OK Then
@@ -111,6 +111,7 @@ Public Class TableDrillMultiplicationExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

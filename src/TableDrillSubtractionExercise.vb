@@ -43,7 +43,7 @@ Public Class TableDrillSubtractionExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim newChild As New TableDrillSubtractionEditor(MyValuesTable)
+        Using newChild As New TableDrillSubtractionEditor(MyValuesTable)
         newChild.GroupBox1.Text = ExerciseNumber.Text
         Dim DialogResult As DialogResult = newChild.ShowDialog
         If DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -59,6 +59,7 @@ Public Class TableDrillSubtractionExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

@@ -150,7 +150,7 @@ Public Class TimeConversionExercise
     ''' Decimal.TryParse accepts the text, and the solution is recomputed from the new value.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New TimeConversionEditor
+        Using editor As New TimeConversionEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.TextBox1.Text = CStr(Me.ValueSet.OriginalValue)
         Dim result As Windows.Forms.DialogResult = editor.ShowDialog
@@ -163,6 +163,7 @@ Public Class TimeConversionExercise
             End If
         End If
         Return False
+        End Using
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
         Return ValueSet.FormattedSolution

@@ -554,7 +554,7 @@ Public Class TimeConversions
     ''' unchanged.
     ''' </summary>
     Public Overrides Function EditElement1() As Boolean
-        Dim frm As New TimeConversionSelector(TimeConversionUnits)
+        Using frm As New TimeConversionSelector(TimeConversionUnits)
         Dim dg As DialogResult = frm.ShowDialog
         If dg = DialogResult.OK Then
             _timeConversionUnits = frm.TimeConversionPairs
@@ -562,6 +562,7 @@ Public Class TimeConversions
             Return True
         End If
         Return False
+        End Using
     End Function
 
 #End Region

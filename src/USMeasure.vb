@@ -2042,7 +2042,7 @@ Public Class USMeasure
     ''' </summary>
     Public Overrides Function EditElement1() As Boolean
 
-        Dim selector As New USMeasuresSelector(Measures)
+        Using selector As New USMeasuresSelector(Measures)
         Dim result As DialogResult = selector.ShowDialog
 
         If result = Windows.Forms.DialogResult.OK Then
@@ -2072,6 +2072,7 @@ Public Class USMeasure
         End If
 
         Return False
+        End Using
 
     End Function
 

@@ -169,7 +169,7 @@ Public Class USMeasureExercise : Inherits Exercise
     ''' pass. Label text changes only in RefreshStructureFormat, not here.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New USMeasureEditor
+        Using editor As New USMeasureEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.TextBox1.Text = ValueSet.OriginalUnit.Value
 
@@ -180,6 +180,7 @@ Public Class USMeasureExercise : Inherits Exercise
             Return True
         End If
         Return False
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

@@ -511,7 +511,7 @@ Public Class FactFamiliesExercise
 #Region " Editing "
 
     Public Overrides Function Edit() As Boolean
-        Dim minMaxDialog As New FactFamiliesEditor()
+        Using minMaxDialog As New FactFamiliesEditor()
         minMaxDialog.GroupBox1.Text = Me.ExerciseNumber.Text
         minMaxDialog.TextBox1.Text = CStr(m_ValueSet.Value1)
         minMaxDialog.TextBox2.Text = CStr(m_ValueSet.Value2)
@@ -530,6 +530,7 @@ Public Class FactFamiliesExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
 #End Region

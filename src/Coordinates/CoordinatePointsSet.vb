@@ -245,7 +245,7 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As {IWriteRead, New}, 
 
 #Region " Other Methods "
     Public Overrides Function EditElement1() As Boolean
-        Dim form As New FormFontDialog
+        Using form As New FormFontDialog
         form.HideColorOption = True
         form.MyFont = GridFont
         If form.ShowDialog = DialogResult.OK Then
@@ -253,6 +253,7 @@ Public MustInherit Class CoordinatePointsSet(Of TValueSet As {IWriteRead, New}, 
             Return True
         End If
         Return False
+        End Using
     End Function
 
 #End Region

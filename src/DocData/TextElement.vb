@@ -376,7 +376,7 @@ Namespace DocData
         ''' Show the font selection dialog.
         ''' </summary>
         Private Function EditFont() As Boolean
-            Dim myFontDialog As New FormFontDialog
+            Using myFontDialog As New FormFontDialog
             ' Color is edited separately through MyColor, so the dialog's color option is hidden.
             myFontDialog.HideColorOption = True
             myFontDialog.MyFont = MyFont
@@ -388,6 +388,7 @@ Namespace DocData
             Else
                 Return False
             End If
+            End Using
         End Function
 #End Region
 
@@ -796,7 +797,7 @@ Namespace DocData
         ''' Show the font selection dialog.
         ''' </summary>
         Private Function EditFont() As Boolean
-            Dim myFontDialog As New FormFontDialog
+            Using myFontDialog As New FormFontDialog
             myFontDialog.HideColorOption = True
             myFontDialog.MyFont = MyFont
             ' True is returned only on OK; cancelling leaves the font unchanged.
@@ -806,6 +807,7 @@ Namespace DocData
             Else
                 Return False
             End If
+            End Using
         End Function
 #End Region
 

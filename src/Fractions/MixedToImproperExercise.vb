@@ -356,7 +356,7 @@ Namespace Fractions
         End Function
 
         Public Overrides Function Edit() As Boolean
-            Dim editor As MixedToImproperEditor = New MixedToImproperEditor
+            Using editor As MixedToImproperEditor = New MixedToImproperEditor
             editor.GroupBox1.Text = ExerciseNumber.Text
             editor.Setup(MixedNumber)
 
@@ -373,6 +373,7 @@ Namespace Fractions
                 Return True
             End If
             Return False 'if canceled, don't do anything.
+            End Using
         End Function
 
         ''' <summary>

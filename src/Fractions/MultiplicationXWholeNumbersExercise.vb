@@ -279,7 +279,7 @@ Public Class MultiplicationXWholeNumbersExercise
     End Function
 
     Public Overrides Function Edit() As Boolean
-        Dim form As New DivisionWholeNumbersEditor
+        Using form As New DivisionWholeNumbersEditor
         form.GroupBox1.Text = MyBase.ExerciseNumber.Text
 
         ' The editor is always given the fraction first. Task 0 keeps the fraction in Fraction1;
@@ -308,6 +308,7 @@ Public Class MultiplicationXWholeNumbersExercise
         End If
 
         Return False
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

@@ -184,7 +184,7 @@ Public Class TemperatureConversionExercise : Inherits Exercise
 
     Public Overrides Function Edit() As Boolean
         ' display the editor for this problem
-        Dim editor As New TemperatureConversionEditor
+        Using editor As New TemperatureConversionEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(ValueSet.ConversionValue)
@@ -201,6 +201,7 @@ Public Class TemperatureConversionExercise : Inherits Exercise
         End If
 
         Return False
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

@@ -200,7 +200,7 @@ Public Class MetricConversionExercise
         ' Called to edit the exercise.
 
         ' Preset values in the editor.
-        Dim editor As New MetricConversionEditor
+        Using editor As New MetricConversionEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(ValueSet.ValueConvert)
 
@@ -217,6 +217,7 @@ Public Class MetricConversionExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

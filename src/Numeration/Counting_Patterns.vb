@@ -653,7 +653,7 @@ Namespace Numeration
         ''' </summary>
         Public Overrides Function Edit() As Boolean
 
-            Dim _dialog As New CountingPatternsEditor
+            Using _dialog As New CountingPatternsEditor
             _dialog.GroupBox1.Text = ExerciseNumber.Text
             _dialog.TextBox1.Text = CType(m_valueSet.CountFrom, String)
             _dialog.TextBox2.Text = CType(m_valueSet.CountBy, String)
@@ -678,6 +678,7 @@ Namespace Numeration
             End If
 
             Return _editflag
+            End Using
 
         End Function
 

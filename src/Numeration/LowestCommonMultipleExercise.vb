@@ -252,7 +252,7 @@ Public Class LowestCommonMultipleExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim myEditor As TwoNumberEditor = New TwoNumberEditor()
+        Using myEditor As TwoNumberEditor = New TwoNumberEditor()
 
         myEditor.GroupBox1.Text = ExerciseNumber.Text
         myEditor.TextBox1.Text = m_valueSet.Value1
@@ -268,6 +268,7 @@ Public Class LowestCommonMultipleExercise
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
