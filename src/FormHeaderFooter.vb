@@ -310,7 +310,7 @@ Public Class FormHeaderFooter
 
   Private Sub DrawDisplay()
     ' Re-size the current drawable area of the preview and fill it with the cleared color.
-    Dim s As New StringFormat
+    Dim s As StringFormat
     ' A new bitmap is made at the current preview size on each redraw, so the preview always
     ' matches the box after a resize.
     ' 32 bits with no alpha: Mono's PictureBox shows a 24-bit bitmap blank.

@@ -1122,6 +1122,7 @@ Namespace Coordinates
                 If Not (pen Is Nothing) Then
                     pen.Dispose()
                 End If
+                cellStringFormat.Dispose()
 
             End Sub
 

@@ -342,6 +342,7 @@ Implements ICloneable
 				graphics.DrawString(Me.Text, font, brush, rect, stringFormat)
 				brush.Dispose()
 				font.Dispose()
+				stringFormat.Dispose()
 			End If
 		End Sub
 		Public Sub DrawLeftBorder(graphics As System.Drawing.Graphics, offsetLeft As Integer, offsetTop As Integer, zoom As Single)

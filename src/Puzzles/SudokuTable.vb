@@ -1015,6 +1015,7 @@ Namespace Puzzles
 				keyBrush.Dispose()
 				background.Dispose()
 				zoomFont.Dispose()
+				stringFormat.Dispose()
 
 			End Sub
 

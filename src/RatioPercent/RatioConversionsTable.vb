@@ -942,6 +942,7 @@ Namespace RatioPercent
                 myBrush.Dispose()
                 keyBrush.Dispose()
                 myFont.Dispose()
+                sf.Dispose()
             End Sub
 #End Region
 
