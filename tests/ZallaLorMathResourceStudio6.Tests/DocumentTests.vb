@@ -254,6 +254,45 @@ Public Class DocumentTests
     End Sub
 
     ''' <summary>
+    ''' In a two-column section whose first column runs onto a second page, a set in the short
+    ''' second column lies on the first page, and the view shows that page.
+    ''' </summary>
+    <Fact>
+    Public Sub SetInTheShortColumnOfATwoColumnSectionIsOnTheFirstPage()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Run(view, "AddSection", Enumerations.SectionTypeEnumeration.TwoColumn)
+            Dim section As Section = view.DocumentData.Sections(view.DocumentData.ActiveDataSectionIndex)
+            Dim quickFacts As ToolStripItem = CType(workspace.MainMenuStrip.Items("MenuItemActivities"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Text = "Quick Facts")
+            While view.DocumentPages.Pages.Count < 2
+                quickFacts.PerformClick()
+            End While
+            section.ActiveSegmentColumnIndex = 1
+            quickFacts.PerformClick()
+            Dim added As Element = section.DataElements.Cast(Of Element)().Single(Function(e) e.AssignedColumnIndex = 1)
+            Assert.All(added.Items.Cast(Of Items.Item)(), Sub(item) Assert.Equal(0, item.PageNumber))
+            Assert.Equal(0, view.CurrentPageIndex)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>A divider line takes its one-unit line and the padding above and below it.</summary>
+    <Fact>
+    Public Sub DividerLineTakesItsLineAndPadding()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Run(view, "AddDesignElement", "Horizontal Line")
+            Assert.IsType(Of LineElement)(Elements(view)(0))
+            Assert.Equal(1 + 5 + 5, view.DocumentPages.Pages(0).SectionSegments(0).Columns(0).ElementSegments(0).Height)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Home > Generate All Sets asks first, as the page's menu does; the question closed without a
     ''' Yes leaves the values as they were.
     ''' </summary>

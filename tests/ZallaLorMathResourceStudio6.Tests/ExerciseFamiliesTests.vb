@@ -242,6 +242,22 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
+    ''' <summary>A Count How Many exercise's answer box ends where the width it reports ends.</summary>
+    <Fact>
+    Public Sub CountHowManyAnswerBoxEndsAtTheExerciseWidth()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = AddFromMenu(workspace, "Count How Many")
+            Dim boxField As Reflection.FieldInfo = GetType(CountHowManyExercise).GetField("m_box", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            For Each exercise As Items.Exercise In added.Items
+                Dim box As Components.XRectangle = CType(boxField.GetValue(exercise), Components.XRectangle)
+                Assert.Equal(exercise.Left + exercise.OuterWidth, box.Left + box.Width)
+            Next
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>A number problem's answer, put back into its sentence, gives the number the sentence states.</summary>
     <Fact>
     Public Sub NumberProblemAnswersSolveTheirSentences()

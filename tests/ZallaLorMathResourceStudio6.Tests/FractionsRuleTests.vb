@@ -50,6 +50,23 @@ Public Class FractionsRuleTests
     End Sub
 
     <Fact>
+    Public Sub FractionsWithSignsOrWholeNumbersWorkOutByValue()
+        Dim whole As New Fraction(0, 0, 2), mixed As New Fraction(1, 2, 2)
+        Assert.Equal({3L, 2L}, Improper(whole - New Fraction(1, 2, 0)))
+        Assert.Equal({-4L, 2L}, Improper(New Fraction(1, 2, -1) - New Fraction(1, 2, 0)))
+        Assert.Equal({1L, 120000L}, Improper(New Fraction(1, 60000, 0) * New Fraction(30000, 60000, 0)))
+        Dim negative As New Fraction(-7, 2, 0)
+        negative.ToMixedNumber()
+        Assert.Equal({-3, 1, 2}, {negative.CardinalNumber, negative.Numerator, negative.Denominator})
+        Assert.Equal(-1.5D, New Fraction(-1.5D).ToDecimal())
+        Assert.True(whole < mixed)
+        Assert.False(whole > mixed)
+        Assert.Equal(-1, Fraction.Compare(whole, mixed))
+        Assert.True(New Fraction(1, 2, 1) <= New Fraction(3, 2, 0))
+        Assert.True(New Fraction(1, 2, 1) >= New Fraction(3, 2, 0))
+    End Sub
+
+    <Fact>
     Public Sub MixedOperationsSubtractTheSmallerNumberAndDefaultToAddition()
         Dim mixed As New MixedOperations With {.NumberOfExercises = 20, .Operations = OperationEnumerations.Subtraction,
             .Denominators = "3|4|6", .RangeLow = 1, .RangeHigh = 5}

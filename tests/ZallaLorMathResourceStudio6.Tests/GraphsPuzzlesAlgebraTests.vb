@@ -177,6 +177,25 @@ Public Class GraphsPuzzlesAlgebraTests
         Assert.Equal(String.Empty, expression.Answer)
     End Sub
 
+    ''' <summary>Dividing by a negative number reverses the answer's symbol, and an opened sheet keeps it.</summary>
+    <Fact>
+    Public Sub ReversedInequalityAnswersAreKeptOnOpen()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(New List(Of String))
+        Try
+            Dim added As Algebra.Inequalities = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Inequalities"), Algebra.Inequalities)
+            added.Operation = InequalitiesOperationsEnumeration.Division
+            added.AllowNegativeValues = True
+            added.ExerciseSetGenerate()
+            Dim opened As ExerciseSet = ExerciseFamiliesTests.ReadBack(added, NumbersActivitiesTests.ElementXml(added))
+            Assert.Equal(added.Items.Cast(Of Items.Exercise)().Select(Function(exercise) exercise.AcquireFormattedSolution()),
+                         opened.Items.Cast(Of Items.Exercise)().Select(Function(exercise) exercise.AcquireFormattedSolution()))
+        Finally
+            closer.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub WordProblemTemplateFormulaUsesTheNumbersOfTheQuestion()
         Dim template As New CustomWordProblems.WordProblemTemplate With {
@@ -187,6 +206,49 @@ Public Class GraphsPuzzlesAlgebraTests
         template.ParseFormulaTags()
         template.CalculateAnswer()
         Assert.Equal("84", template.Solution)
+    End Sub
+
+    ''' <summary>
+    ''' The default concrete problem: 60 ft by 60 ft by 6 in, less a pool 10 yd across, needs
+    ''' (3600 - 706.86) * 6 / 324 = 53.58 cubic yards, 54 when whole.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultConcreteProblemGivesCubicYards()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim problems As CustomWordProblems.MyWordProblems = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Custom Word Problems"), CustomWordProblems.MyWordProblems)
+            Dim template As CustomWordProblems.WordProblemTemplate = CType(problems.ProblemTemplates.Cast(Of CustomWordProblems.WordProblemTemplate)().First(Function(t) t.QuestionTemplate.Contains("concrete")).Clone(), CustomWordProblems.WordProblemTemplate)
+            template.ParseTemplateTags()
+            For Each value As String() In {({"<num1>", "60"}), ({"<num2>", "60"}), ({"<num3>", "6"}), ({"<num4>", "10"})}
+                template.TemplateTags.First(Function(tag) tag.Key = value(0)).Value = value(1)
+            Next
+            template.ParseFormulaTags()
+            template.CalculateAnswer()
+            Assert.Equal("54", template.Solution)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>A plot line's slope of one half, saved, reads back as one half where the decimal separator is a comma.</summary>
+    <Fact>
+    Public Sub PlotLinesSlopeReadsBackInACommaCulture()
+        Dim saved As New Coordinates.PlotLinesValueSet With {.Slope = 0.5F, .Intercept = 1, .XAxisMaxValue = 5, .YAxisMaxValue = 5}
+        Dim text As New StringWriter()
+        Using writer As New XmlTextWriter(text)
+            writer.WriteStartElement("ValueSets")
+            saved.WriteXml(writer)
+            writer.WriteEndElement()
+        End Using
+        ComponentsTests.WithCulture("de-DE",
+            Sub()
+                ' As PlotLines.ReadElement does: the value set's children, with the value set as the current node.
+                Dim valueSets As XPathNodeIterator = New XPathDocument(New StringReader(text.ToString())).CreateNavigator().Select("/ValueSets/valueSet")
+                valueSets.MoveNext()
+                Dim opened As New Coordinates.PlotLinesValueSet
+                opened.ReadXml(valueSets.Current.SelectChildren(XPathNodeType.Element))
+                Assert.Equal(0.5F, opened.Slope)
+            End Sub)
     End Sub
 
     <Fact>
@@ -213,6 +275,24 @@ Public Class GraphsPuzzlesAlgebraTests
         Finally
             workspace.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shuffle and Undo work on copies of the values table; a value set in a copy's Cells is
+    ''' multiplied into that copy's answers.
+    ''' </summary>
+    <Fact>
+    Public Sub MultiplicationBoxCopyMultipliesTheValuesInItsCells()
+        Dim table As New MultiplicationBoxValuesTable
+        table.Build(1)
+        For Each cell As MultiplicationBoxValuesTable.Cell In table.Cells
+            cell.Value = 2D
+        Next
+        Dim copy As MultiplicationBoxValuesTable = CType(table.Clone(), MultiplicationBoxValuesTable)
+        copy.Cells(0).Value = 5D
+        copy.CalculateAnswers()
+        Assert.Equal(20D, copy.AnswerRow.Cells(0).Value)
+        Assert.Equal(20D, copy.AnswerColumn.Cells(0).Value)
     End Sub
 
     ''' <summary>

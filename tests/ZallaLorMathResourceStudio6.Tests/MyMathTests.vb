@@ -291,6 +291,26 @@ Public Class MyMathTests
     End Sub
 
     <Fact>
+    Public Sub SavedSettingsReadBackThePrintMenuAndHiddenMessages()
+        Dim path As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Brightfield Works\Math Resource Studio 6\appsettings.xml"
+        Dim before As Byte() = If(File.Exists(path), File.ReadAllBytes(path), Nothing)
+        Try
+            If FormWorkspace.AppSettings Is Nothing Then FormWorkspace.AppSettings = New MyApplicationSettings
+            ' Made the way the main window makes its settings at start.
+            Dim saved As New MyApplicationSettings With {.Numbering = New NumberingProperties}
+            saved.MyPrintDialogSettings.PrintDocuments = 3
+            saved.MyInfoPops.HidePrintWarning = True
+            saved.WriteProperties()
+            Dim read As New MyApplicationSettings With {.Numbering = New NumberingProperties}
+            read.ReadProperties()
+            Assert.Equal(3, read.MyPrintDialogSettings.PrintDocuments)
+            Assert.True(read.MyInfoPops.HidePrintWarning)
+        Finally
+            If before Is Nothing Then File.Delete(path) Else File.WriteAllBytes(path, before)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RecentDocumentsReadBackWhatWasSaved()
         Dim documents As New RecentDocumentCollection
         documents.Add(New RecentDocument With {.FilePath = "/a/b.ro6", .FileName = "b.ro6", .FileFolder = "/a"})

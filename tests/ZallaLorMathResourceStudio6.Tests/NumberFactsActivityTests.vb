@@ -54,4 +54,30 @@ Public Class NumberFactsActivityTests
         End Try
     End Sub
 
+    ''' <summary>A money amount typed in the editor with three decimal places is kept to the cent.</summary>
+    <Fact>
+    Public Sub CurrencyTypedWithThreePlacesIsKeptToTheCent()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Using fill As New Timer With {.Interval = 200}
+            AddHandler fill.Tick, Sub()
+                                      For Each editor As AdvancedSubtractionEditor In Application.OpenForms.OfType(Of AdvancedSubtractionEditor)().ToList()
+                                          editor.Controls.Find("TextBox1", True)(0).Text = (12.345D).ToString(Globalization.CultureInfo.CurrentCulture)
+                                          editor.Controls.Find("TextBox2", True)(0).Text = "1"
+                                          CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                      Next
+                                  End Sub
+            Try
+                Dim added As AdvancedSubtraction = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Advanced Subtraction"), AdvancedSubtraction)
+                added.Currency = True
+                added.ExerciseSetUpdate()
+                Dim exercise As AdvancedSubtractionExercise = CType(added.Items(0), AdvancedSubtractionExercise)
+                fill.Start()
+                Assert.True(exercise.Edit())
+                Assert.Equal(12.35D, exercise.NumberGroup.Numbers(0).DecimalValue)
+            Finally
+                workspace.Dispose()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -116,6 +116,19 @@ Public Class NumberFactsRuleTests
     End Sub
 
     <Fact>
+    Public Sub AdvancedSubtractionWithARoundedMinuendNeverGoesBelowZero()
+        Dim subtraction As New AdvancedSubtraction With {.NumberOfExercises = 10}
+        subtraction.Minuend.RangeLow = 150 : subtraction.Minuend.RangeHigh = 199 : subtraction.Minuend.Round = True
+        subtraction.Subtrahend.RangeLow = 150 : subtraction.Subtrahend.RangeHigh = 199
+        subtraction.GenerateNewData()
+        subtraction.SetRounding()
+        ' Every minuend rounds to 100, below every drawn subtrahend.
+        For Each group As MyMath.NumberGroup In subtraction.NumberSet.Groups
+            Assert.True(group.Numbers(0).ModifiedValue >= group.Numbers(1).ModifiedValue)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub AdditionSubtractionKeepsOneAddendFirstAndNeverGoesBelowZero()
         Dim sums As New AdditionSubtraction With {.NumberOfExercises = 15, .NumberOfValues = "4", .NumberOfSubtrahends = "4", .RangeLow = 1, .RangeHigh = 9}
         sums.GenerateNewData()
@@ -294,6 +307,8 @@ Public Class NumberFactsRuleTests
         Assert.Equal("14", Solve(3, 2, "+", 3, "*", 4))
         ' A number before a bracket multiplies it: 2(3 + 4) is 14.
         Assert.Equal("14", Solve(3, 2, "(", 3, "+", 4, ")"))
+        ' So does a number between a closer and an opener: (1 + 1)3(2) is 12.
+        Assert.Equal("12", Solve(3, "(", 1, "+", 1, ")", 3, "(", 2, ")"))
         Assert.Equal("-7", Solve(3, -3, "-", "[", 8, "/", 2, "]"))
         Assert.Equal((3.33D).ToString("0.00", Globalization.CultureInfo.CurrentCulture), Solve(2, 10, "/", 3))
         Assert.Equal("Invalid Expression", Solve(3, 5, "/", "(", 2, "-", 2, ")"))

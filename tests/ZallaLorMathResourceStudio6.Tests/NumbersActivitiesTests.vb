@@ -76,6 +76,64 @@ Public Class NumbersActivitiesTests
             If File.Exists(path) Then File.Delete(path)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Clearing every box of a Circle the Numbers exercise in its editor leaves it with no numbers,
+    ''' and the set is laid out again in a row.
+    ''' </summary>
+    <Fact>
+    Public Sub CircleTheNumbersExerciseClearedInItsEditorIsLaidOutAgain()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As OrderingNumbersEditor In Application.OpenForms.OfType(Of OrderingNumbersEditor)().ToList()
+                                            For Each box As TextBox In editor.TextBoxArray
+                                                box.Text = String.Empty
+                                            Next
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As CircleNumbers = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Circle the Numbers"), CircleNumbers)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            added.Orientation = OrientationEnumeration.Horizontal
+            editorFill.Start()
+            Assert.True(added.EditItem(added.Items(0)))
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
+            Assert.Equal(0, CType(added.Items(0), Items.Exercise).InnerHeight)
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+    ''' <summary>
+    ''' Clearing one box of an Ordering Numbers exercise in its editor leaves it one number short,
+    ''' and the set is laid out again with one label and one answer line fewer.
+    ''' </summary>
+    <Fact>
+    Public Sub OrderingNumbersExerciseWithABoxClearedIsLaidOutAgain()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As OrderingNumbersEditor In Application.OpenForms.OfType(Of OrderingNumbersEditor)().ToList()
+                                            editor.TextBoxArray(0).Text = String.Empty
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As OrderingNumbers = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Ordering Numbers"), OrderingNumbers)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Dim exercise As OrderingNumbersExercise = CType(added.Items(0), OrderingNumbersExercise)
+            Dim count As Integer = added.ValueSets(0).Numbers.Count
+            editorFill.Start()
+            Assert.True(added.EditItem(exercise))
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
+            Assert.Equal(count - 1, added.ValueSets(0).OrderedNumbers.Count)
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
 #End Region
 
 #Region " Value sets "
@@ -124,6 +182,16 @@ Public Class NumbersActivitiesTests
     End Sub
 
     <Fact>
+    Public Sub NumberLineOfSixthsKeepsEachPointOnItsSixth()
+        Dim valueSet As New NumberLinesFractionsValueSet With {.Denominator = 6, .NumberOfDisplayedPoints = 4,
+            .StartPoint = 0, .NumberOfPlacementPoints = 3, .DisplayedPointValues = DisplayedValuesEnumeration.FirstLast}
+        valueSet.CreatePoints()
+        Assert.Equal(2.167D, valueSet.Points(13).Value)
+        valueSet.CreatePointsAfterOpen()
+        Assert.Equal(2.833D, valueSet.Points(17).Value)
+    End Sub
+
+    <Fact>
     Public Sub GreatestCommonFactorAndLowestCommonMultiple()
         Dim gcf As New GreatestCommonFactorValueSet With {.Value1 = 12, .Value2 = 18}
         gcf.CalculateSolution()
@@ -149,6 +217,28 @@ Public Class NumbersActivitiesTests
         Assert.Equal("none", noMode.Elements(0).Value)
     End Sub
 
+    ''' <summary>
+    ''' The pair rows share their column widths, so a wide answer makes the table as wide whether
+    ''' it stands in the first pair row or in the second.
+    ''' </summary>
+    <Fact>
+    Public Sub MeanMedianModeTableIsAsWideAsItsAlignedRows()
+        Dim widths As New List(Of Integer)
+        For Each wideRow As Integer In {0, 2}
+            Dim valueSet As New MeanMedianModeValueSet
+            valueSet.Values.Add(2D)
+            For Each label As String In {"Mean =", "Median =", "Mode ="}
+                valueSet.Elements.Add(New MeanMedianModeElement With {.Label = label, .Value = "2"})
+            Next
+            valueSet.Elements(wideRow).Value = "1, 2, 3, 4, 5, 6, 7, 8, 9"
+            Dim table As New MeanMedianModeTable
+            table.Build(valueSet)
+            table.Refresh(New System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 12), System.Drawing.Color.Black, System.Drawing.Color.Red)
+            widths.Add(table.Width)
+        Next
+        Assert.Equal(widths(0), widths(1))
+    End Sub
+
     <Fact>
     Public Sub ExponentsOfNegativeBasesAndNegativeExponents()
         Dim enclosed As New ExponentsValueSet With {.Base = -2, .Exponent = 2, .EncloseNegativeValues = True}
@@ -170,6 +260,19 @@ Public Class NumbersActivitiesTests
         Dim small As New ScientificNotationValueSet With {.Number = 0.0032D}
         small.CalculateSolution()
         Assert.Equal({"3.2", "-3"}, {small.Coefficient, small.Exponent})
+    End Sub
+
+    <Fact>
+    Public Sub OrderingKeyListsNumbersBeyondTenMillion()
+        Dim ordering As New OrderingNumbersValueSet With {.Order = OrderingNumbersOrderEnumeration.LeastToGreatest}
+        For Each n As Decimal In {25000000D, -4D, -12000000D}
+            ordering.Numbers.Add(n)
+        Next
+        ordering.CalculateSolution()
+        Assert.Equal({-12000000D, -4D, 25000000D}, ordering.OrderedNumbers)
+        ordering.Order = OrderingNumbersOrderEnumeration.GreatestToLeast
+        ordering.CalculateSolution()
+        Assert.Equal({25000000D, -4D, -12000000D}, ordering.OrderedNumbers)
     End Sub
 
     <Fact>

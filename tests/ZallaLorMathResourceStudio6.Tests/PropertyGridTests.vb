@@ -158,6 +158,20 @@ Public Class PropertyGridTests
                  End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CollapsedGroupsStayCollapsedAfterTheSelectionWasCleared()
+        WithGrid(Sub(grid, element)
+                     grid.ExpandProperty(grid.FindProperty(1).Children, False)
+                     grid.LoadProperties(Nothing)
+                     grid.LoadProperties(New TitleGroupElement)
+                     grid.LoadProperties(element)
+                     Dim picture = grid.FindProperty(1).Children
+                     Assert.False(picture.Property.Expanded)
+                     picture.MoveNext()
+                     Assert.True(picture.Property.Expanded)
+                 End Sub)
+    End Sub
+
     ''' <summary>
     ''' Two lines typed in the title's multi-line row reach the page as two lines (Mono's text box
     ''' separates them by LF alone, which the program's line splitting does not break at).

@@ -153,4 +153,25 @@ Public Class TimeMeasureGeometryActivityTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A deleted Circles set comes back on undo laid out as before: deleting it disposed only its
+    ''' circles' own fonts, not the set's font that the undo copy shares and measures with.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletedCirclesComeBackOnUndoWithTheSameLayout()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Circles")
+            Dim view As UDocumentView = SelectedView(workspace)
+            Dim height As Integer = CType(added.Items(0), Items.Exercise).InnerHeight
+            DocumentTests.Run(view, "DeleteObject")
+            view.Undo()
+            Dim restored As Element = view.DocumentData.Sections(0).DataElements(0)
+            Assert.IsType(Of Circles)(restored)
+            Assert.Equal(height, CType(restored.Items(0), Items.Exercise).InnerHeight)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
 End Class

@@ -92,6 +92,18 @@ Public Class TimeMeasureGeometryRuleTests
         Assert.Equal("907.18", valueSet.FormattedSolution)
     End Sub
 
+    ''' <summary>
+    ''' Undo keeps a copy of the set, so units chosen on one must stay off the other.
+    ''' </summary>
+    <Fact>
+    Public Sub MetricMeasureCopyKeepsItsOwnUnitChoices()
+        Dim original As New MetricMeasure
+        Dim copy As MetricMeasure = CType(original.Clone(), MetricMeasure)
+        Dim wasChecked As Boolean = original.Measures(0).Units(0).Checked
+        copy.Measures(0).Units(0).Checked = Not wasChecked
+        Assert.Equal(wasChecked, original.Measures(0).Units(0).Checked)
+    End Sub
+
     <Fact>
     Public Sub MoneyInWordsSaysTheAmountWithTheChosenConjunctions()
         Dim valueSet As New MoneyInWordsValueSet With {.Number = 1234.05D, .Currency = MoneyInWordsCurrencyEnumeration.Dollar, .ConjunctionDecimals = True}
@@ -108,6 +120,15 @@ Public Class TimeMeasureGeometryRuleTests
         valueSet = New MoneyInWordsValueSet With {.Number = 0.01D}
         valueSet.CalculateSolution()
         Assert.Equal("one cent", valueSet.Words)
+    End Sub
+
+    <Fact>
+    Public Sub MetricMeasureConvertsTonnesToCentigrams()
+        Dim valueSet As New MetricMeasureValueSet
+        valueSet.OriginalUnit = New MetricMeasuresUnit With {.Abbreviation = "t", .Level = 9, .Value = 2D}
+        valueSet.ConvertedUnit = New MetricMeasuresUnit With {.Abbreviation = "cg", .Level = 1}
+        valueSet.CalculateSolution()
+        Assert.Equal(200000000D, valueSet.ConvertedUnit.Value)
     End Sub
 
     <Fact>
