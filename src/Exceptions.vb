@@ -120,36 +120,6 @@ Public Module Exceptions
             Return String.Empty
         End Try
 
-        Dim stackBuilder As New System.Text.StringBuilder
-        Dim j As Integer = 0
-
-        If stackTrace <> String.Empty Then
-            Try
-                Do
-                    Dim dirI As Integer = stackTrace.IndexOf("\", System.StringComparison.OrdinalIgnoreCase)
-                    If dirI <> -1 Then
-                        stackBuilder.Append(stackTrace.Substring(0, dirI - 2))
-                        stackTrace = stackTrace.Substring(dirI, stackTrace.Length - dirI)
-                    End If
-                    Dim colonI As Integer = stackTrace.IndexOf(":", System.StringComparison.OrdinalIgnoreCase)
-                    If colonI <> -1 Then
-                        stackTrace = stackTrace.Substring(colonI, stackTrace.Length - colonI)
-                    End If
-                    If stackTrace.IndexOfAny("\".ToCharArray) = -1 Then stackBuilder.Append(stackTrace)
-                    j = j + 1
-                    If j = 100 Then
-                        Exit Do
-                    End If
-                Loop Until stackTrace.IndexOfAny("\".ToCharArray) <= 0
-            Catch nullE As System.ArgumentNullException
-                stackBuilder.Length = 0
-                stackBuilder.Append(ex.InnerException.StackTrace)
-            Catch rangeE As System.ArgumentOutOfRangeException
-                stackBuilder.Length = 0
-                stackBuilder.Append(ex.InnerException.StackTrace)
-            End Try
-        End If
-
         Dim myInnerException As Exception = ex.InnerException
         Dim errorString As String = String.Empty
         Dim innerExceptionCount As Integer
@@ -159,7 +129,7 @@ Public Module Exceptions
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION {0}: {1}{2}", CStr(innerExceptionCount), myInnerException.GetType, vbNewLine)
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION MESSAGE: {0}{1}", myInnerException.Message, vbNewLine)
             errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION SOURCE: {0}{1}", myInnerException.Source, vbNewLine)
-            errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION STACK: {0}{1}{1}", If(innerExceptionCount = 1, stackBuilder.ToString(), TrimStackTrace(myInnerException.StackTrace)), vbNewLine)
+            errorString &= String.Format(System.Globalization.CultureInfo.InvariantCulture, "INNER EXCEPTION STACK: {0}{1}{1}", TrimStackTrace(myInnerException.StackTrace), vbNewLine)
 
             myInnerException = myInnerException.InnerException
             ' At most 10 levels of the chain are written.
@@ -170,7 +140,7 @@ Public Module Exceptions
     End Function
 
     ''' <summary>
-    ''' Trims the path part of each stack line, as done for the first inner exception.
+    ''' Trims the path part of each stack line.
     ''' </summary>
     Private Function TrimStackTrace(ByVal stackTrace As String) As String
         If stackTrace = String.Empty Then Return String.Empty
