@@ -70,12 +70,29 @@ Namespace RatioPercent
 #Region "Cloning"
 
         ''' <summary>
-        ''' MemberwiseClone copies the reference to RatioValues, so the clone and the original share
-        ''' the same collection and the same RatioValue objects.
+        ''' The clone gets its own collection and its own RatioValue objects, so changes to the
+        ''' clone leave the original untouched.
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim valueSet As RatioConversionsValueSet = CType(MemberwiseClone(), RatioConversionsValueSet)
+            Dim valueSet As New RatioConversionsValueSet
+            For Each currentValue As RatioValue In RatioValues
+                valueSet.RatioValues.Add(CopyRatioValue(currentValue))
+            Next
             Return valueSet
+        End Function
+
+        Private Shared Function CopyRatioValue(source As RatioValue) As RatioValue
+            Return New RatioValue With {
+                .Fraction = source.Fraction,
+                .IndexValue = source.IndexValue,
+                .RatioValue = source.RatioValue,
+                .PercentValue = source.PercentValue,
+                .DecimalValue = source.DecimalValue,
+                .FractionValue = source.FractionValue,
+                .RatioHidden = source.RatioHidden,
+                .PercentHidden = source.PercentHidden,
+                .DecimalHidden = source.DecimalHidden,
+                .FractionHidden = source.FractionHidden}
         End Function
 
 #End Region
