@@ -26,7 +26,7 @@ Module RecentDocumentUtilities
         Dim DocumentsFolder As String = AcquireDocumentsFolder()
         ' For paths under the documents folder, that folder's part of the path is shown as "My
         ' Documents".
-        If filePath.Contains(DocumentsFolder) Then
+        If DocumentsFolder.Length > 0 AndAlso filePath.StartsWith(DocumentsFolder, StringComparison.Ordinal) Then
             NewDoc.FileFolder = "My Documents" & filePath.Substring(DocumentsFolder.Length)
         Else
             NewDoc.FileFolder = Path.GetDirectoryName(filePath)
