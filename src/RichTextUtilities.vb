@@ -180,10 +180,10 @@ Module RichTextUtilities
         '-----------------------------------------------------
         If Regex.IsMatch(m_myRichTextBox.Text, "\{{.*?\}}") Then
 
-            ' Only the first "{{" and the first "}}" found are used, so only one marked range gets
+            ' Only the first "{{" and the first "}}" after it are used, so only one marked range gets
             ' protected. This runs after the line list has been built.
             Dim mStartLocation As Integer = m_myRichTextBox.Text.IndexOf("{{", System.StringComparison.Ordinal)
-            Dim mEndLocation As Integer = (m_myRichTextBox.Text.IndexOf("}}", System.StringComparison.Ordinal) + 2)
+            Dim mEndLocation As Integer = (m_myRichTextBox.Text.IndexOf("}}", mStartLocation, System.StringComparison.Ordinal) + 2)
             Dim mLen = (mEndLocation - mStartLocation)
 
             m_myRichTextBox.SelectionStart = mStartLocation
@@ -347,9 +347,9 @@ Module RichTextUtilities
         '------------------------------------
         If myRichTextBox.SelectionAlignment = HorizontalAlignment.Center _
         OrElse myRichTextBox.SelectionAlignment = HorizontalAlignment.Right Then
-            ' This is the X offset of character 0 in the box, not of the selection, so centring or
-            ' right alignment adds the leading gap.
-            retVal += myRichTextBox.GetPositionFromCharIndex(0).X
+            ' This is the X offset of the selection's first character, so centring or right
+            ' alignment adds the leading gap.
+            retVal += myRichTextBox.GetPositionFromCharIndex(selectionStart).X
         End If
 
         'Check for indent
@@ -493,7 +493,7 @@ Module RichTextUtilities
             ' the input are lost.
             For N As Integer = 0 To myRichTextBox.TextLength - 1
                 myRichTextBox.Select(N, 1)
-                myRichTextBox.SelectionFont = New Font(newFont.Name, newFont.Size, newFont.Style)
+                myRichTextBox.SelectionFont = myRichTextBox.Font
             Next
 
             'Return the result
