@@ -61,7 +61,8 @@ Public Class RootsEditor
     ''' </summary>
     Private Function IsValidEdit() As Boolean
         Dim x As Integer
-        If Integer.TryParse(TextBox1.Text, x) = False Or Integer.TryParse(TextBox2.Text, x) = False Then
+        Dim root As Integer
+        If Integer.TryParse(TextBox1.Text, root) = False OrElse root < 2 OrElse root > 6 Or Integer.TryParse(TextBox2.Text, x) = False Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 20
