@@ -83,7 +83,7 @@ Friend Module StringUtilities
 
     Dim ORIGIN As New PointF(0.0F, 0.0F)
 
-    Dim stringFormat As New StringFormat()
+    Dim stringFormat As StringFormat
     stringFormat = StringFormat.GenericDefault
     stringFormat.Alignment = StringAlignment.Near
     stringFormat.LineAlignment = StringAlignment.Near
@@ -108,7 +108,7 @@ Friend Module StringUtilities
 
     Dim rectfText As SizeF
 
-    Dim stringFormat As New StringFormat()
+    Dim stringFormat As StringFormat
     stringFormat = StringFormat.GenericDefault
 
     MyGraphics.TextRenderingHint = TextRenderingHint.SystemDefault
@@ -130,7 +130,7 @@ Friend Module StringUtilities
 
     If objFont Is Nothing Then Return 0
 
-    Dim stringFormat As New StringFormat()
+    Dim stringFormat As StringFormat
     stringFormat = StringFormat.GenericDefault
     stringFormat.FormatFlags = StringFormatFlags.NoClip
     stringFormat.Alignment = StringAlignment.Near
@@ -157,7 +157,7 @@ Friend Module StringUtilities
 
     If objFont Is Nothing Then Return 0
 
-    Dim stringFormat As New StringFormat()
+    Dim stringFormat As StringFormat
     ' GenericTypographic measures without the padding GenericDefault adds. The result is therefore
     ' narrower than GetNonBufferedStringWidth and is returned unrounded.
     stringFormat = StringFormat.GenericTypographic
@@ -184,7 +184,7 @@ Friend Module StringUtilities
 
     If objFont Is Nothing Then Return 0
 
-    Dim stringFormat As New StringFormat()
+    Dim stringFormat As StringFormat = Nothing
 
     Try
 
@@ -374,8 +374,8 @@ Friend Module StringUtilities
     For Each myLabel As XLabel In labels
       ' These two replacements are case-sensitive, so "<F>" takes the file path and "<f>" the file
       ' name without one being mistaken for the other.
-      myLabel.Text = Regex.Replace(myLabel.Text, searchCodeFilePath, myFilePath)
-      myLabel.Text = Regex.Replace(myLabel.Text, searchCodeFileName, myFileName)
+      myLabel.Text = Regex.Replace(myLabel.Text, searchCodeFilePath, myFilePath.Replace("$", "$$"))
+      myLabel.Text = Regex.Replace(myLabel.Text, searchCodeFileName, myFileName.Replace("$", "$$"))
     Next
 
   End Sub
@@ -528,7 +528,7 @@ Friend Module StringUtilities
     End Select
 
     ' A numerator above 1 takes the plural, e.g. 3 over 4 gives "three-fourths".
-    If numerator > 1 Then
+    If numerator > 1 AndAlso fractionToAddS <> String.Empty Then
       fractionToAddS &= "s"
     End If
 
