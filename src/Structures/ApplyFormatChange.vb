@@ -103,7 +103,7 @@ Public Structure ApplyFormatChange
     If obj Is Nothing OrElse Not Me.GetType().Equals(obj.GetType()) Then
       Return False
     Else
-      Return True
+      Return Me = DirectCast(obj, ApplyFormatChange)
     End If
   End Function
 
