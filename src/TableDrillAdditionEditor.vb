@@ -111,7 +111,7 @@ Public Class TableDrillAdditionEditor
             End If
         Next
         ' Column addends follow the corner in the first row.
-        For j = 1 To Me.tblLayout.ColumnCount
+        For j = 1 To Me.tblLayout.ColumnCount - 1
             Body = TryCast(Me.tblLayout.Controls.Item(j), TableDrillTextBox)
             If Body IsNot Nothing Then
                 Body.ReadOnly = False
