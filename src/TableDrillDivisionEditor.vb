@@ -98,7 +98,7 @@ Public Class TableDrillDivisionEditor
         Next
 
         '-- enable textboxes in first row
-        For currentCol = 1 To tblLayout.ColumnCount
+        For currentCol = 1 To tblLayout.ColumnCount - 1
             Dim textbox As TableDrillTextBox = TryCast(tblLayout.Controls.Item(currentCol), TableDrillTextBox)
             If textbox IsNot Nothing Then
                 textbox.ReadOnly = False
