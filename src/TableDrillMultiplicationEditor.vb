@@ -105,7 +105,7 @@ Public Class TableDrillMultiplicationEditor
             End If
         Next
 
-        For j As Integer = 1 To tblLayout.ColumnCount
+        For j As Integer = 1 To tblLayout.ColumnCount - 1
             ' unlock top number
             Dim ctr As TableDrillTextBox = TryCast(tblLayout.Controls(j), TableDrillTextBox)
             If ctr IsNot Nothing Then
