@@ -100,11 +100,12 @@ Public Class TableDrillMultiplicationExercise
         Dim result As Windows.Forms.DialogResult = dlg.ShowDialog
         If result = Windows.Forms.DialogResult.OK Then
             ' The dialog edits the same table instance. A Nothing result means the write-back
-            ' failed, and that Nothing replaces MyValuesTable.
-            MyValuesTable = dlg.UpdateValuesTable
-            If MyValuesTable Is Nothing Then
+            ' failed, and MyValuesTable is then kept.
+            Dim updated As MyMath.ValuesTable = dlg.UpdateValuesTable
+            If updated Is Nothing Then
                 Return False
             Else
+                MyValuesTable = updated
                 CalculateSolution()
                 Return True
             End If
