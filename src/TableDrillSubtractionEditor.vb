@@ -105,7 +105,7 @@ Public Class TableDrillSubtractionEditor
                 tb.TabStop = True
             End If
         Next
-        For col As Integer = 1 To tblLayout.ColumnCount
+        For col As Integer = 1 To tblLayout.ColumnCount - 1
             Dim tb As TableDrillTextBox
             tb = TryCast(tblLayout.Controls(col), TableDrillTextBox)
             If tb IsNot Nothing Then
