@@ -228,6 +228,7 @@ Public Class CubeFace
         Dim myHeight As Single = Me.Height * zoom
 
         myGraphics.FillRectangle(brush, myX, myY, myWidth, myHeight)
+        brush.Dispose()
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
@@ -359,7 +360,11 @@ Public Class CubeTop
         myPath.CloseFigure()
 
         ' The outline is solid red, 2 px wide, and its width does not scale with zoom.
-        myGraphics.DrawPath(New Pen(System.Drawing.Color.FromArgb(255, 255, 0, 0), 2), myPath)
+        Dim myPen As New Pen(System.Drawing.Color.FromArgb(255, 255, 0, 0), 2)
+        myGraphics.DrawPath(myPen, myPath)
+        myPen.Dispose()
+        myPath.Dispose()
+        brush.Dispose()
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
