@@ -643,6 +643,7 @@ Partial Public Class UDocumentView
         Try
             doc.Load(fs)
         Catch ex10 As Xml.XmlException
+            fs.Close()
             Return False
         End Try
 
@@ -662,7 +663,7 @@ Partial Public Class UDocumentView
             newElement.ReadOptions(nodes)
         End If
 
-        ' The stream is closed only on this success path.
+        ' The stream is closed here on the success path.
         fs.Close()
 
         Return True
