@@ -207,15 +207,17 @@ Partial Public Class UDocumentView
         End If
 
         Dim xmlDoc As New XmlDocument
-        ' Only XmlException is caught here. The stream is closed before returning False.
+        ' Only XmlException is caught here. Load reads the whole file, so the stream is closed
+        ' here whatever happens.
         Try : xmlDoc.Load(documentStream)
 
         Catch ex As XmlException
             Utilities.ShowWarningMessage(
                 My.Resources.MessageDocumentFileCannotBeOpened & " " & ex.Message & " " & ex.StackTrace)
-            documentStream.Close()
             Return False
 
+        Finally
+            documentStream.Close()
         End Try
 
         Dim navigator As XPathNavigator = xmlDoc.CreateNavigator
@@ -225,12 +227,8 @@ Partial Public Class UDocumentView
         iterator.MoveNext()
         iterator = iterator.Current.SelectChildren(XPathNodeType.Element)
         If iterator.Count > 0 Then
-            ' A False result closes the stream and stops the load before properties or sections
-            ' are read.
-            If Not ReadApplicationInfo(iterator) Then
-                documentStream.Close()
-                Return False
-            End If
+            ' A False result stops the load before properties or sections are read.
+            If Not ReadApplicationInfo(iterator) Then Return False
         End If
 
         iterator = navigator.SelectDescendants("Properties", "http://www.zallalor.com", True)
@@ -248,8 +246,6 @@ Partial Public Class UDocumentView
         ' The template flag is passed down so that design-group elements know they came from a
         ' template.
         If iterator.Count > 0 Then ReadSections(iterator, isTemplate)
-
-        documentStream.Close()
 
         Return True
     End Function
@@ -410,16 +406,12 @@ Partial Public Class UDocumentView
             Save = TrySaveAs()
         Else
             Try
-                ' File path and name are known, attempt save.
-                Dim documentStream As FileStream = File.Create(FilePath)
-
-                ' When SaveDocument returns False, Save stays False and the view is not updated.
-                If SaveDocument(documentStream) Then
-                    documentStream.Close()
-                    Save = True
-                    UpdateAfterSave()
-                End If
-                documentStream.Close()
+                ' File path and name are known, attempt save. The stream is closed before the
+                ' save-as dialog opens or the view is updated below.
+                Using documentStream As FileStream = File.Create(FilePath)
+                    ' When SaveDocument returns False, Save stays False and the view is not updated.
+                    Save = SaveDocument(documentStream)
+                End Using
 
             Catch ex As ArgumentNullException
                 Save = TrySaveAs()
@@ -518,7 +510,7 @@ Partial Public Class UDocumentView
             Return False
         End Try
         Try
-            SaveDocument(documentStream)
+            If Not SaveDocument(documentStream) Then Return False
 
             ' FilePath and FileName change only after SaveDocument has been called.
             FilePath = newFilePath
@@ -528,8 +520,12 @@ Partial Public Class UDocumentView
 
             Return True
         Finally
-            ' The stream is released even when SaveDocument throws.
-            If documentStream IsNot Nothing Then documentStream.Dispose()
+            ' The stream is released even when SaveDocument throws. Closing a stream whose writing
+            ' failed fails again, and that error must not replace the value being returned.
+            Try
+                If documentStream IsNot Nothing Then documentStream.Dispose()
+            Catch ex As IOException
+            End Try
         End Try
     End Function
 
