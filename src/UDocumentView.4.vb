@@ -44,16 +44,15 @@ Partial Public Class UDocumentView
                     ' templates folder.
                     filePath = templatesFolder & "\" & formAddTemplate.TextBoxName.Text & ".mrd"
                     fs = FileUtilities.OpenFileStreamWrite(filePath, True, "Template could not be saved.")
-                    ' Save the data document.
-                    If Me.SaveDocument(fs) Then
+                    ' Save the data document. A file that could not be made has already been reported.
+                    If fs IsNot Nothing AndAlso Me.SaveDocument(fs) Then
                         ' Add a tooltip to the template button.
                         CType(My.Forms.FormWorkspace.TabControlDocuments.SelectedTab, BaseItem).Tooltip = filePath
 
                         ' Set the tab's name and the TabItem tooltip.
                         My.Forms.FormWorkspace.TabControlDocuments.SelectedTab.Text = Me.FileName
+                        Return True
                     End If
-
-                    Return True
                 Finally
                     ' Errors from closing the stream are ignored here so they do not replace the
                     ' value already being returned.
