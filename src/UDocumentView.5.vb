@@ -573,6 +573,7 @@ DrawCurrentPage:
             rectangle = New Rectangle(x, y, width, height)
 
             graphics.DrawRectangle(pen, rectangle)
+            pen.Dispose()
         Next
 
         ' The bracket sits from x 6 to 16 in page units and spans the segment's full height, with
