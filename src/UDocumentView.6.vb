@@ -74,31 +74,12 @@ Partial Public Class UDocumentView
         Dim result As DialogResult = addGroup.ShowDialog()
 
         If result = Windows.Forms.DialogResult.OK Then
-            ' The name typed in the dialog is used as the file name unchanged, and File.Create
-            ' overwrites an existing design group with the same name.
+            ' The name typed in the dialog is used as the file name unchanged, and creating the
+            ' file overwrites an existing design group with the same name.
             Dim fpath As String = path + "\" + addGroup.TextBoxName.Text + ".dsg"
-            Dim fs As FileStream
-
-            ' Any failure to create the file returns False with no message to the user.
-            Try
-                fs = File.Create(fpath)
-            Catch ae As ArgumentNullException
-                Return False
-            Catch ae As ArgumentException
-                Return False
-            Catch uae As UnauthorizedAccessException
-                Return False
-            Catch ne As NotSupportedException
-                Return False
-            Catch dne As DirectoryNotFoundException
-                Return False
-            Catch pe As PathTooLongException
-                Return False
-            Catch fne As FileNotFoundException
-                Return False
-            Catch ioe As IOException
-                Return False
-            End Try
+            ' Any failure to create the file shows a warning to the user and returns False.
+            Dim fs As FileStream = FileUtilities.OpenFileStreamWrite(fpath, True, "Failed to save the design group.")
+            If fs Is Nothing Then Return False
 
             ' WriteDesignGroup closes the stream itself before returning.
             WriteDesignGroup(fs)
@@ -208,10 +189,12 @@ Partial Public Class UDocumentView
         Try
             doc.Load(fs)
         Catch xmle As XmlException
-            ' On a parse error the stream is closed and nothing is added to the document.
+            ' On a parse error nothing is added to the document.
             Utilities.ShowWarningMessage(My.Resources.MessageDocumentFileCannotBeOpened + " " + xmle.Message + " " + xmle.StackTrace)
-            fs.Close()
             Return False
+        Finally
+            ' Load reads the whole file, so the stream is closed here whatever happens.
+            fs.Close()
         End Try
 
         Dim nav As XPathNavigator = doc.CreateNavigator()
@@ -222,10 +205,7 @@ Partial Public Class UDocumentView
         ' If Info has no child elements the application check is skipped and loading continues.
         If iter.Count > 0 Then
             ' A failed application info check stops the load before any section is inserted.
-            If Not ReadApplicationInfo(iter) Then
-                fs.Close()
-                Return False
-            End If
+            If Not ReadApplicationInfo(iter) Then Return False
         End If
 
         iter = nav.SelectDescendants("Sections", "http://www.zallalor.com", True)
@@ -235,8 +215,6 @@ Partial Public Class UDocumentView
         ' An empty Sections element still returns True without adding anything.
         If iter.Count > 0 Then ReadDesignGroupSection(iter)
 
-        ' Close out the file stream
-        fs.Close()
         Return True
     End Function
 
@@ -386,6 +364,8 @@ Partial Public Class UDocumentView
         Dim pbSize As System.Drawing.Size
         Dim scaledW As Integer
         Dim scaledH As Integer
+        Dim oldImage As System.Drawing.Image = Me.PictureBoxDocument.Image
+        Dim oldGraphics As Graphics = m_myGraphics
         Dim zoomFactor As Single = CSng(Me.Zoom * 0.01)
 
         scaledW = CInt((Me.DocumentPages.PageWidth * zoomFactor))
@@ -406,6 +386,8 @@ Partial Public Class UDocumentView
 
         ' Create the Graphics object used to draw.
         m_myGraphics = Graphics.FromImage(Me.PictureBoxDocument.Image)
+        If oldGraphics IsNot Nothing Then oldGraphics.Dispose()
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
         m_myGraphics.Clear(Color.White)
         Me.DocumentPages.Pages(pageNumber).Draw(m_myGraphics, 0, 0, zoomFactor, m_answerKey, False)
