@@ -250,6 +250,7 @@ Partial Public Class UDocumentView
                 MyPrintDocument.OriginAtMargins = True
                 ' A quick print is collated and always makes one document and one answer key.
                 MyPrintDocument.PrinterSettings.Collate = True
+                m_evenOrOddPages = False
                 ProcessPrintJob(1, 1)
             End If
         End If
