@@ -305,15 +305,19 @@ Partial Public Class UDocumentView
 #Region "System Tray Messages"
 
 
+    ' One font for every toast: a toast still on screen keeps using it, so it is never disposed.
+    ' Every view's Font is the system message box font, so the first one made fits them all.
+    Private Shared m_toastFont As Font
+
     Private Sub ShowToastNotification(message As String, interval As Integer)
 
         Try
-            Dim toastFont As New Font(Me.Font.Name, 12, Me.Font.Style)
+            If m_toastFont Is Nothing Then m_toastFont = New Font(Me.Font.Name, 12, Me.Font.Style)
             DevComponents.DotNetBar.ToastNotification.DefaultToastPosition = DevComponents.DotNetBar.eToastPosition.MiddleCenter
             DevComponents.DotNetBar.ToastNotification.DefaultToastGlowColor = DevComponents.DotNetBar.eToastGlowColor.Green
             DevComponents.DotNetBar.ToastNotification.ToastBackColor = Color.LightYellow
             DevComponents.DotNetBar.ToastNotification.ToastForeColor = Color.Black
-            DevComponents.DotNetBar.ToastNotification.ToastFont = toastFont
+            DevComponents.DotNetBar.ToastNotification.ToastFont = m_toastFont
             DevComponents.DotNetBar.ToastNotification.Show(Me.PanelDocumentViewDocumentBase, message, interval)
 
         Catch ex As ArgumentException
