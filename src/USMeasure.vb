@@ -739,7 +739,7 @@ Public Class USMeasure
     ''' </summary>
     Private Shared Function GetNoRemainderValue(ByVal firstUnit As String, ByVal secondUnit As String, ByVal value As Decimal) As Decimal
 
-        Dim adjValue As Decimal
+        Dim adjValue As Decimal = value
         Dim remainder As Decimal
 
         Select Case firstUnit
