@@ -54,7 +54,7 @@ Public Class USMeasureEditor
                 Return False
         End Select
 
-        Select Case TextBox1.Text.Substring(0, 1)
+        Select Case TextBox1.Text.Trim.Substring(0, 1)
             Case "-"
                 MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
                 TextBox1.SelectionStart = 0
