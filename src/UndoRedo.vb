@@ -61,8 +61,8 @@ Public Class UndoRedo
 
     Public Function UndoPull() As DocumentData
 
-        RedoStack.Add(Me.CurrentDocData)
         If UndoStack.Count = 0 Then Return Nothing
+        RedoStack.Add(Me.CurrentDocData)
 
         Dim popDocData As DocumentData = UndoStack(UndoStack.Count - 1)
         Me.CurrentDocData = popDocData
