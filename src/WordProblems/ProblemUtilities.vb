@@ -457,9 +457,9 @@ Friend Module ProblemUtilities
                     Return arr(startTen) + " "
                 End If
             Case 100 To 999
-                Return NumberToWords(number \ 100) + "hundred " + NumberToWords(number Mod 100)
+                Return NumberToWords(number \ 100) + "hundred " + If(number Mod 100 = 0, String.Empty, NumberToWords(number Mod 100))
             Case 1000 To 999999
-                Return NumberToWords(number \ 1000) + "thousand " + NumberToWords(number Mod 1000)
+                Return NumberToWords(number \ 1000) + "thousand " + If(number Mod 1000 = 0, String.Empty, NumberToWords(number Mod 1000))
             Case Else
                 Return CType(number, String)
         End Select
