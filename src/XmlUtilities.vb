@@ -133,8 +133,8 @@ Module XmlUtilities
                             'Write the end element
                             writer.WriteEndElement()
 
-                        ' On reading, Decimal goes through DecimalStringToInvariantDecimal and
-                        ' Single through CSng.
+                        ' On reading, Decimal goes through DecimalStringToInvariantDecimal,
+                        ' Single through CSng and Double through CDbl.
                         Case "Decimal", "Single", "Double"
                             Select Case pInfo.Name
 
@@ -336,6 +336,8 @@ Module XmlUtilities
                                     ' CSng parses with the current culture, the same culture CStr
                                     ' used when the value was written.
                                     pInfo.SetValue(properties, CSng(propertyValueStr), Nothing)
+                                Case "Double"
+                                    pInfo.SetValue(properties, CDbl(propertyValueStr), Nothing)
                                 Case "Boolean"
                                     pInfo.SetValue(properties, CBool(propertyValueStr), Nothing)
                                 Case Else
@@ -497,6 +499,8 @@ Module XmlUtilities
                                     pInfo.SetValue(properties, DecimalStringToInvariantDecimal(propertyValueStr), Nothing)
                                 Case "Single"
                                     pInfo.SetValue(properties, CSng(propertyValueStr), Nothing)
+                                Case "Double"
+                                    pInfo.SetValue(properties, CDbl(propertyValueStr), Nothing)
                                 Case "Boolean"
                                     pInfo.SetValue(properties, CBool(propertyValueStr), Nothing)
                                 Case Else
@@ -645,6 +649,8 @@ Module XmlUtilities
                                 pInfo.SetValue(properties, DecimalStringToInvariantDecimal(propertyValueStr), Nothing)
                             Case "Single"
                                 pInfo.SetValue(properties, CSng(propertyValueStr), Nothing)
+                            Case "Double"
+                                pInfo.SetValue(properties, CDbl(propertyValueStr), Nothing)
                             Case "Boolean"
                                 pInfo.SetValue(properties, CBool(propertyValueStr), Nothing)
                             Case Else
