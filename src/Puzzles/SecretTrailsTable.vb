@@ -726,6 +726,7 @@ Implements ICloneable
 
 		graphics.DrawPath(pen, path)
 		pen.Dispose()
+		path.Dispose()
 	End Sub
 #End Region
 
