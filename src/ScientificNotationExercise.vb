@@ -104,13 +104,8 @@ Public Class ScientificNotationExercise
                     label.Text = ValueSet.Exponent
                     label.Font = exponentFont
             End Select
-            ' Measuring happens inside the loop, while the exponent font has not yet been
-            ' disposed.
             label.CalculateDimensions()
         Next
-
-        ' Dispose exponent font
-        exponentFont.Dispose()
 
         ' Apply colors
         If ValueSet.Task = ScientificNotationTaskEnumeration.NotationToNumber Then
