@@ -89,8 +89,6 @@ Public Class RootsExercise
             lbl.CalculateDimensions()
         Next
 
-        smallerFont.Dispose()
-
         'refresh symbol
         _rootSymbol.Color = color
         _rootSymbol.CalculateDimensions(font)
