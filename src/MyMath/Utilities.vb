@@ -308,7 +308,7 @@ Partial Module Utilities
 
     Public Function GetStringWidth(ByVal text As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
-        Dim sf As New StringFormat
+        Dim sf As StringFormat
         sf = StringFormat.GenericDefault
         sf.FormatFlags = StringFormatFlags.NoClip
         sf.Alignment = StringAlignment.Near
@@ -337,7 +337,7 @@ Partial Module Utilities
 
     Public Function GetStringWidthNoBuffer(ByVal text As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
-        Dim sf As New StringFormat
+        Dim sf As StringFormat = Nothing
         Try
             sf = StringFormat.GenericDefault
             sf.FormatFlags = StringFormatFlags.NoClip
@@ -366,7 +366,7 @@ Partial Module Utilities
 
     Public Function GetStringWidthExact(ByVal text As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
-        Dim sf As New StringFormat
+        Dim sf As StringFormat
         ' GenericTypographic drops the padding GenericDefault adds around text. Only the text hint
         ' is set here, so the other Graphics settings stay as the previous measurement left them.
         sf = StringFormat.GenericTypographic
