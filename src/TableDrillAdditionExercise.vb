@@ -68,10 +68,11 @@ Public Class TableDrillAdditionExercise
         ' Cancel leaves the table untouched, because UpdateValuesTable is called only on OK.
         Dim myResult As DialogResult = editor.ShowDialog()
         If myResult = Windows.Forms.DialogResult.OK Then
-            Me.MyValuesTable = editor.UpdateValuesTable()
-            If Me.MyValuesTable Is Nothing Then
+            Dim updatedTable As ValuesTable = editor.UpdateValuesTable()
+            If updatedTable Is Nothing Then
                 Return False
             Else
+                Me.MyValuesTable = updatedTable
                 ' Sums are rebuilt from the stored addends rather than taken from the dialog's
                 ' text.
                 Me.CalculateSolution()
