@@ -64,8 +64,9 @@ Public Class TableDrillDivisionExercise
         ' Only OK copies the text boxes into the table and recalculates. Cancel leaves the table
         ' as it was.
         If dlg = DialogResult.OK Then
-            MyValuesTable = editor.UpdateValuesTable()
-            If MyValuesTable Is Nothing Then Return False
+            Dim updated As MyMath.ValuesTable = editor.UpdateValuesTable()
+            If updated Is Nothing Then Return False
+            MyValuesTable = updated
             CalculateSolution()
             Return True
         End If

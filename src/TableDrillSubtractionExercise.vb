@@ -47,12 +47,13 @@ Public Class TableDrillSubtractionExercise
         newChild.GroupBox1.Text = ExerciseNumber.Text
         Dim DialogResult As DialogResult = newChild.ShowDialog
         If DialogResult = System.Windows.Forms.DialogResult.OK Then
-            MyValuesTable = newChild.UpdateValuesTable
+            Dim updated As MyMath.ValuesTable = newChild.UpdateValuesTable
             ' When the editor returns no table, the solution is not recalculated and the edit
             ' reports False.
-            If MyValuesTable Is Nothing Then
+            If updated Is Nothing Then
                 Return False
             Else
+                MyValuesTable = updated
                 CalculateSolution()
                 Return True
             End If
