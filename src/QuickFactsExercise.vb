@@ -467,7 +467,7 @@ Public Class QuickFactsExercise
 
     ''' <summary>
     ''' The answer row goes on top, at Me.Top as left by the base call, and both values share
-    ''' the row counted from top below it. ArmHeight and ArmDepth scale with value1's height: a
+    ''' the row 2 px below it. ArmHeight and ArmDepth scale with value1's height: a
     ''' height of 20 gives 16 and 2.
     ''' </summary>
     Private Sub SetLocationTopVerticalDivision(ByVal top As Integer)
@@ -476,7 +476,7 @@ Public Class QuickFactsExercise
 
         With _labels("answer")
             .Top = Me.Top
-            newTop += .Height
+            newTop += .Height + 2
         End With
 
         ' value2 top
@@ -510,7 +510,7 @@ Public Class QuickFactsExercise
         End With
 
         With _labels("answer")
-            .Top = top + _labels("value2").Height
+            .Top = top + _labels("value2").Height + 2
         End With
 
 
