@@ -90,6 +90,25 @@ Public Class ComponentsTests
         Assert.True(wrapped >= 3 * oneLine)
     End Sub
 
+    ''' <summary>
+    ''' A "}}" before the marked "{{...}}" range must not stop the text being broken into lines.
+    ''' </summary>
+    <Fact>
+    Public Sub RichLabelWithClosingBracesBeforeItsMarkedRangeIsLaidOut()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim label As New XRichLabel With {.Text = "Sam said }} and {{wrote}} it."}
+            Using box As New Windows.Forms.RichTextBox With {.Text = label.Text}
+                label.Rtf = box.Rtf
+            End Using
+            label.CreateRichTextLines(400, False, False)
+            ' The label takes the width only once its lines are made.
+            Assert.Equal(400, label.Width)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LabelsAreFoundByKeyAndClonedApart()
         Dim labels As New XLabelCollection

@@ -234,6 +234,47 @@ Public Class DocumentTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Quick print after a print of the odd pages only sends every page again, of the document and
+    ''' of its answer key.
+    ''' </summary>
+    <Fact>
+    Public Sub QuickPrintAfterPrintingOddPagesPrintsEveryPage()
+        Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim earlier As New HashSet(Of String)(If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {}))
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            ExerciseFamiliesTests.AddFromMenu(workspace, "Quick Facts")
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Dim facts As ExerciseSet = CType(Elements(view)(0), ExerciseSet)
+            facts.Appearance.RowSpacing = 300
+            facts.NumberOfExercises = 40
+            Run(view, "GenerateSet")
+            Dim pageCount As Integer = view.DocumentPages.Pages.Count
+            Assert.True(pageCount > 1)
+            FormWorkspace.AppSettings.MyInfoPops.HidePrintWarning = True
+            Dim presser As New Timer With {.Interval = 1000}
+            AddHandler presser.Tick, Sub()
+                                         presser.Stop()
+                                         Dim dialog As FormPrintDialog = Application.OpenForms.OfType(Of FormPrintDialog)().First()
+                                         CType(dialog.Controls("ComboBoxItemPages"), ComboBox).SelectedItem = dialog.ComboItemOddPages
+                                         CType(dialog.Controls("ButtonOK"), Button).PerformClick()
+                                     End Sub
+            presser.Start()
+            view.Print()
+
+            Dim drawn As Integer = 0
+            AddHandler view.MyPrintDocument.PrintPage, Sub() drawn += 1
+            view.QuickPrint()
+            For Each pdf As String In PrintedFiles(pdfFolder, earlier, 3)
+                File.Delete(pdf)
+            Next
+            Assert.Equal(2 * pageCount, drawn)
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>A set added while a later page is shown lands on that page, and the view stays there.</summary>
     <Fact>
     Public Sub AddedSetOnALaterPageKeepsTheViewOnItsPage()

@@ -228,6 +228,37 @@ Public Class ExerciseFamiliesEndTests
     End Sub
 
     ''' <summary>
+    ''' Round hundreds and thousands written as words end with the hundred or thousand, not with
+    ''' "zero".
+    ''' </summary>
+    <Fact>
+    Public Sub AdditionProblemsSpellRoundHundreds()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim previousWords As NumberWords = FormWorkspace.AppSettings.NumberWordsActive
+        Try
+            ' Problems in words look for the word "one" to write one object in the singular.
+            FormWorkspace.AppSettings.NumberWordsActive = New NumberWords
+            For Each word As String In {"zero", "one"}
+                FormWorkspace.AppSettings.NumberWordsActive.Numbers.Add(New NumberWord With {.Word = word})
+            Next
+            Dim addition As WordProblems.ProblemsAddition = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Word Problems - Addition"), WordProblems.ProblemsAddition)
+            addition.FirstValueMin = 300
+            addition.FirstValueMax = 300
+            addition.SecondValueMin = 1000
+            addition.SecondValueMax = 1000
+            addition.NumberFormat = WordProblems.NumberFormatType.AllNumbersAsWords
+            addition.ExerciseSetGenerate()
+            For Each valueSet As WordProblems.ProblemsAdditionValueSet In addition.ValueSets
+                Assert.Contains("hundred", valueSet.ProblemText)
+                Assert.DoesNotContain("zero", valueSet.ProblemText)
+            Next
+        Finally
+            FormWorkspace.AppSettings.NumberWordsActive = previousWords
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A subtraction problem never goes below zero, even when the subtrahends are the larger
     ''' numbers.
     ''' </summary>

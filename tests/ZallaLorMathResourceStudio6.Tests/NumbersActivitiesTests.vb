@@ -134,6 +134,43 @@ Public Class NumbersActivitiesTests
             workspace.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A root of 0 pasted into the Roots editor is refused on OK (the set offers roots 2 to 6), so
+    ''' the exercise keeps its root and Cancel then closes the editor.
+    ''' </summary>
+    <Fact>
+    Public Sub RootsEditorRefusesAPastedRootOutsideTwoToSix()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim shown As New List(Of String)
+        Dim closer As Timer = TimeMeasureGeometryActivityTests.CloseMessageBoxes(shown)
+        Dim tried As Boolean = False
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As RootsEditor In Application.OpenForms.OfType(Of RootsEditor)().ToList()
+                                            If Not tried Then
+                                                tried = True
+                                                editor.Controls.Find("TextBox1", True)(0).Text = "0"
+                                                editor.Controls.Find("TextBox2", True)(0).Text = "8"
+                                                CType(editor.AcceptButton, Button).PerformClick()
+                                            ElseIf shown.Count > 0 Then
+                                                CType(editor.Controls.Find("ButtonCancel", True)(0), Button).PerformClick()
+                                            End If
+                                        Next
+                                    End Sub
+        Try
+            Dim added As Roots = CType(ExerciseFamiliesTests.AddFromMenu(workspace, "Roots"), Roots)
+            Dim root As Integer = added.ValueSets(0).Root
+            editorFill.Start()
+            Assert.False(added.EditItem(added.Items(0)))
+            Assert.Single(shown)
+            Assert.Equal(root, added.ValueSets(0).Root)
+        Finally
+            editorFill.Dispose()
+            closer.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
 #End Region
 
 #Region " Value sets "

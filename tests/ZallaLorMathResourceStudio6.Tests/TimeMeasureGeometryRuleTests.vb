@@ -79,6 +79,20 @@ Public Class TimeMeasureGeometryRuleTests
         Assert.Equal(solution, valueSet.FormattedSolution)
     End Sub
 
+    ''' <summary>
+    ''' With one unit chosen each pair converts it to itself, so there is nothing to round and the
+    ''' values without remainders stay as drawn.
+    ''' </summary>
+    <Fact>
+    Public Sub USMeasureWithOneUnitAndNoRemaindersKeepsItsValues()
+        Dim activity As New USMeasure With {.RemainderOptions = USMeasureRemaindersEnumeration.NoRemainders, .NumberOfExercises = 10}
+        For Each unit As MeasuresUnit In activity.Measures.Cast(Of MeasuresCategory)().First(Function(c) c.Name = "Linear").Units
+            unit.Checked = unit.Abbreviation = "ft"
+        Next
+        activity.GenerateNewData()
+        Assert.All(activity.ValueSets.Cast(Of USMeasureValueSet)(), Sub(v) Assert.InRange(v.OriginalUnit.Value, 10D, 99D))
+    End Sub
+
     <Fact>
     Public Sub MetricConversionGoesEitherWayRoundedToHundredths()
         Dim valueSet As New MetricConversion.MetricConversionValueSet With {.ValueConvert = 5, .UnitMetric = "kilometers", .UnitUS = "miles"}

@@ -96,6 +96,41 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
+    ''' File > Save as Template under a name whose file cannot be made (a folder of that name is in
+    ''' the templates folder): a warning tells why and the template is not saved.
+    ''' </summary>
+    <Fact>
+    Public Sub TemplateWhoseFileCannotBeMadeShowsWhy()
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim taken As String = Path.Combine(Path.GetTempPath(), "Taken Sheet.mrd")
+        Directory.CreateDirectory(taken)
+        FormWorkspace.AppSettings.MyDefaultFolders.Templates = Path.GetTempPath()
+        Dim shown As New List(Of String)
+        Dim answerer As New Timer With {.Interval = 300}
+        AddHandler answerer.Tick, Sub()
+                                      Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                      If dialog Is Nothing Then Exit Sub
+                                      shown.Add(dialog.GetType().Name)
+                                      If dialog.GetType().Name.Contains("MessageBox") Then
+                                          dialog.Close()
+                                      Else
+                                          dialog.Controls("TextBoxName").Text = "Taken Sheet"
+                                          CType(dialog.AcceptButton, Button).PerformClick()
+                                      End If
+                                  End Sub
+        answerer.Start()
+        Try
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            Assert.False(CBool(DocumentTests.Run(view, "SaveAsTemplate")))
+            Assert.Equal({"FormAddTemplate", "MessageBoxForm"}, shown)
+        Finally
+            answerer.Dispose()
+            workspace.Dispose()
+            Directory.Delete(taken)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' File > New, then the left tab and File > Close: the other document is the selected one and
     ''' its view shows.
     ''' </summary>
