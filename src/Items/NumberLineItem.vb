@@ -171,22 +171,8 @@ Namespace Items
             Dim newNumberLine As NumberLineItem
             newNumberLine = CType(MemberwiseClone(), NumberLineItem)
 
-            newNumberLine.UnitLines = New XLineCollection
-            For Each unit As XLine In UnitLines
-                Dim newUnit As New XLine
-                newUnit.X1 = unit.X1
-                newUnit.X2 = unit.X2
-                newUnit.Y1 = unit.Y1
-                newUnit.Y2 = unit.Y2
-                newUnit.Color = unit.Color
-                newUnit.Width = unit.Width
-                newNumberLine.UnitLines.Add(newUnit)
-            Next
-
-            newNumberLine.UnitLabels = New XLabelCollection
-            For Each n As XLabel In UnitLabels
-                newNumberLine.UnitLabels.Add(CType(n.Clone(), XLabel))
-            Next
+            newNumberLine.UnitLines = CType(UnitLines.Clone(), XLineCollection)
+            newNumberLine.UnitLabels = CType(UnitLabels.Clone(), XLabelCollection)
 
             Return newNumberLine
 
