@@ -76,23 +76,9 @@ Namespace RatioPercent
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim valueSet As New RatioConversionsValueSet
             For Each currentValue As RatioValue In RatioValues
-                valueSet.RatioValues.Add(CopyRatioValue(currentValue))
+                valueSet.RatioValues.Add(currentValue.Copy())
             Next
             Return valueSet
-        End Function
-
-        Private Shared Function CopyRatioValue(source As RatioValue) As RatioValue
-            Return New RatioValue With {
-                .Fraction = source.Fraction,
-                .IndexValue = source.IndexValue,
-                .RatioValue = source.RatioValue,
-                .PercentValue = source.PercentValue,
-                .DecimalValue = source.DecimalValue,
-                .FractionValue = source.FractionValue,
-                .RatioHidden = source.RatioHidden,
-                .PercentHidden = source.PercentHidden,
-                .DecimalHidden = source.DecimalHidden,
-                .FractionHidden = source.FractionHidden}
         End Function
 
 #End Region
@@ -116,6 +102,13 @@ Namespace RatioPercent
         Public Property PercentHidden As Boolean
         Public Property DecimalHidden As Boolean
         Public Property FractionHidden As Boolean
+
+        ''' <summary>
+        ''' A copy of this row with the same Fraction object.
+        ''' </summary>
+        Public Function Copy() As RatioValue
+            Return CType(MemberwiseClone(), RatioValue)
+        End Function
 
         ''' <summary>
         ''' Part to whole divides by the sum of both parts; part to part divides by the second part.
