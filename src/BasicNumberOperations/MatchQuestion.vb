@@ -65,7 +65,7 @@ Public Class MatchQuestion
     ''' This keeps the caller's instance, so later changes to it show up here.
     ''' </summary>
     Public Sub New(ByVal operationValues As OperationValues)
-        m_operationValues = CType(operationValues, OperationValues)
+        m_operationValues = operationValues
     End Sub
 
     ''' <summary>
@@ -106,16 +106,16 @@ Public Class MatchQuestion
 
         m_color = color
 
-        For Each element As Components.XLabel In (CType(m_labels, Components.XLabelCollection))
+        For Each element As Components.XLabel In m_labels
 
             Select Case element.Key
 
                 Case "index"
-                    element.Text = MyMath.Utilities.GetLetterForNumber(CInt(m_operationValues.Index)).ToLower(Globalization.CultureInfo.CurrentCulture) & "."
+                    element.Text = MyMath.Utilities.GetLetterForNumber(m_operationValues.Index).ToLower(Globalization.CultureInfo.CurrentCulture) & "."
                 Case "value1"
                     element.Text = MyMath.Utilities.NumberToCurrentCultureFormat(m_operationValues.Value1)
                 Case "value2"
-                    element.Text = MyMath.Utilities.NumberToCurrentCultureFormat(CInt(m_operationValues.Value2))
+                    element.Text = MyMath.Utilities.NumberToCurrentCultureFormat(m_operationValues.Value2)
                 Case "operand"
                     element.Text = GetOperand()
                 Case "equals"
@@ -271,7 +271,7 @@ Public Class MatchQuestion
 
     Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal myStringFormat As System.Drawing.StringFormat, ByVal drawKey As Boolean, toPrinter As Boolean)
 
-        For Each element As Components.XLabel In CType(m_labels, Components.XLabelCollection)
+        For Each element As Components.XLabel In m_labels
 
             If element.Key = "answer" Then
                 ' The answer label is drawn only for the key, and never in Lines mode. The
@@ -324,18 +324,18 @@ Public Class OperationValues : Implements ICloneable
         ' range throws OverflowException unless overflow checks are turned off.
         Select Case Operation
             Case OperationEnumeration.Addition
-                Solution = CInt(Value1) + CInt(Value2)
+                Solution = Value1 + Value2
             Case OperationEnumeration.Subtraction
-                Solution = CInt(Value1) - CInt(Value2)
+                Solution = Value1 - Value2
             Case OperationEnumeration.Multiplication
-                Solution = CInt(Value1) * CInt(Value2)
+                Solution = Value1 * Value2
             ' Integer division truncates, so 7 \ 2 gives 3. A zero divisor gives 0 instead of
             ' throwing.
             Case OperationEnumeration.Division
-                If CInt(Value1) = 0 Or CInt(Value2) = 0 Then
+                If Value1 = 0 Or Value2 = 0 Then
                     Solution = 0
                 Else
-                    Solution = CInt(Value1) \ CInt(Value2)
+                    Solution = Value1 \ Value2
                 End If
         End Select
 
