@@ -457,8 +457,8 @@ Namespace Algebra
             For Each existingComponent As DisplayComponent In Me.NonFractionalComponents
                 existingComponent.Left += leftAdjustment
             Next
-            _fractionLine.X1 += CInt(leftAdjustment)
-            _fractionLine.X2 += CInt(leftAdjustment)
+            _fractionLine.X1 += leftAdjustment
+            _fractionLine.X2 += leftAdjustment
         End Sub
         Public Sub AdjustLocationTop(ByVal topAdjustment As Int32)
             Me.Top += topAdjustment
