@@ -261,7 +261,7 @@ Public Class CircleNumbers : Inherits ExerciseSet
 					' temp still holds the chosen range index here and is overwritten with that
 					' range's Max, so this line must stay after the Min read above.
 					temp = CInt(distributionRanges(temp).Max)
-					If temp >= lowV AndAlso temp <= highV Then highV = CInt(temp)
+					If temp >= lowV AndAlso temp <= highV Then highV = temp
 
 					' A matched group shares one multiplier, so all its values have the same
 					' decimal places.
