@@ -223,8 +223,8 @@ Public Class DisplayComponent
         Dim brush As New SolidBrush(Me.Color)
         ' The font is scaled, not the graphics: a 12-point component at zoom 1.5 draws at 18
         ' points.
-        Dim drawFont As New Font(Me.Font.Name, Me.Font.Size * CSng(zoom), Me.Font.Style)
-        Dim rect As RectangleF = New RectangleF(CSng(Me.Left * zoom - offsetLeft), CSng(Me.Top * zoom - offsetTop), CSng(Me.Width * zoom), CSng(Me.Height * zoom))
+        Dim drawFont As New Font(Me.Font.Name, Me.Font.Size * zoom, Me.Font.Style)
+        Dim rect As RectangleF = New RectangleF(Me.Left * zoom - offsetLeft, Me.Top * zoom - offsetTop, Me.Width * zoom, Me.Height * zoom)
         ' Cloned so the alignment changes below don't alter the caller's StringFormat.
         Dim newStringFormat As StringFormat = DirectCast(myStringFormat.Clone(), StringFormat)
         newStringFormat.Alignment = StringAlignment.Near
@@ -232,7 +232,7 @@ Public Class DisplayComponent
         ' Offsets are subtracted after scaling, so they are in zoomed units: Left 100, zoom 2 and
         ' offsetLeft 50 give x = 150. The text is placed at a point, so it is neither wrapped nor
         ' clipped.
-        graphics.DrawString(Me.Value, drawFont, brush, CSng(Me.Left * zoom - offsetLeft), CSng(Me.Top * zoom - offsetTop), newStringFormat)
+        graphics.DrawString(Me.Value, drawFont, brush, Me.Left * zoom - offsetLeft, Me.Top * zoom - offsetTop, newStringFormat)
         brush.Dispose()
         drawFont.Dispose()
         newStringFormat.Dispose()
