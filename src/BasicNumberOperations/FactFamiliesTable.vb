@@ -34,7 +34,7 @@ Public Class FactFamiliesTable
         ''' An answer cell is drawn in KeyColor only with the key; without it, a line to write on.
         ''' </summary>
         Public Sub Draw(graphics As Graphics, offsetLeft As Integer, offsetTop As Integer, zoom As Single, myStringFormat As StringFormat, drawKey As Boolean)
-            Dim drawFont As New Font(Font.Name, CSng(Font.Size * zoom), Font.Style)
+            Dim drawFont As New Font(Font.Name, Font.Size * zoom, Font.Style)
             Dim cellRectangle As New RectangleF(Left * zoom - offsetLeft, Top * zoom - offsetTop, Width * zoom, Height * zoom)
             Dim format As StringFormat = CType(myStringFormat.Clone(), StringFormat)
             format.Alignment = StringAlignment.Center
