@@ -811,17 +811,17 @@ Namespace Algebra
         End Sub
 
         Public Overrides Function Clone() As Object
-            Dim fracs As PreAlgebraEquations1SideExercise
+            Dim clonedExercise As PreAlgebraEquations1SideExercise
 
             ' MemberwiseClone shares references, so the value set, labels, lines and number label
             ' are each replaced with copies.
-            fracs = CType(MyBase.MemberwiseClone, PreAlgebraEquations1SideExercise)
-            fracs._valueSet = CType(_valueSet.Clone, PreAlgebraEquations1SideValueSet)
-            fracs._labels = CType(_labels.Clone, XLabelCollection)
-            fracs._lines = CType(_lines.Clone, XLineCollection)
-            fracs.ExerciseNumber = CType(ExerciseNumber.Clone, XLabel)
+            clonedExercise = CType(MyBase.MemberwiseClone, PreAlgebraEquations1SideExercise)
+            clonedExercise._valueSet = CType(_valueSet.Clone, PreAlgebraEquations1SideValueSet)
+            clonedExercise._labels = CType(_labels.Clone, XLabelCollection)
+            clonedExercise._lines = CType(_lines.Clone, XLineCollection)
+            clonedExercise.ExerciseNumber = CType(ExerciseNumber.Clone, XLabel)
 
-            Return fracs
+            Return clonedExercise
         End Function
 
 #End Region
