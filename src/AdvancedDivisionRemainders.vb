@@ -255,12 +255,12 @@ Public Class AdvancedDivisionRemainders
     Public Overrides Function Clone() As Object
         ' MemberwiseClone leaves NumberSet, Dividend and Divisor shared with this instance. Each
         ' is replaced with its own Clone so edits to the copy do not reach the original.
-        Dim advancedMult As AdvancedDivisionRemainders = Me.MemberwiseClone
-        advancedMult = Me.Clone(advancedMult)
-        advancedMult.NumberSet = Me.NumberSet.Clone
-        advancedMult.Dividend = Me.Dividend.Clone
-        advancedMult.Divisor = Me.Divisor.Clone
-        Return advancedMult
+        Dim clonedActivity As AdvancedDivisionRemainders = Me.MemberwiseClone
+        clonedActivity = Me.Clone(clonedActivity)
+        clonedActivity.NumberSet = Me.NumberSet.Clone
+        clonedActivity.Dividend = Me.Dividend.Clone
+        clonedActivity.Divisor = Me.Divisor.Clone
+        Return clonedActivity
     End Function
 
 End Class
