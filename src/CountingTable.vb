@@ -52,7 +52,7 @@ Public Class CountingTable
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
         Dim category As PropertyEnumerator = GetSecondaryProperties(propGrid)
         Dim current As PropertyEnumerator
-        Dim visitor As PropertyEnumerator
+        Dim propEnum As PropertyEnumerator
 
         current = propGrid.AppendProperty(category, 2, "Show First and Last", Me, "ShowFirstLast", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
@@ -61,20 +61,20 @@ Public Class CountingTable
         current.Property.Comment = "Determines whether the first and last numbers of each table are shown."
 
         current = propGrid.AppendSubCategory(category, 1, "Count From")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "CountFromRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: -999 to 999."
-        visitor.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "CountFromRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: -999 to 999."
-        visitor.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range High", Me, "CountFromRangeHigh", "")
+        propEnum.Property.Comment = "Sets the high end of the value range. Valid values: -999 to 999."
+        propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range Low", Me, "CountFromRangeLow", "")
+        propEnum.Property.Comment = "Sets the low end of the value range. Valid values: -999 to 999."
+        propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
         current = propGrid.AppendSubCategory(category, 1, "Count By")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "CountByRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: -99 to 99."
-        visitor.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "CountByRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: -99 to 99."
-        visitor.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range High", Me, "CountByRangeHigh", "")
+        propEnum.Property.Comment = "Sets the high end of the value range. Valid values: -99 to 99."
+        propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range Low", Me, "CountByRangeLow", "")
+        propEnum.Property.Comment = "Sets the low end of the value range. Valid values: -99 to 99."
+        propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
         GetFinalProperties(propGrid)
     End Sub

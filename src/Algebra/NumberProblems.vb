@@ -56,12 +56,12 @@ Public Class NumberProblems
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim parent As PropertyEnumerator = GetInitialProperties(propGrid)
-        Dim visitor As PropertyEnumerator
+        Dim propEnum As PropertyEnumerator
 
-        visitor = propGrid.AppendProperty(parent, PropertyIdEnumeration.ButtonEditElement1, "Edit Problems", Me, "EditProblems", "")
-        visitor.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
-        visitor.Property.Tag = PropertyTagEnumeration.Refresh
-        visitor.Property.Comment = "Opens the list of problems to choose which ones the worksheet draws from."
+        propEnum = propGrid.AppendProperty(parent, PropertyIdEnumeration.ButtonEditElement1, "Edit Problems", Me, "EditProblems", "")
+        propEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
+        propEnum.Property.Tag = PropertyTagEnumeration.Refresh
+        propEnum.Property.Comment = "Opens the list of problems to choose which ones the worksheet draws from."
 
         AppendHighLow(propGrid, parent, "Unknown Number", "NumberRangeHigh", "NumberRangeLow", "range of the number to find", "1 to 999")
         AppendHighLow(propGrid, parent, "Given Number", "GivenRangeHigh", "GivenRangeLow", "range of the number given in each problem", "1 to 999")

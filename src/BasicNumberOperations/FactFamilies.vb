@@ -70,23 +70,23 @@ Public Class FactFamilies
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets the active operations. NOTE: If no operations are selected, the activity will default to the addition operation."
 
-        Dim visitor As PropertyEnumerator = Nothing
+        Dim propEnum As PropertyEnumerator = Nothing
 
         current = propGrid.AppendSubCategory(parent, 1, "First Value")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "FirstValueRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "FirstValueRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range High", Me, "FirstValueRangeHigh", "")
+        propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range Low", Me, "FirstValueRangeLow", "")
+        propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         current = propGrid.AppendSubCategory(parent, 1, "Second Value")
-        visitor = propGrid.AppendProperty(current, 1, "Range High", Me, "SecondValueRangeHigh", "")
-        visitor.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        visitor = propGrid.AppendProperty(current, 1, "Range Low", Me, "SecondValueRangeLow", "")
-        visitor.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
-        visitor.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range High", Me, "SecondValueRangeHigh", "")
+        propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 0 to 99."
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(current, 1, "Range Low", Me, "SecondValueRangeLow", "")
+        propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 0 to 99."
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         GetFinalProperties(propGrid)
     End Sub
