@@ -42,35 +42,35 @@ Public Class BasicAdditionExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Using novm As New BasicAdditionEditor
+        Using editor As New BasicAdditionEditor
         Dim nmbr As MyMath.Number
         Dim i As Integer
         Dim decTmpNumber As Decimal
         Dim result As DialogResult
 
         ' Load the form variables with pre-existing values
-        novm.GroupBox1.Text = ExerciseNumber.Text
+        editor.GroupBox1.Text = ExerciseNumber.Text
         ' i starts at 0. The editor has only two text boxes, so a group with more than two
         ' numbers would overrun TextBoxArray. Boxes start disabled in the designer, so only
         ' the ones loaded here become editable.
         For Each nmbr In NumberGroup.Numbers
-            novm.TextBoxArray(i).Text = CStr(nmbr.DecimalValue)
-            novm.TextBoxArray(i).Enabled = True
+            editor.TextBoxArray(i).Text = CStr(nmbr.DecimalValue)
+            editor.TextBoxArray(i).Enabled = True
             i += 1
         Next
 
         ' Display the form
-        result = novm.ShowDialog()
+        result = editor.ShowDialog()
 
         ' Check the result
         If (result = Windows.Forms.DialogResult.OK) Then
             ' i was advanced while loading, so it must be reset before reading the boxes back.
             i = 0
             For Each nmbr In NumberGroup.Numbers
-                If (novm.TextBoxArray(i).Text <> String.Empty) Then
+                If (editor.TextBoxArray(i).Text <> String.Empty) Then
                     ' CDec does not fail here because the dialog only returns OK after
                     ' IsValidEdit has parsed every box.
-                    decTmpNumber = CDec(novm.TextBoxArray(i).Text)
+                    decTmpNumber = CDec(editor.TextBoxArray(i).Text)
                     nmbr.DecimalPlaces = MyMath.Utilities.GetNumberOfDecimalPlaces(decTmpNumber)
                     ' set the generated value without decimals
                     nmbr.GeneratedValue = MyMath.Utilities.RemoveDecimals(decTmpNumber)
