@@ -367,12 +367,12 @@ Public Class CircleNumbers : Inherits ExerciseSet
 
 	Public Sub CreateExercises()
 		Dim ctr As Integer
-		Dim tembef As CircleNumbersExercise
+		Dim newExercise As CircleNumbersExercise
         Items.Clear()
 		For ctr = 0 To ValueSets.Count - 1
-			tembef = New CircleNumbersExercise(ValueSets(ctr))
-			tembef.ExerciseIndex = ctr
-			Items.Add(tembef)
+			newExercise = New CircleNumbersExercise(ValueSets(ctr))
+			newExercise.ExerciseIndex = ctr
+			Items.Add(newExercise)
 		Next ctr
 	End Sub
 
