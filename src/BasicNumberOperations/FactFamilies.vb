@@ -406,9 +406,9 @@ Public Class FactFamilies
 
     Public Overrides Function EditItem(item As Items.Item) As Boolean
         If (Not item Is Nothing) AndAlso (item.ItemType = ItemTypeEnumeration.Exercise) Then
-            Dim KFExer = TryCast(item, FactFamiliesExercise)
-            If KFExer IsNot Nothing Then
-                Return KFExer.Edit()
+            Dim factFamiliesExercise = TryCast(item, FactFamiliesExercise)
+            If factFamiliesExercise IsNot Nothing Then
+                Return factFamiliesExercise.Edit()
             End If
         End If
         Return False
