@@ -370,7 +370,7 @@ Public Class FactFamilies
 
         Dim parent As XPathNodeIterator
         Dim child As XPathNodeIterator
-        Dim newKFValueSet As FactFamiliesValueSet
+        Dim newValueSet As FactFamiliesValueSet
 
         XmlUtilities.ReadProperties(iterator, Me, "General")
 
@@ -384,10 +384,10 @@ Public Class FactFamilies
         child = parent.Current.SelectChildren(XPathNodeType.Element)
         If child.Count > 0 Then
             While child.MoveNext
-                newKFValueSet = New FactFamiliesValueSet
+                newValueSet = New FactFamiliesValueSet
                 ' Each child element's own child elements are passed to the value set reader.
-                newKFValueSet.ReadXml(child.Current.SelectChildren(XPathNodeType.Element))
-                ValueSets.Add(newKFValueSet)
+                newValueSet.ReadXml(child.Current.SelectChildren(XPathNodeType.Element))
+                ValueSets.Add(newValueSet)
             End While
         End If
 
