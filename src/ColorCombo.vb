@@ -248,8 +248,8 @@ Partial Public Class ColorCombo
 
 #Region "Construtors"
 
-        Public Sub New(ByVal text__1 As String, ByVal color__2 As Color)
-            Text = text__1
+        Public Sub New(ByVal itemText As String, ByVal color__2 As Color)
+            Text = itemText
             Color = color__2
         End Sub
 
