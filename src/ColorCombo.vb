@@ -248,9 +248,9 @@ Partial Public Class ColorCombo
 
 #Region "Construtors"
 
-        Public Sub New(ByVal itemText As String, ByVal color__2 As Color)
+        Public Sub New(ByVal itemText As String, ByVal itemColor As Color)
             Text = itemText
-            Color = color__2
+            Color = itemColor
         End Sub
 
 #End Region
