@@ -451,9 +451,7 @@ Public Class Addend1Properties
     ''' A memberwise copy is a full copy here, because every field is a value type.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim addend1 As Addend1Properties = DirectCast(Me.MemberwiseClone, Addend1Properties)
-
-        Return addend1
+        Return DirectCast(Me.MemberwiseClone, Addend1Properties)
     End Function
 
     Public Sub GetProperties(ByVal propGrid As PropertyGrid, ByVal categoryEnum As PropertyEnumerator, subcategoryName As String)
@@ -562,9 +560,7 @@ Public Class Addend2Properties
 #End Region
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim addend2 As Addend2Properties = DirectCast(Me.MemberwiseClone, Addend2Properties)
-
-        Return addend2
+        Return DirectCast(Me.MemberwiseClone, Addend2Properties)
     End Function
 
     Public Sub GetProperties(ByVal propGrid As PropertyGrid, ByVal categoryEnum As PropertyEnumerator, subcategoryName As String)
