@@ -369,8 +369,7 @@ Public Class DividendProperties
     Public Function Clone() As Object Implements ICloneable.Clone
         ' A memberwise copy is a full copy here because every field is a Long, an enum, a String
         ' or a Boolean.
-        Dim dp As DividendProperties = DirectCast(MyBase.MemberwiseClone(), DividendProperties)
-        Return dp
+        Return DirectCast(MyBase.MemberwiseClone(), DividendProperties)
     End Function
     Private _rangeHigh As Long = 999
     <System.ComponentModel.Browsable(True)>
@@ -482,8 +481,7 @@ Public Class DivisorProperties
     Implements ICloneable
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim dp As DivisorProperties = DirectCast(MyBase.MemberwiseClone(), DivisorProperties)
-        Return dp
+        Return DirectCast(MyBase.MemberwiseClone(), DivisorProperties)
     End Function
     Private _rangeHigh As Long = 99
     <System.ComponentModel.Browsable(True)>
