@@ -502,9 +502,7 @@ Public Class MultiplicandProperties
 
         ' A shallow copy is a full copy here, because every property is a Long, an enum, a Boolean
         ' or an immutable String.
-        Dim obj As MultiplicandProperties = MyBase.MemberwiseClone()
-
-        Return obj
+        Return MyBase.MemberwiseClone()
 
     End Function
 
@@ -607,9 +605,7 @@ Public Class MultiplierProperties
 
         ' A shallow copy is a full copy here, because every property is a Long, an enum, a Boolean
         ' or an immutable String.
-        Dim obj As MultiplierProperties = MyBase.MemberwiseClone()
-
-        Return obj
+        Return MyBase.MemberwiseClone()
 
     End Function
 
