@@ -246,8 +246,7 @@ Public Class DisplayComponent
     ''' Shallow copy, so the clone shares the same Font object with the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim dc As DisplayComponent = DirectCast(MemberwiseClone(), DisplayComponent)
-        Return dc
+        Return DirectCast(MemberwiseClone(), DisplayComponent)
     End Function
 
 #End Region
