@@ -36,8 +36,7 @@ Public Class MinuendProperties : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
         'Create shallow copy
-        Dim MyNewObject As MinuendProperties = CType(MemberwiseClone(), MinuendProperties)
-        Return MyNewObject
+        Return CType(MemberwiseClone(), MinuendProperties)
 
     End Function
 
@@ -113,8 +112,7 @@ Public Class SubtrahendProperties : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
         'Create shallow copy
-        Dim MyNewObject As SubtrahendProperties = CType(MemberwiseClone(), SubtrahendProperties)
-        Return MyNewObject
+        Return CType(MemberwiseClone(), SubtrahendProperties)
 
     End Function
 
