@@ -190,8 +190,7 @@ Namespace Algebra
         'Interface functions
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' MemberwiseClone is shallow, so the copy shares the same Font object as the original.
-            Dim copy As DisplayComponent = DirectCast(MyBase.MemberwiseClone(), DisplayComponent)
-            Return copy
+            Return DirectCast(MyBase.MemberwiseClone(), DisplayComponent)
         End Function
     End Class
 
