@@ -657,8 +657,7 @@ Public Class EquationsDefinedVariable
 		' unchanged.
 		Dim valueDecimal As Decimal = CDec((0.1 ^ decimalPlace))
 		Dim decVal As Decimal = value * valueDecimal
-		Dim decValText As String = MyMath.Utilities.FormatNumber(decVal, decimalPlace, False)
-		Return decValText
+		Return MyMath.Utilities.FormatNumber(decVal, decimalPlace, False)
 	End Function
 
 	Private Sub CreateExercises()
