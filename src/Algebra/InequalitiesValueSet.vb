@@ -520,8 +520,7 @@ Namespace Algebra
 		''' A shallow copy is enough here because every field is a string or a Boolean.
 		''' </summary>
 		Public Function Clone() As Object Implements System.ICloneable.Clone
-			Dim value As InequalityElement = CType(Me.MemberwiseClone(), InequalityElement)
-			Return value
+			Return CType(Me.MemberwiseClone(), InequalityElement)
 		End Function
 
 #End Region
