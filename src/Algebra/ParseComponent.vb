@@ -123,9 +123,7 @@ Public Class ParseComponent
         ' MemberwiseClone gives a shallow copy. Every field is a value type or an immutable
         ' String, so editing the copy never changes the original. A mutable reference field added
         ' later would be shared by both.
-        Dim newc As ParseComponent = CType(Me.MemberwiseClone, ParseComponent)
-
-        Return newc
+        Return CType(Me.MemberwiseClone, ParseComponent)
 
     End Function
 
