@@ -167,7 +167,6 @@ Public Class Angle
     ''' Every field is a value type, so the copy's position and angles are independent.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim myClone As Angle = DirectCast(MyBase.MemberwiseClone(), Angle)
-        Return myClone
+        Return DirectCast(MyBase.MemberwiseClone(), Angle)
     End Function
 End Class
