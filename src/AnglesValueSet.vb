@@ -121,8 +121,7 @@ Public Class AnglesValueSet
     ''' independent.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim myClone As AnglesValueSet = DirectCast(MyBase.MemberwiseClone(), AnglesValueSet)
-        Return myClone
+        Return DirectCast(MyBase.MemberwiseClone(), AnglesValueSet)
     End Function
 #End Region
 
