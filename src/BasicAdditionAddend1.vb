@@ -17,8 +17,7 @@ Public Class BasicAdditionAddend1 : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' The copy is shallow, so any reference-typed field added later would be shared by the
         ' original and the clone.
-        Dim copy As BasicAdditionAddend1 = Me.MemberwiseClone
-        Return copy
+        Return Me.MemberwiseClone
     End Function
 
     ''' <summary>
