@@ -16,8 +16,7 @@ Public Class BasicAdditionAddend2 : Implements ICloneable
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Memberwise copy only; a reference-typed field would not be duplicated.
-        Dim copy As BasicAdditionAddend2 = Me.MemberwiseClone
-        Return copy
+        Return Me.MemberwiseClone
     End Function
 
     ''' <summary>
