@@ -16,8 +16,7 @@ Public Class BasicAdditionLimitSums : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Shallow copy. This is enough only while every field holds a value and no reference is
         ' shared.
-        Dim copy As BasicAdditionLimitSums = Me.MemberwiseClone
-        Return copy
+        Return Me.MemberwiseClone
     End Function
 
     <Browsable(True), _
