@@ -115,8 +115,7 @@ Public Class BasicDivisionDivisor
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
 
-        Dim MyDivisor As BasicDivisionDivisor = DirectCast(Me.MemberwiseClone(), BasicDivisionDivisor)
-        Return MyDivisor
+        Return DirectCast(Me.MemberwiseClone(), BasicDivisionDivisor)
 
     End Function
 
