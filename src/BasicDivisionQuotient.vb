@@ -106,8 +106,7 @@ Public Class BasicDivisionQuotient
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
 
-        Dim MyQuotient As BasicDivisionQuotient = DirectCast(Me.MemberwiseClone(), BasicDivisionQuotient)
-        Return MyQuotient
+        Return DirectCast(Me.MemberwiseClone(), BasicDivisionQuotient)
 
     End Function
 
