@@ -342,8 +342,7 @@ Public Class OperationValues : Implements ICloneable
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As OperationValues = CType(MemberwiseClone(), OperationValues)
-        Return myClone
+        Return CType(MemberwiseClone(), OperationValues)
     End Function
 
     ''' <summary>
