@@ -115,9 +115,7 @@ Public Class BeforeAfterBetweenValueSet
     ''' A shallow copy is enough, as every field is an Integer or an immutable String.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim bv As BeforeAfterBetweenValueSet = CType(Me.MemberwiseClone, BeforeAfterBetweenValueSet)
-
-        Return bv
+        Return CType(Me.MemberwiseClone, BeforeAfterBetweenValueSet)
     End Function
 
 #End Region
