@@ -246,9 +246,7 @@ Public Class CirclesValueSet
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newItem As CirclesValueSet = Me.MemberwiseClone()
-
-        Return newItem
+        Return Me.MemberwiseClone()
 
     End Function
 
