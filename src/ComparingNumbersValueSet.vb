@@ -143,8 +143,7 @@ Public Class ComparingNumbersValueSet
     ''' A shallow copy is enough because every field is a value type or a String.
     ''' </summary>
     Function Clone() As Object Implements System.ICloneable.Clone
-        Dim temp As ComparingNumbersValueSet = MemberwiseClone()
-        Return temp
+        Return MemberwiseClone()
     End Function
 #End Region
 
