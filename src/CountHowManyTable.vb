@@ -570,9 +570,7 @@ Public Class CountHowManyTable
         Public Function Clone() As Object Implements ICloneable.Clone
             ' A shallow copy is enough because every field is a value except CellImage, which
             ' stays shared.
-            Dim clonedTableCell As Cell = DirectCast(MyBase.MemberwiseClone(), Cell)
-
-            Return clonedTableCell
+            Return DirectCast(MyBase.MemberwiseClone(), Cell)
         End Function
 
 
