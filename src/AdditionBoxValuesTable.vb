@@ -323,9 +323,7 @@ Public Class AdditionBoxValuesTable
         ''' A memberwise copy is enough because every field is a value type.
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim obj As Cell
-            obj = CType(Me.MemberwiseClone, Cell)
-            Return obj
+            Return CType(Me.MemberwiseClone, Cell)
         End Function
 
         Public Function WriteXml(writer As XmlTextWriter) As XmlTextWriter
