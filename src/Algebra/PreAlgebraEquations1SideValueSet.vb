@@ -259,12 +259,8 @@ Public Class PreAlgebraEquations1SideValueSet
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim NewObj As Object
-
         ' A shallow copy is enough, since every field is a number or an immutable String.
-        NewObj = Me.MemberwiseClone
-
-        Return NewObj
+        Return Me.MemberwiseClone
     End Function
 End Class
 End Namespace
