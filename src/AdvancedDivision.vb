@@ -435,21 +435,21 @@ Public Class DividendProperties
     Public Sub GetProperties(ByVal propGrid As SmartPropertyGrid.PropertyGrid, ByVal categoryEnum As SmartPropertyGrid.PropertyEnumerator, ByVal subcategoryName As String, ByVal isCurrency As Boolean)
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
-        Dim pen As PropertyEnumerator = Nothing
+        Dim subcategoryEnum As PropertyEnumerator = Nothing
         Dim pe As PropertyEnumerator = Nothing
-        pen = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
         ' The text must match the PropertyValidator bounds above. Under an en-US culture it reads
         ' "-9,999,999,999,999 to 9,999,999,999,999".
         Dim rangeLimits As String = CLng(-9999999999999).ToString("N0", CultureInfo.CurrentCulture) & " to " & CLng(9999999999999).ToString("N0", CultureInfo.CurrentCulture)
-        pe = propGrid.AppendProperty(pen, 1, "Range High", Me, "RangeHigh", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, "RangeHigh", "")
         pe.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeLimits
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 1, "Range Low", Me, "RangeLow", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, "RangeLow", "")
         pe.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeLimits
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 3, "Distribution", Me, "Distribution", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 3, "Distribution", Me, "Distribution", "")
         pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pe.Property.Value.Look = New SmartPropertyGrid.PropertyRadioButtonLook
         ' With the two choices Normal and Balanced, this makes the row two lines high so each
@@ -458,13 +458,13 @@ Public Class DividendProperties
         pe.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 8004, "Decimals", Me, "Decimals", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 8004, "Decimals", Me, "Decimals", "")
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetUpdate
         pe.Property.Comment = "Sets the number of decimal places in each number."
         ' Disabled because currency formatting overrides the dividend's decimal places with 2.
         If isCurrency Then propGrid.EnableProperty(pe, False)
 
-        pe = propGrid.AppendProperty(pen, 2, "Round", Me, "Round", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 2, "Round", Me, "Round", "")
         pe.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pe.Property.Value.Look = New SmartPropertyGrid.PropertyCheckboxLook
         pe.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
@@ -543,32 +543,32 @@ Public Class DivisorProperties
     Public Sub GetProperties(ByVal propGrid As SmartPropertyGrid.PropertyGrid, ByVal categoryEnum As SmartPropertyGrid.PropertyEnumerator, ByVal subcategoryName As String)
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
-        Dim pen As PropertyEnumerator = Nothing
+        Dim subcategoryEnum As PropertyEnumerator = Nothing
         Dim pe As PropertyEnumerator = Nothing
-        pen = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
         ' The text must match the PropertyValidator bounds above. Under an en-US culture it reads
         ' "-99,999 to 99,999".
         Dim rangeLimits As String = CInt(-99999).ToString("N0", CultureInfo.CurrentCulture) & " to " & CInt(99999).ToString("N0", CultureInfo.CurrentCulture)
-        pe = propGrid.AppendProperty(pen, 1, "Range High", Me, "RangeHigh", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, "RangeHigh", "")
         pe.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeLimits
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 1, "Range Low", Me, "RangeLow", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, "RangeLow", "")
         pe.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeLimits
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 3, "Distribution", Me, "Distribution", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 3, "Distribution", Me, "Distribution", "")
         pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pe.Property.Value.Look = New SmartPropertyGrid.PropertyRadioButtonLook
         pe.Property.HeightMultiplier = pe.Property.Value.GetDisplayedValues().Length
         pe.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe = propGrid.AppendProperty(pen, 1, "Decimals", Me, "Decimals", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 1, "Decimals", Me, "Decimals", "")
         pe.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetUpdate
         pe.Property.Comment = "Sets the number of decimal places in each number."
 
-        pe = propGrid.AppendProperty(pen, 2, "Round", Me, "Round", "")
+        pe = propGrid.AppendProperty(subcategoryEnum, 2, "Round", Me, "Round", "")
         pe.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pe.Property.Value.Look = New SmartPropertyGrid.PropertyCheckboxLook
         pe.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
