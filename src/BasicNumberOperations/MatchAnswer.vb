@@ -185,7 +185,7 @@ Public Class MatchAnswer
     Public Sub DrawCircle(graphics As Graphics, zoom As Single, offsetLeft As Integer, offsetTop As Integer)
         If graphics Is Nothing Then Throw New ArgumentNullException(NameOf(graphics))
         'no key visible on child objects
-        Dim drawColor As New SolidBrush(_color)
+        Dim drawBrush As New SolidBrush(_color)
         ' Page units are scaled by zoom before the scroll offset is subtracted. For example, point
         ' (15,40) at zoom 2 gives a 12x12 box at (24-offsetLeft, 74-offsetTop).
         Dim drawigRect As New Rectangle(CInt((_connectionPoint.X - 3) * zoom) - offsetLeft,
@@ -193,8 +193,8 @@ Public Class MatchAnswer
                                         CInt(6.0F * zoom),
                                         CInt(6.0F * zoom)
         )
-        graphics.FillEllipse(drawColor, drawigRect)
-        drawColor.Dispose()
+        graphics.FillEllipse(drawBrush, drawigRect)
+        drawBrush.Dispose()
     End Sub
 
 #End Region
