@@ -581,16 +581,16 @@ Namespace Algebra
 #Region " IClonable Interface "
 
         Public Overrides Function Clone() As Object
-            Dim hw As PreAlgebraEquations1Side
+            Dim clonedActivity As PreAlgebraEquations1Side
             ' MemberwiseClone shares _valueSets, so the clone gets its own copied collection
             ' before the base clone step.
-            hw = MyBase.MemberwiseClone
+            clonedActivity = MyBase.MemberwiseClone
 
-            hw._valueSets = CType(ValueSets.Clone, TCollection(Of PreAlgebraEquations1SideValueSet))
+            clonedActivity._valueSets = CType(ValueSets.Clone, TCollection(Of PreAlgebraEquations1SideValueSet))
 
-            hw = CType(Clone(hw), PreAlgebraEquations1Side)
+            clonedActivity = CType(Clone(clonedActivity), PreAlgebraEquations1Side)
 
-            Return hw
+            Return clonedActivity
         End Function
 
 #End Region
