@@ -214,8 +214,8 @@ Partial Public Class UDocumentView
     End Sub
 
     Private Sub PictureBoxDocument_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBoxDocument.MouseDoubleClick
-        Dim dataSectionIsCtrl As Boolean = My.Computer.Keyboard.ShiftKeyDown
-        EditExercise(CurrentPageIndex, e.X, e.Y, dataSectionIsCtrl)
+        Dim editElement As Boolean = My.Computer.Keyboard.ShiftKeyDown
+        EditExercise(CurrentPageIndex, e.X, e.Y, editElement)
     End Sub
 
     Private Sub SetActiveItem(ByVal pageIndex As Integer, ByVal x As Integer, ByVal y As Integer)
