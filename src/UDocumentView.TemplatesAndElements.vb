@@ -281,23 +281,23 @@ Partial Public Class UDocumentView
         ' listName must match one of these labels exactly.
         Select Case listName
             Case "Horizontal Line"
-                newElement = CType(New LineElement(), Element)
+                newElement = New LineElement()
             Case "Text Block"
-                newElement = CType(New TextElement(), Element)
+                newElement = New TextElement()
             Case "Title"
-                newElement = CType(New TitleElement(), Element)
+                newElement = New TitleElement()
             Case "Vertical Space"
-                newElement = CType(New LineSpaceElement(), Element)
+                newElement = New LineSpaceElement()
             Case "Epigraph"
-                newElement = CType(New EpigraphElement(), Element)
+                newElement = New EpigraphElement()
             Case "Picture" ' Should only show via the Insert Picture button.
-                newElement = CType(New ImageElement(), Element)
+                newElement = New ImageElement()
             Case "Title Group"
-                newElement = CType(New TitleGroupElement(), Element)
+                newElement = New TitleGroupElement()
             Case "Number Line"
-                newElement = CType(New NumberLineElement(), Element)
+                newElement = New NumberLineElement()
             Case "Fraction Line"
-                newElement = CType(New FractionLineElement(), Element)
+                newElement = New FractionLineElement()
         End Select
 
         LoadElementOptions(newElement, True)
@@ -506,12 +506,10 @@ Partial Public Class UDocumentView
         If activeSection Is Nothing Then Return Nothing
 
         If Me.DocumentData.SelectedObject.ObjectType = ObjectTypeEnumeration.Section Then
-            Dim clonedSection As Section = CType(activeSection.Clone(), Section)
-            Return clonedSection
+            Return CType(activeSection.Clone(), Section)
         Else
             Dim element As Element = activeSection.AcquireActiveDataElement()
-            Dim clonedElement As Element = CType(element.Clone(), Element)
-            Return clonedElement
+            Return CType(element.Clone(), Element)
         End If
     End Function
 
