@@ -22,12 +22,12 @@ Partial Public Class UDocumentView
         Dim templatesFolder As String = FileUtilities.AcquireTemplatesFolder()
 
         ' Set up the thumbnail image.
-        Dim empty As Page = Me.GetDocumentPage()
+        Dim firstPage As Page = Me.GetDocumentPage()
         Dim image As Image = Nothing
-        If (Not empty Is Nothing) Then
+        If (Not firstPage Is Nothing) Then
             ' The thumbnail is 155 by 200 and is built only when the document has at least one
             ' page.
-            image = ImageUtilities.GetDocumentThumbnail(empty, 155, 200)
+            image = ImageUtilities.GetDocumentThumbnail(firstPage, 155, 200)
         End If
 
         Using formAddTemplate As New FormAddTemplate()
