@@ -322,7 +322,7 @@ DrawCurrentPage:
         ' The key is rebuilt on every selection with a 1-based number, so Index 0 becomes "Section
         ' 1 " followed by the column type. Element keys are compared against SelectedObject.Key
         ' when an element is clicked.
-        pageDataSection.Key = "Section " & CInt(pageDataSection.Index + 1) & " " & pageDataSection.ColumnType
+        pageDataSection.Key = "Section " & (pageDataSection.Index + 1) & " " & pageDataSection.ColumnType
 
         LoadElementPropertyGrid(pageDataSection)
 
