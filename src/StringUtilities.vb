@@ -67,8 +67,7 @@ Friend Module StringUtilities
     ' too, e.g. "a-b 1" becomes "ab1".
     Dim regex As System.Text.RegularExpressions.Regex = _
     New System.Text.RegularExpressions.Regex("[^a-zA-Z0-9]")
-    Dim s As String = regex.Replace(value, "")
-    Return s
+    Return regex.Replace(value, "")
   End Function
 
 
