@@ -27,9 +27,7 @@ Public Class PatternItem
     ''' carry changes between copies.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedItem As PatternItem = CType(Me.MemberwiseClone, PatternItem)
-
-        Return clonedItem
+        Return Me.MemberwiseClone
     End Function
 
 End Class
