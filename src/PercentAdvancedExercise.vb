@@ -452,8 +452,7 @@ Public Class PercentAdvancedValueSet
     End Function
 
     Public Function AcquireFormattedPercent() As String
-        Dim formattedPercent = Utilities.NumberToCurrentCultureFormat(Me.Percent) & "%"
-        Return formattedPercent
+        Return Utilities.NumberToCurrentCultureFormat(Me.Percent) & "%"
     End Function
 
     Public Function AcquireFormattedSolution() As String
@@ -502,8 +501,7 @@ Public Class PercentAdvancedValueSet
     ''' Every field is a value type, so a memberwise copy is fully independent of the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newValueSet As PercentAdvancedValueSet = CType(Me.MemberwiseClone, PercentAdvancedValueSet)
-        Return newValueSet
+        Return Me.MemberwiseClone
     End Function
 
 End Class
