@@ -540,8 +540,6 @@ Public Class PercentBasicValueSet
     ''' A shallow copy is enough because every field is a value type.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newValueSet As PercentBasicValueSet = MyBase.MemberwiseClone
-
-        Return newValueSet
+        Return MyBase.MemberwiseClone
     End Function
 End Class
