@@ -346,8 +346,7 @@ Public Class PercentDecimalsExercise
     End Sub
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim col As String = ValueSet.AcquireFormattedSolution
-        Return col
+        Return ValueSet.AcquireFormattedSolution
     End Function
 
     '   '  Editor  '  '
