@@ -51,8 +51,7 @@ Public Class PercentDecimalsValueSet
         ' Decimal.Round rounds midpoints to even, e.g. 0.125 with 2 places gives 0.12 and 0.135
         ' gives 0.14.
         Dim d As Decimal = Decimal.Round(DecimalValue, MaxDecimalPlaces)
-        Dim result As String = MyMath.Utilities.NumberToCurrentCultureFormat(d)
-        Return result
+        Return MyMath.Utilities.NumberToCurrentCultureFormat(d)
     End Function
     
 
