@@ -9,9 +9,7 @@ Public Class PictorialAdditionAddend1 : Implements ICloneable
     Private _rangeHigh As Integer = 9
     Private _rangeLow As Integer = 1
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim cloned As PictorialAdditionAddend1 = DirectCast(Me.MemberwiseClone(), PictorialAdditionAddend1)
-
-        Return cloned
+        Return Me.MemberwiseClone()
     End Function
 
     ''' <summary>
