@@ -304,8 +304,7 @@ Public Class PictorialAdditionTable
         End Sub
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim miNew As Cell = MemberwiseClone()
-            Return miNew
+            Return MemberwiseClone()
         End Function
     End Class
 End Class
