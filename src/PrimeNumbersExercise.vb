@@ -173,8 +173,7 @@ Public Class PrimeNumbersExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim sln As String = _valueSet.Solution
-        Return sln
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineOptions(ByVal answerLineOptions As Common.AnswerLineProperties)
