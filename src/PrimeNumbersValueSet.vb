@@ -86,9 +86,7 @@ Public Class PrimeNumbersValueSet
     ''' A shallow copy is a full copy here, since the fields are an Integer and an immutable String.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedValueSet As PrimeNumbersValueSet = CType(Me.MemberwiseClone, PrimeNumbersValueSet)
-
-        Return clonedValueSet
+        Return Me.MemberwiseClone
     End Function
 
 End Class
