@@ -836,10 +836,7 @@ Public Class QuickFactsValueSet
         'copy all items by value here
         'copy all items that are reference types using the object's Clone method
 
-        Dim valueSet As QuickFactsValueSet = CType(Me.MemberwiseClone(), QuickFactsValueSet)
-
-
-        Return valueSet
+        Return Me.MemberwiseClone()
 
     End Function
 
