@@ -16,8 +16,7 @@ Public Class RemaindersDividendProperties
     Private _round As Boolean
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim numberProperties As RemaindersDividendProperties = CType(MemberwiseClone(), RemaindersDividendProperties)
-        Return numberProperties
+        Return MemberwiseClone()
     End Function
 
     ''' <summary>
