@@ -16,8 +16,7 @@ Public Class RemaindersDivisorProperties
     Private _round As Boolean
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim numberProperties As RemaindersDivisorProperties = CType(MemberwiseClone(), RemaindersDivisorProperties)
-        Return numberProperties
+        Return MemberwiseClone()
     End Function
 
     ''' <summary>
