@@ -51,8 +51,7 @@ Public Class RomanNumeralsValueSet
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'shallow copy
-        Dim o As RomanNumeralsValueSet = CType(Me.MemberwiseClone(), RomanNumeralsValueSet)
-        Return o
+        Return Me.MemberwiseClone()
     End Function
 
 End Class
