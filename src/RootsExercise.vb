@@ -222,8 +222,7 @@ Public Class RootsExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim temp As String = _valueSet.Solution
-        Return temp
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineOptions(answerLineOptions As Properties.Common.AnswerLineProperties)
@@ -428,8 +427,7 @@ Public Class RootsValueSet
     Public Function Clone() As Object Implements ICloneable.Clone
         ' All fields are Integer or String, and String cannot be changed in place, so a
         ' shallow copy already stands alone.
-        Dim temp As RootsValueSet = CType(MyBase.MemberwiseClone(), RootsValueSet)
-        Return temp
+        Return MyBase.MemberwiseClone()
     End Function
 
 End Class
