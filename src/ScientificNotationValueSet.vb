@@ -155,8 +155,7 @@ Public Class ScientificNotationValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough here, since every field is a value type or an immutable String.
-        Dim instance As ScientificNotationValueSet = MemberwiseClone()
-        Return instance
+        Return MemberwiseClone()
     End Function
 
 End Class
