@@ -41,8 +41,7 @@ Public Class SmallImageItem
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' The copy refers to the same Image, so disposing the image through either entry
         ' affects both.
-        Dim newSmallImageItem As SmallImageItem = DirectCast(MemberwiseClone(), SmallImageItem)
-        Return newSmallImageItem
+        Return MemberwiseClone()
     End Function
 
 End Class
