@@ -14,8 +14,7 @@ Public Class TableDrillAdditionAddend1
 #Region "Clone"
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'because all class members are value types no special code is required for cloning
-        Dim myClone As TableDrillAdditionAddend1 = CType(Me.MemberwiseClone(), TableDrillAdditionAddend1)
-        Return myClone
+        Return Me.MemberwiseClone()
     End Function
 
 #End Region
