@@ -13,8 +13,7 @@ Public Class TableDrillAdditionAddend2
     ''' A shallow copy is enough because every field is an Integer or an enum value.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim o As TableDrillAdditionAddend2 = DirectCast(MemberwiseClone, TableDrillAdditionAddend2)
-        Return o
+        Return MemberwiseClone
     End Function
 
     ''' <summary>
