@@ -26,8 +26,7 @@ Public Class TableDrillDivisionDividend
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough because every field is an Integer or an enum, so the copy
         ' shares nothing with the original.
-        Dim mine As TableDrillDivisionDividend = CType(MemberwiseClone(), TableDrillDivisionDividend)
-        Return mine
+        Return MemberwiseClone()
     End Function
 
 #End Region
