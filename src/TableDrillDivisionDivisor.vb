@@ -29,8 +29,7 @@ Public Class TableDrillDivisionDivisor
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough because every field is an Integer or an enum, so the copy
         ' shares nothing with the original.
-        Dim mine As TableDrillDivisionDivisor = CType(MemberwiseClone(), TableDrillDivisionDivisor)
-        Return mine
+        Return MemberwiseClone()
     End Function
 
 #End Region
