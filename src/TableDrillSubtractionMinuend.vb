@@ -20,8 +20,7 @@ Public Class TableDrillSubtractionMinuend
 #Region " Clone "
     Public Function Clone() As Object Implements ICloneable.Clone
         ' MemberwiseClone gives a full copy here because all three fields are value types.
-        Dim TDSM As TableDrillSubtractionMinuend = DirectCast(MemberwiseClone, TableDrillSubtractionMinuend)
-        Return TDSM
+        Return MemberwiseClone
     End Function
 #End Region
 
