@@ -20,8 +20,7 @@ Public Class TableDrillSubtractionSubtrahend
 #Region " Clone "
     Public Function Clone() As Object Implements ICloneable.Clone
         ' MemberwiseClone gives a full copy here because all three fields are value types.
-        Dim TDSS As TableDrillSubtractionSubtrahend = DirectCast(MemberwiseClone, TableDrillSubtractionSubtrahend)
-        Return TDSS
+        Return MemberwiseClone
     End Function
 #End Region
 
