@@ -45,8 +45,7 @@ Public Class TimeConversionUnit
     Public Function Clone() As Object Implements ICloneable.Clone
         ' MemberwiseClone copies fields shallowly, which is enough because the only field is an
         ' immutable String.
-        Dim o As TimeConversionUnit = CType(Me.MemberwiseClone, TimeConversionUnit)
-        Return o
+        Return Me.MemberwiseClone
     End Function
 #End Region
 End Class
