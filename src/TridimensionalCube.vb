@@ -112,8 +112,7 @@ Public Class Cube
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' MemberwiseClone shares MyFace, MySide and MyTop with the original, so changing a part
         ' through the copy also changes the original.
-        Dim myClone As Cube = DirectCast(Me.MemberwiseClone(), Cube)
-        Return myClone
+        Return Me.MemberwiseClone()
     End Function
 
 #Region "IDisposable Support"
@@ -232,9 +231,7 @@ Public Class CubeFace
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As CubeFace = DirectCast(Me.MemberwiseClone(), CubeFace)
-
-        Return myClone
+        Return Me.MemberwiseClone()
     End Function
 
 #Region "IDisposable Support"
@@ -368,8 +365,7 @@ Public Class CubeTop
     End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As CubeTop = DirectCast(Me.MemberwiseClone(), CubeTop)
-        Return myClone
+        Return Me.MemberwiseClone()
     End Function
 
 #Region "IDisposable Support"
