@@ -361,9 +361,9 @@ Public Class Roots
             exeI = exeI.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
             If exeI.Count > 0 Then
                 While exeI.MoveNext
-                    Dim workspaceI As Xml.XPath.XPathNodeIterator = exeI.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
+                    Dim valueSetIterator As Xml.XPath.XPathNodeIterator = exeI.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
                     Dim valueset As New RootsValueSet
-                    valueset.ReadXml(workspaceI)
+                    valueset.ReadXml(valueSetIterator)
                     ValueSets.Add(valueset)
                 End While
             End If
