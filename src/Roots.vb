@@ -215,7 +215,7 @@ Public Class Roots
                     valueSet.Root = root
                     ValueSets.Add(valueSet)
                     Exit Do
-                ElseIf x = 1000 Then
+                ElseIf x = maxAttempts Then
                     valueSet = New RootsValueSet
                     valueSet.NumericValue = n
                     valueSet.Root = root
