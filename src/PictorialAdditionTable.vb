@@ -21,11 +21,11 @@ Public Class PictorialAdditionTable
         ' Full rows of five come first, and any remainder forms one shorter last row. For example,
         ' 12 gives rows of 5, 5 and 2. A value of 0 gives no rows, and the table then has height
         ' 0.
-        remainder = value Mod 5
+        remainder = value Mod MY_MAX
         If remainder = 0 Then
-            numberOfRows = value \ 5
+            numberOfRows = value \ MY_MAX
         Else
-            numberOfRows = (value \ 5) + 1
+            numberOfRows = (value \ MY_MAX) + 1
         End If
         For i As Integer = 0 To numberOfRows - 1
             ' Only the last row can be short, and only when the value is not a multiple of five.
