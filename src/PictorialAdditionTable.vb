@@ -43,11 +43,11 @@ Public Class PictorialAdditionTable
         ' Every cell is a square of imageSize + 2. Width always counts five cells, even for short
         ' rows, so tables line up. For example, imageSize 20 gives cells of 22, width 110 and, for
         ' three rows, height 66.
-        Dim padding As Integer = imageSize + 2
+        Dim cellSize As Integer = imageSize + 2
         Width = 5 * (imageSize + 2)
-        Height = Rows.Count * padding
+        Height = Rows.Count * cellSize
         For Each aRow As Row In Rows
-            aRow.Height = padding
+            aRow.Height = cellSize
             aRow.Width = Width
             aRow.Refresh(imageSize)
         Next
