@@ -368,11 +368,11 @@ Public Class TimeConversions
     End Function
 
     Private Sub SetSolutions()
-        For Each Exercise As TimeConversionValueSet In ValueSets
+        For Each valueSet As TimeConversionValueSet In ValueSets
             ' The solution depends on the remainder option, so it is copied onto each set before
             ' calculating.
-            Exercise.RemainderOptions = RemainderOptions
-            Exercise.CalculateSolution()
+            valueSet.RemainderOptions = RemainderOptions
+            valueSet.CalculateSolution()
         Next
     End Sub
 
@@ -474,8 +474,8 @@ Public Class TimeConversions
         writer = MyBase.WriteElement(writer)
 
         writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-        For Each Exercise As TimeConversionValueSet In ValueSets
-            writer = Exercise.WriteXml(writer)
+        For Each valueSet As TimeConversionValueSet In ValueSets
+            writer = valueSet.WriteXml(writer)
         Next
         writer.WriteEndElement() 'ValueSets
         writer = TimeConversionUnits.WriteXml(writer, "TimeConversionUnits")
