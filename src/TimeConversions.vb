@@ -505,12 +505,12 @@ Public Class TimeConversions
         node.MoveNext()
         node = node.Current.SelectChildren(XPathNodeType.Element)
         If node.Count > 0 Then
-            Dim newExercise As TimeConversionValueSet
+            Dim newValueSet As TimeConversionValueSet
             While node.MoveNext
-                newExercise = New TimeConversionValueSet
+                newValueSet = New TimeConversionValueSet
                 iter = node.Current.SelectChildren(XPathNodeType.Element)
-                newExercise.ReadXml(iter)
-                ValueSets.Add(newExercise)
+                newValueSet.ReadXml(iter)
+                ValueSets.Add(newValueSet)
             End While
         End If
 
