@@ -43,7 +43,7 @@ Public Class USMeasuresSelector
     ''' </summary>
     Private Sub MeasuresSelector_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If (DialogResult.OK = DialogResult()) Then
-            Dim um As Boolean = False
+            Dim unitFound As Boolean = False
             Dim parent As TreeNode
             Dim child As TreeNode
             For ix As Integer = 0 To TreeView1.Nodes.Count - 1
@@ -52,17 +52,17 @@ Public Class USMeasuresSelector
                     For jx As Integer = 0 To parent.Nodes.Count - 1
                         child = parent.Nodes.Item(jx)
                         If (child.Checked) Then
-                            um = True
+                            unitFound = True
                             Exit For
                         End If
                     Next
                 End If
                 ' The search stops at the first qualifying unit.
-                If (um) Then
+                If (unitFound) Then
                     Exit For
                 End If
             Next
-            If Not (um) Then
+            If Not (unitFound) Then
                 Utilities.ShowWarningMessage(My.Resources.MessageSelectAtLeastOneItem)
                 e.Cancel = True
             End If
