@@ -225,14 +225,14 @@ Public Class PlotLines
         Dim valueSet As PlotLinesValueSet
         Dim coordinate As PlotLinesCoordinate = Nothing
         Dim coordinates As TCollection(Of PlotLinesCoordinate) = Nothing
-        Dim maxx, maxy As Integer
+        Dim xMin, yMin As Integer
         Dim i As Integer
         For i = 0 To NumberOfExercises - 1
             valueSet = New PlotLinesValueSet
             ' Both lower bounds are the grid's negative edge, so every line is fitted to the full
             ' four-quadrant grid.
-            maxx = -QuadrantPoints
-            maxy = -QuadrantPoints
+            xMin = -QuadrantPoints
+            yMin = -QuadrantPoints
             Dim c, cc As Integer
             ' Get # of coordinates based on slope and intercept
             For c = 0 To 20
@@ -241,11 +241,11 @@ Public Class PlotLines
                     valueSet.Slope = GetSlope()
                     ' The intercept is an Integer, so the y-axis crossing (0, intercept) is always
                     ' a whole-number point.
-                    valueSet.Intercept = MyRandom.Next(maxy, QuadrantPoints + 1)
+                    valueSet.Intercept = MyRandom.Next(yMin, QuadrantPoints + 1)
                     'x:  Piazzamento di una funzione lineare y = slope * x + intercept
                     'in modo che abbia almeno numberofpoints coordinate all'interno
                     'degli assi
-                    coordinates = GetPlottedCoordinates(maxx, QuadrantPoints, maxy, QuadrantPoints, NumberOfPoints, valueSet.Slope, valueSet.Intercept)
+                    coordinates = GetPlottedCoordinates(xMin, QuadrantPoints, yMin, QuadrantPoints, NumberOfPoints, valueSet.Slope, valueSet.Intercept)
                     If coordinates.Count = NumberOfPoints Then Exit For
                 Next
                 valueSet.Coordinates = coordinates
