@@ -465,8 +465,8 @@ Namespace Fractions
                         Dim wholeNumber As Integer = IntegerStringToInvariantInteger(number.Current.Value)
                         number.Current.MoveToNextAttribute() : Dim numerator As Integer = IntegerStringToInvariantInteger(number.Current.Value)
                         number.Current.MoveToNextAttribute() : Dim denominator As Integer = IntegerStringToInvariantInteger(number.Current.Value)
-                        Dim definition As Fraction = New Fraction(numerator, denominator, wholeNumber)
-                        Fractions.Add(definition)
+                        Dim savedFraction As Fraction = New Fraction(numerator, denominator, wholeNumber)
+                        Fractions.Add(savedFraction)
                         ' Moves the navigator from the attribute back to its element so MoveNext
                         ' continues with the next sibling.
                         number.Current.MoveToParent()
