@@ -342,7 +342,7 @@ Namespace Coordinates
             Dim columnSpacing As Integer = Me.Width \ columnsPerRow
             Dim startCoordinate As Integer
             Dim totalHeight As Integer
-            For proofIndex = 0 To numberOfRows - 1
+            For rowIndex = 0 To numberOfRows - 1
                 ' The end index is exclusive. The last row takes whatever remains. For example, 7
                 ' coordinates at 3 per row give rows 0-3, 3-6 and 6-7.
                 If startCoordinate + columnsPerRow > totalCoordinates - 1 Then
