@@ -24,9 +24,9 @@ Public Class WagesExercise
         lblSolution.Alignment = StringAlignment.Near
         m_labels.Add(lblSolution, "solution") 'first is solution
 
-        Dim lblOrganizerProblem As New Components.XLabel
-        lblOrganizerProblem.Alignment = StringAlignment.Near
-        m_labels.Add(lblOrganizerProblem, "problem")
+        Dim lblProblem As New Components.XLabel
+        lblProblem.Alignment = StringAlignment.Near
+        m_labels.Add(lblProblem, "problem")
 
     End Sub
 
