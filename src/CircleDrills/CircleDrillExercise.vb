@@ -344,7 +344,7 @@ Public Class CircleDrillExercise
             graphics.DrawImage(CircleDrillImage, location)
         Catch ex As ExternalException
             ' Eat this error that may throw with Metafile Images.
-        Catch ew As ArgumentException
+        Catch ex As ArgumentException
             ' Eat this error that may throw with Metafile Images.
         End Try
 
