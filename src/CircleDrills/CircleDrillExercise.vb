@@ -105,13 +105,13 @@ Public Class CircleDrillExercise
         Me.Color = color
         '(op)
         Select Case m_valueSet.Operation
-            Case 0
+            Case OperationEnumeration.Addition
                 m_OperandLabel.Text = SymbolAddition
-            Case 1
+            Case OperationEnumeration.Subtraction
                 m_OperandLabel.Text = SymbolSubtraction
-            Case 2
+            Case OperationEnumeration.Multiplication
                 m_OperandLabel.Text = SymbolMultiplication
-            Case 3
+            Case OperationEnumeration.Division
                 m_OperandLabel.Text = MyMath.Utilities.GetHorizontalDivisionFormat()
         End Select
         m_OperandLabel.Font = font
@@ -189,10 +189,10 @@ Public Class CircleDrillExercise
         ' the target just below it. Otherwise the target sits above and the sign starts at the
         ' centre. For example, with Diameter 200 and height 20, the sign is at Y + 82 and the
         ' target at Y + 98.
-        If m_valueSet.Operation = 1 AndAlso m_valueSet.SubractionDirection = 1 Then
+        If m_valueSet.Operation = OperationEnumeration.Subtraction AndAlso m_valueSet.SubractionDirection = CircleDrillSubtraction.SubtractionDirectionEnumeration.SubtractTarget Then
             m_OperandLabel.Top = Y + Diameter \ 2 - m_OperandLabel.Height * 0.9
             m_TargetLabel.Top = Y + Diameter \ 2 - m_TargetLabel.Height * 0.1
-        ElseIf m_valueSet.Operation = 3 Then
+        ElseIf m_valueSet.Operation = OperationEnumeration.Division Then
             m_OperandLabel.Top = Y + Diameter \ 2 - m_OperandLabel.Height * 0.9
             m_TargetLabel.Top = Y + Diameter \ 2 - m_TargetLabel.Height * 0.1
         Else
