@@ -66,14 +66,14 @@ Public Class CircleDrillValueSet
         MyRingValues = New List(Of Decimal)(MyValues)
         MySolutions.Clear()
         Select Case Operation
-            Case 0 ' addition
+            Case OperationEnumeration.Addition ' addition
                 For i As Integer = 0 To MyRingValues.Count - 1
                     MySolutions.Add(Target + MyRingValues(i))
                 Next
-            Case 1 ' subtraction
+            Case OperationEnumeration.Subtraction ' subtraction
                 ' With direction 0 the answer is target minus value, otherwise value minus target.
                 ' Target 10 and value 3 give 7 or -7.
-                If SubractionDirection = 0 Then
+                If SubractionDirection = CircleDrillSubtraction.SubtractionDirectionEnumeration.SubtractFromTarget Then
                     For i As Integer = 0 To MyRingValues.Count - 1
                         MySolutions.Add(Target - MyRingValues(i))
                     Next
@@ -82,11 +82,11 @@ Public Class CircleDrillValueSet
                         MySolutions.Add(MyRingValues(i) - Target)
                     Next
                 End If
-            Case 2 ' multiplication
+            Case OperationEnumeration.Multiplication ' multiplication
                 For i As Integer = 0 To MyRingValues.Count - 1
                     MySolutions.Add(Target * MyRingValues(i))
                 Next
-            Case 3 ' division
+            Case OperationEnumeration.Division ' division
                 For i As Integer = 0 To MyRingValues.Count - 1
                     ' For division the entered values become the answers, and the ring shows value
                     ' times target so every division comes out whole. Target 4 and value 3 give
