@@ -486,17 +486,17 @@ Namespace Fractions
                 numerator = fraction1.Numerator + fraction2.Numerator
                 denominator = fraction1.Denominator
                 standAloneInteger = fraction1.CardinalNumber + fraction2.CardinalNumber
-                resultFraction = New Fraction(CType(numerator, Integer), CType(denominator, Integer), CType(standAloneInteger, Integer))
+                resultFraction = New Fraction(CType(numerator, Integer), CType(denominator, Integer), standAloneInteger)
             Else
                 ' Cross-multiplies and reduces: 1/4 + 1/6 gives (6 + 4)/24 = 10/24, then 5/12.
                 ' Whole parts are summed separately, and the fractional sum is not carried into
                 ' them.
                 numerator = fraction1.Numerator * fraction2.Denominator + fraction2.Numerator * fraction1.Denominator
-                denominator = CType(fraction1.Denominator * fraction2.Denominator, Integer)
+                denominator = fraction1.Denominator * fraction2.Denominator
                 Dim commonDivisor As Integer = GCD(numerator, denominator)
                 numerator = numerator \ commonDivisor
                 denominator = denominator \ commonDivisor
-                standAloneInteger = CType(fraction1.CardinalNumber + fraction2.CardinalNumber, Integer)
+                standAloneInteger = fraction1.CardinalNumber + fraction2.CardinalNumber
                 resultFraction = New Fraction(CType(numerator, Integer), CType(denominator, Integer), standAloneInteger)
             End If
             Return resultFraction
@@ -678,8 +678,8 @@ Namespace Fractions
             Dim den2 As Integer = fraction2.Denominator
             If den2 = 0 Then den2 = 1
 
-            Dim num1 As Integer = CType(fraction1.CardinalNumber * den1 + fraction1.Numerator, Integer)
-            Dim num2 As Integer = CType(fraction2.CardinalNumber * den2 + fraction2.Numerator, Integer)
+            Dim num1 As Integer = fraction1.CardinalNumber * den1 + fraction1.Numerator
+            Dim num2 As Integer = fraction2.CardinalNumber * den2 + fraction2.Numerator
 
             ' Multiplies by the reciprocal of the divisor without reducing: 1/2 / 3/4 gives (1 x
             ' 4)/(2 x 3) = 4/6.
@@ -701,8 +701,8 @@ Namespace Fractions
             Dim den2 As Integer = fraction2.Denominator
             If den2 = 0 Then den2 = 1
 
-            Dim num1 As Integer = CType(fraction1.CardinalNumber * den1 + fraction1.Numerator, Integer)
-            Dim num2 As Integer = CType(fraction2.CardinalNumber * den2 + fraction2.Numerator, Integer)
+            Dim num1 As Integer = fraction1.CardinalNumber * den1 + fraction1.Numerator
+            Dim num2 As Integer = fraction2.CardinalNumber * den2 + fraction2.Numerator
 
             Return New Fraction(num1 * den2, den1 * num2, 0)
         End Function
