@@ -331,10 +331,10 @@ Public Class EpigraphElement
   ''' </summary>
   Private Function EditText() As Boolean
     Using form1 As New DesignElements.FormEpigraphs
-      DirectCast(form1.TextBoxSelection, TextBox).Text = Me.Text
+      form1.TextBoxSelection.Text = Me.Text
       Dim dlgResult As DialogResult = form1.ShowDialog()
       If dlgResult = DialogResult.OK Then
-        Me.Text = DirectCast(form1.TextBoxSelection, TextBox).Text
+        Me.Text = form1.TextBoxSelection.Text
         Return True
       Else
         Return False
