@@ -481,10 +481,10 @@ Public Class TitleGroupElement
     End Function
     Public Overrides Function EditElement2() As Boolean
         Using dialog As New FormEpigraphs()
-            DirectCast(dialog.TextBoxSelection, System.Windows.Forms.TextBox).Text = MyProperties.Epigraph.MyText
+            dialog.TextBoxSelection.Text = MyProperties.Epigraph.MyText
             Dim result As DialogResult = dialog.ShowDialog()
             If result = DialogResult.OK Then
-                MyProperties.Epigraph.MyText = DirectCast(dialog.TextBoxSelection, TextBox).Text
+                MyProperties.Epigraph.MyText = dialog.TextBoxSelection.Text
                 Return True
             End If
             Return False
