@@ -354,7 +354,7 @@ Namespace CircleDrills
                 ' Only the targets still missing are generated. For example, 5 locked and 8
                 ' exercises gives 3 new targets. With 5 locked and 3 exercises the count is
                 ' clamped to 0, and only the first 3 locked targets are used.
-                itemCount = CInt(NumberOfExercises - ValueSets.Count)
+                itemCount = NumberOfExercises - ValueSets.Count
 
                 If itemCount < 0 Then
                     itemCount = 0
