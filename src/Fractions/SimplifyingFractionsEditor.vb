@@ -92,7 +92,7 @@ Public Class SimplifyingFractionsEditor
     Public Function AcquireEditedValues() As Fraction
 
         ' Writes 0 back into the box as a side effect.
-        If CStr(txtWhl1.Text) = String.Empty Then txtWhl1.Text = CStr(0)
+        If txtWhl1.Text = String.Empty Then txtWhl1.Text = CStr(0)
 
         Dim editedFraction As Fraction
 
