@@ -278,8 +278,7 @@ Public Class CircleDrillExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim formattedSolution As String = String.Empty
-        Return formattedSolution
+        Return String.Empty
     End Function
 
 #End Region
