@@ -101,28 +101,16 @@ Public Class CircleDrillValueSet
     End Sub
 
     Public Function AcquireTarget() As String
-        Dim targetString As String
-
-        targetString = MyMath.Utilities.NumberToCurrentCultureFormat(Target)
-
-        Return targetString
+        Return MyMath.Utilities.NumberToCurrentCultureFormat(Target)
     End Function
 
     Public Function AcquireSolution(ByVal index As Integer) As String
-        Dim solutionString As String
-
         ' The index must lie within MySolutions, which is empty until CalculateSolution has run.
-        solutionString = MyMath.Utilities.NumberToCurrentCultureFormat(MySolutions(index))
-
-        Return solutionString
+        Return MyMath.Utilities.NumberToCurrentCultureFormat(MySolutions(index))
     End Function
 
     Public Function AcquireValue(ByVal index As Integer) As String
-        Dim valueString As String
-
-        valueString = MyMath.Utilities.NumberToCurrentCultureFormat(MyRingValues(index))
-
-        Return valueString
+        Return MyMath.Utilities.NumberToCurrentCultureFormat(MyRingValues(index))
     End Function
 
     Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
