@@ -258,8 +258,7 @@ Module WordProblemsUtilities
         ' could never be chosen.
         Dim random_int As Integer = My.Forms.FormWorkspace.MyRandom.Next(lowValue_Adj, highValue_Adj + 1)
         Dim multiplier As Decimal = 0.1 ^ decimalPlaces
-        Dim random_decimal As Decimal = random_int * multiplier
-        Return random_decimal
+        Return random_int * multiplier
 
 
     End Function
