@@ -69,8 +69,7 @@ Public Class FractionRectanglesEditor
 
     Public Function AcquireEditedValues() As Fraction
         ' Relies on IsValidEdit having passed in FormClosing, so both texts are non-empty digits.
-        Dim editedFraction As Fraction = New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), 0)
-        Return editedFraction
+        Return New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), 0)
     End Function
 
     Private Sub MyEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
