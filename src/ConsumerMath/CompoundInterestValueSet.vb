@@ -247,13 +247,9 @@ Public Class CompoundInterestValueSet : Implements ICloneable, IWriteRead
 #Region "Public Methods - Clone"
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As CompoundInterestValueSet
-
         ' A shallow copy is enough here: the fields are value types and strings, and strings are
         ' immutable.
-        myClone = CType(MyBase.MemberwiseClone, CompoundInterestValueSet)
-
-        Return myClone
+        Return MyBase.MemberwiseClone
     End Function
 
 
