@@ -228,8 +228,7 @@ Public Class SimpleInterestValueSet
     ''' Every field is a value type or a string, so the memberwise copy shares no mutable state.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As SimpleInterestValueSet = DirectCast(MyBase.MemberwiseClone(), SimpleInterestValueSet)
-        Return myClone
+        Return MyBase.MemberwiseClone()
     End Function
 
 End Class
