@@ -115,11 +115,9 @@ Public Class WagesValueSet
 
     ' ICloneable 
     Function Clone() As Object Implements System.ICloneable.Clone
-        Dim copy As WagesValueSet
         ' Every field is a value type or a string, so a memberwise copy does not share mutable
         ' state.
-        copy = CType(MemberwiseClone(), WagesValueSet)
-        Return copy
+        Return MemberwiseClone()
     End Function
 
 End Class
