@@ -855,9 +855,8 @@ Namespace Coordinates
                 'Purpose: copies the cell
                 '
                 '***
-                Dim cell As Cell = CType(MyBase.MemberwiseClone, Cell)
                 ' This copy is shallow: the clone uses the same Font object as the original.
-                Return cell
+                Return MyBase.MemberwiseClone
             End Function
 
         End Class
