@@ -139,10 +139,9 @@ Namespace Coordinates
             'Purpose: copies the value set
             '
             '***
-            Dim valueSet As PlotLinesValueSet = CType(MyBase.MemberwiseClone, PlotLinesValueSet)
             ' This is a shallow copy, so the clone shares the Coordinates collection with this
             ' set.
-            Return valueSet
+            Return MyBase.MemberwiseClone
         End Function
 
     End Class
