@@ -289,8 +289,7 @@ Namespace Coordinates
             End Sub
             Public Function Clone() As Object Implements System.ICloneable.Clone
                 ' This is a shallow copy. Font and AnswerLine stay shared with the original.
-                Dim x As Cell = DirectCast(Me.MemberwiseClone(), Cell)
-                Return x
+                Return Me.MemberwiseClone()
             End Function
         End Class
 #End Region
@@ -445,8 +444,7 @@ Namespace Coordinates
 
 #Region "Public Method Implementation for ICloneable"
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim myClone As Coordinates.SingleRectangularCoordinate = DirectCast(Me.MemberwiseClone(), Coordinates.SingleRectangularCoordinate)
-            Return myClone
+            Return Me.MemberwiseClone()
         End Function
 #End Region
 
