@@ -67,8 +67,7 @@ Public Class Epigraph
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' MemberwiseClone copies a Boolean and an immutable String, so changing the copy never
         ' changes the original.
-        Dim myTR As Epigraph = DirectCast(MemberwiseClone(), Epigraph)
-        Return myTR
+        Return MemberwiseClone()
     End Function
 
 End Class
