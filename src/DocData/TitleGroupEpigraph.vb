@@ -254,8 +254,7 @@ Public Class TitleGroupEpigraph
         ' The copy is shallow, so the copy and the original share one Font object. Neither should
         ' dispose that font while the other still uses it. Colour, text and numbers are values or
         ' immutable strings, so they are not shared state.
-        Dim c As TitleGroupEpigraph = CType(Me.MemberwiseClone(), TitleGroupEpigraph)
-        Return c
+        Return Me.MemberwiseClone()
     End Function
 
 #End Region
@@ -463,8 +462,7 @@ Public Class TitleGroupInstructions
 #Region " ICloneable Clone "
     Public Function Clone() As Object Implements ICloneable.Clone
         ' The copy is shallow and shares the original's Font object.
-        Dim c As TitleGroupInstructions = CType(Me.MemberwiseClone(), TitleGroupInstructions)
-        Return c
+        Return Me.MemberwiseClone()
     End Function
 
 #End Region
