@@ -26,9 +26,7 @@ Public Class TitleGroupFields
     ''' copied along with it.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim n As TitleGroupFields
-        n = DirectCast(Me.MemberwiseClone(), TitleGroupFields)
-        Return n
+        Return Me.MemberwiseClone()
     End Function
 
     <Browsable(True)>
