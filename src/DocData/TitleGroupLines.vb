@@ -19,9 +19,7 @@ Public Class TitleGroupLines
     ''' Shallow copy. All fields are values, so the copy is independent.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim n As TitleGroupLines
-        n = DirectCast(Me.MemberwiseClone(), TitleGroupLines)
-        Return n
+        Return Me.MemberwiseClone()
     End Function
 
     ''' <summary>
