@@ -25,9 +25,7 @@ Public Class TitleGroupTitle
     ''' alignment are copied along with it.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim n As TitleGroupTitle
-        n = DirectCast(Me.MemberwiseClone(), TitleGroupTitle)
-        Return n
+        Return Me.MemberwiseClone()
     End Function
 
 
