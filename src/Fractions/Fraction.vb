@@ -889,8 +889,7 @@ Namespace Fractions
         ''' A memberwise copy is a full copy, because every field is a value type.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim newFraction As Fraction = CType(Me.MemberwiseClone, Fraction)
-            Return newFraction
+            Return Me.MemberwiseClone
         End Function
 
 #End Region 'ICloneable Members
