@@ -37,9 +37,7 @@ Public Class CustomObject
     ''' A shallow copy is enough because every field is an Integer or an immutable String.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim copy As CustomObject = Me.MemberwiseClone()
-
-        Return copy
+        Return Me.MemberwiseClone()
     End Function
 End Class
 End Namespace
