@@ -533,13 +533,9 @@ Public Class WordProblemTemplate
 
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedTemplate As WordProblemTemplate
-
         ' MemberwiseClone is shallow. The clone shares the tag collections with the original, so
         ' tags added to one show up in both.
-        clonedTemplate = MemberwiseClone()
-
-        Return clonedTemplate
+        Return MemberwiseClone()
     End Function
 
     Public Sub ReadXml(myIterator As System.Xml.XPath.XPathNodeIterator) Implements IWriteRead.ReadXml
