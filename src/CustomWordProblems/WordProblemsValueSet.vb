@@ -112,9 +112,7 @@ Public Class WordProblemsValueSet
     ''' nothing that can change.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim all As WordProblemsValueSet
-        all = MyBase.MemberwiseClone
-        Return all
+        Return MyBase.MemberwiseClone
     End Function
 
 End Class
