@@ -312,8 +312,7 @@ Namespace Fractions
             Public Function Clone() As Object Implements System.ICloneable.Clone
                 ' Every field is an Integer or a Color, so the memberwise copy holds its own
                 ' values.
-                Dim newColumn As Column = Me.MemberwiseClone
-                Return newColumn
+                Return Me.MemberwiseClone
             End Function
 
             Private disposedValue As Boolean = False        ' To detect redundant calls
@@ -558,8 +557,7 @@ Namespace Fractions
             Public Function Clone() As Object Implements System.ICloneable.Clone
                 ' Every field is an Integer, Color or Boolean, so the memberwise copy holds its
                 ' own values.
-                Dim newCell As Cell = Me.MemberwiseClone
-                Return newCell
+                Return Me.MemberwiseClone
             End Function
 
             Private disposedValue As Boolean = False        ' To detect redundant calls
