@@ -493,14 +493,14 @@ Namespace DocData
         Public Overrides Function Clone() As Object
             ' MemberwiseClone copies the value fields. The font and padding are then replaced so
             ' the copy does not share them with the original.
-            Dim newFraction As FractionLineElement = CType(Me.MemberwiseClone(), FractionLineElement)
+            Dim newFractionLine As FractionLineElement = CType(Me.MemberwiseClone(), FractionLineElement)
 
             'Copy the fraction line object
-            newFraction.LineLabelsFont = CType(Me.LineLabelsFont.Clone, Font)
-            newFraction.Padding = CType(Me.Padding.Clone, PaddingProperties)
+            newFractionLine.LineLabelsFont = CType(Me.LineLabelsFont.Clone, Font)
+            newFractionLine.Padding = CType(Me.Padding.Clone, PaddingProperties)
 
-            newFraction = CType(Clone(newFraction), FractionLineElement)
-            Return newFraction
+            newFractionLine = CType(Clone(newFractionLine), FractionLineElement)
+            Return newFractionLine
         End Function
 #End Region
 
