@@ -641,15 +641,15 @@ Namespace CircleDrills
 
         Public Overrides Function Clone() As Object
 
-            Dim newCustom As CircleDrillAddition = CType(MemberwiseClone(), CircleDrillAddition)          'shallow copy
+            Dim newCircleDrill As CircleDrillAddition = CType(MemberwiseClone(), CircleDrillAddition)          'shallow copy
 
             ' Replaces the collection that MemberwiseClone shares with the original, so changes to
             ' the clone's value sets do not affect this instance.
-            newCustom._valueSets = CType(ValueSets.Clone(), TCollection(Of CircleDrillValueSet))          'deep copy
+            newCircleDrill._valueSets = CType(ValueSets.Clone(), TCollection(Of CircleDrillValueSet))          'deep copy
 
-            newCustom = CType(Me.Clone(newCustom), CircleDrillAddition)                                     'deep copy
+            newCircleDrill = CType(Me.Clone(newCircleDrill), CircleDrillAddition)                                     'deep copy
 
-            Return newCustom
+            Return newCircleDrill
 
         End Function
 
