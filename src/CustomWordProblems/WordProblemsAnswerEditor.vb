@@ -22,7 +22,7 @@ Public Class WordProblemsAnswerEditor
 
     End Sub
 
-    Private Sub WordProblemsNumberEditor_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub WordProblemsAnswerEditor_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 
