@@ -26,7 +26,7 @@ Public Class WordProblemsAnswerEditor
 
     End Sub
 
-    Private Sub WordProblemsNumberEditor_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub WordProblemsAnswerEditor_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' Only an OK result, from the button or the Enter key, is checked. Any other result closes
         ' without the check.
