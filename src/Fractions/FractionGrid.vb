@@ -450,13 +450,13 @@ Namespace Fractions
             End Sub
 
             Public Function Clone() As Object Implements System.ICloneable.Clone
-                Dim newRectangle As Row = Me.MemberwiseClone
+                Dim newRow As Row = Me.MemberwiseClone
                 Dim newCells As New TCollection(Of Cell)
                 For Each cell In Me.Cells
                     newCells.Add(CType(cell.Clone, Cell))
                 Next
-                newRectangle.Cells = newCells
-                Return newRectangle
+                newRow.Cells = newCells
+                Return newRow
             End Function
 
             Private disposedValue As Boolean = False        ' To detect redundant calls
