@@ -399,13 +399,13 @@ Inherits DocData.ExerciseSet
         MyBase.ReadElement(iterator)
 
         'Acquire the ValueSets
-        Dim iterDataTool As Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.publisher.example", True)
-        iterDataTool.MoveNext()
-        iterDataTool = iterDataTool.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
-        If iterDataTool.Count > 0 Then
-            While iterDataTool.MoveNext()
+        Dim valueSetsIterator As Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.publisher.example", True)
+        valueSetsIterator.MoveNext()
+        valueSetsIterator = valueSetsIterator.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
+        If valueSetsIterator.Count > 0 Then
+            While valueSetsIterator.MoveNext()
                 Dim tempValueSet As New DivisionWholeNumbersValueSet
-                Dim iterValueSet As Xml.XPath.XPathNodeIterator = iterDataTool.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
+                Dim iterValueSet As Xml.XPath.XPathNodeIterator = valueSetsIterator.Current.SelectChildren(Xml.XPath.XPathNodeType.Element)
                 tempValueSet.ReadXml(iterValueSet)
                 ValueSets.Add(tempValueSet)
             End While
