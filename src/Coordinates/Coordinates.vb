@@ -138,10 +138,7 @@ Namespace Coordinates
         ''' changes made through either object show in both.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim newTCollection As RectangularCoordinatesValueSet =
-                CType(MemberwiseClone(), RectangularCoordinatesValueSet)
-
-            Return newTCollection
+            Return MemberwiseClone()
 
         End Function
 
@@ -1131,10 +1128,7 @@ Namespace Coordinates
             ''' original.
             ''' </summary>
             Public Function Clone() As Object Implements ICloneable.Clone
-                Dim newColumn As Cell =
-                    CType(MemberwiseClone(), Cell)
-
-                Return newColumn
+                Return MemberwiseClone()
             End Function
 
         End Class
