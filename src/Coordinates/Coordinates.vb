@@ -467,11 +467,11 @@ Namespace Coordinates
                 Dim newRow As Row =
                    CType(MemberwiseClone(), Row)
 
-                Dim newColumns As New TCollection(Of Cell)
+                Dim newCells As New TCollection(Of Cell)
                 For Each cell As Cell In Me.Cells
-                    newColumns.Add(CType(cell.Clone(), Cell))
+                    newCells.Add(CType(cell.Clone(), Cell))
                 Next
-                newRow.Cells = newColumns
+                newRow.Cells = newCells
 
                 Return newRow
             End Function
