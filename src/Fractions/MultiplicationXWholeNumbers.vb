@@ -208,7 +208,7 @@ Public Class MultiplicationXWholeNumbers : Inherits DocData.ExerciseSet
         DuplicateCount = 0
 
         Dim i1, i2 As Integer
-        Dim MySet As Boolean
+        Dim duplicateFound As Boolean
         For i1 = 0 To NumberOfExercises - 1
 
             i2 = 0
@@ -253,14 +253,14 @@ Public Class MultiplicationXWholeNumbers : Inherits DocData.ExerciseSet
                 ' Checks against every value set already added for earlier exercises.
                 For i3 As Integer = 0 To i1 - 1
                     If (fraX = ValueSets.Item(i3).Fraction1) And (fraY = ValueSets.Item(i3).Fraction2) Then
-                        MySet = True
+                        duplicateFound = True
                         Exit For
                     Else
-                        MySet = False
+                        duplicateFound = False
                     End If
                 Next
 
-                If Not MySet Then
+                If Not duplicateFound Then
                     '***CODE CHANGE***FY12 03Aug11
                     'Added rndBase check to properly create MultiplicationXWholeNumbersValueSet.
                     myValueSet = New MultiplicationXWholeNumbersValueSet
