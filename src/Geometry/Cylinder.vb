@@ -234,22 +234,22 @@ Namespace Geometry
             x1 = currentLeft
             x2 = currentLeft
             y1 = currentTop
-            y2 = currentTop + (CType(currentHeight, Single))
+            y2 = currentTop + currentHeight
             myGraphics.DrawLine(myPen, x1, y1, x2, y2)
 
             'Draw Right Side
-            x1 = currentLeft + (CType(currentWidth, Single))
-            x2 = currentLeft + (CType(currentWidth, Single))
+            x1 = currentLeft + currentWidth
+            x2 = currentLeft + currentWidth
             y1 = currentTop
-            y2 = currentTop + (CType(currentHeight, Single))
+            y2 = currentTop + currentHeight
             myGraphics.DrawLine(myPen, x1, y1, x2, y2)
 
             'Draw Bottom
             myPen.DashPattern = dashPattern2
             x1 = currentLeft
-            x2 = currentLeft + (CType(currentWidth, Single))
-            y1 = currentTop + (CType(currentHeight, Single))
-            y2 = currentTop + (CType(currentHeight, Single))
+            x2 = currentLeft + currentWidth
+            y1 = currentTop + currentHeight
+            y2 = currentTop + currentHeight
             myGraphics.DrawLine(myPen, x1, y1, x2, y2)
             myPen.DashPattern = dashPattern1
 
