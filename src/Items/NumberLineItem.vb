@@ -155,9 +155,9 @@ Namespace Items
         End Sub
 
         Public Overrides Sub AdjustLocationTop(ByVal topAdjustment As Integer)
-            Top += CInt(topAdjustment)
-            Y1 += CInt(topAdjustment)
-            Y2 += CInt(topAdjustment)
+            Top += topAdjustment
+            Y1 += topAdjustment
+            Y2 += topAdjustment
             For Each unit As XLine In UnitLines
                 unit.AdjustLocationTop(topAdjustment)
             Next
