@@ -162,13 +162,13 @@ Namespace Money
             Next
             CurrencyUnitsWidth = totalWidth
 
-            Dim lType As Integer
+            Dim labelsWidth As Integer
             For i As Integer = 0 To m_labels.Count - 1
-                lType += m_labels(i).Width
-                lType += 2
+                labelsWidth += m_labels(i).Width
+                labelsWidth += 2
             Next
-            InnerWidth = totalWidth + lType
-            OuterWidth = totalWidth + lType + ExerciseNumberingAreaWidth
+            InnerWidth = totalWidth + labelsWidth
+            OuterWidth = totalWidth + labelsWidth + ExerciseNumberingAreaWidth
         End Sub
 
         Private Sub CalculateInnerHeight()
