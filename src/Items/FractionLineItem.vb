@@ -127,12 +127,8 @@ Namespace Items
 			For Each myLine As XLine In FractionLines
 				myLine.AdjustLocationLeft(leftAdjustment)
 			Next
-			Dim ft, lt As XLabel
-			' ft and lt are the same label, so this is a plain shift.
 			For Each label As XLabel In UnitLabels
-				ft = label
-				lt = ft
-				ft.Left = lt.Left + leftAdjustment
+				label.Left = label.Left + leftAdjustment
 			Next
 		End Sub
 
@@ -146,11 +142,8 @@ Namespace Items
 			For Each myLine As XLine In FractionLines
 				myLine.AdjustLocationTop(topAdjustment)
 			Next
-			Dim ft, lt As XLabel
 			For Each label As XLabel In UnitLabels
-				ft = label
-				lt = ft
-				ft.Top = lt.Top + topAdjustment
+				label.Top = label.Top + topAdjustment
 			Next
 		End Sub
 
