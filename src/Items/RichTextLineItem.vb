@@ -138,14 +138,14 @@ Namespace Items
 				Dim x1, x2, y1, y2 As Single
 				' The underline sits at Top + Height - LineSpacing, or at the very bottom when
 				' NoLineSpacing is set. Top 100, Height 30, LineSpacing 8 at zoom 1 gives y = 122.
-				Dim port As Integer = Me.LineSpacing
-				If Me.NoLineSpacing Then port = 0
+				Dim spacing As Integer = Me.LineSpacing
+				If Me.NoLineSpacing Then spacing = 0
 				Try
 					Dim penWidth As Single = Me.UnderlineWidth * zoom
 					x1 = ((Me.Left) * zoom) - leftOffset
 					x2 = ((Me.Left + Me.Width) * zoom) - leftOffset
-					y1 = ((Me.Top + Me.Height - port) * zoom) - topOffset
-					y2 = ((Me.Top + Me.Height - port) * zoom) - topOffset
+					y1 = ((Me.Top + Me.Height - spacing) * zoom) - topOffset
+					y2 = ((Me.Top + Me.Height - spacing) * zoom) - topOffset
 					underlinePen = New Pen(Me.UnderlineColor, penWidth)
 					underlinePen.DashStyle = Me.UnderlineDashStyle
 					myGraphics.DrawLine(underlinePen, x1, y1, x2, y2)
