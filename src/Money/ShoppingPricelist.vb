@@ -114,7 +114,7 @@ Namespace Money
             ' Both columns restart at the same top, so their rows line up side by side.
             height = top + Me.m_padding
             For i As Integer = Me.m_columnSplit To Me.m_labels.Count - 1
-                Me.m_labels(CInt(i)).Top = height
+                Me.m_labels(i).Top = height
                 height += Me.m_labels(i).Height
             Next
         End Sub
