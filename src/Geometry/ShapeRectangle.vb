@@ -90,7 +90,7 @@ Public Class ShapeRectangle
 
     Public Overrides Function AcquirePerimeter() As XFractionLabel
 
-        Dim ip, jp As Integer
+        Dim ip, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -98,7 +98,7 @@ Public Class ShapeRectangle
             Case PerimeterAreaFractionalEnumeration.None
 
                 ' The perimeter is 2 × (width + height), read back from the label text with CDec,
-                ' which parses using the current culture. jp and ip stay 0 here, so the returned
+                ' which parses using the current culture. numerator and ip stay 0 here, so the returned
                 ' label carries only the whole or decimal value.
                 intergerPart = CDec(_fractionWidth.CardinalNumber.Text) + CDec(_fractionHeight.CardinalNumber.Text) + _
                                CDec(_fractionWidth.CardinalNumber.Text) + CDec(_fractionHeight.CardinalNumber.Text)
@@ -125,14 +125,14 @@ Public Class ShapeRectangle
                 ' For example, 2 1/2 by 1 3/4 gives 2 × 4 1/4 = 8 1/2.
                 fracComp3 = fracComp1 + fracComp2 + fracComp1 + fracComp2
                 fracComp3.Normalize(True)
-                jp = fracComp3.Numerator
+                numerator = fracComp3.Numerator
                 ip = fracComp3.Denominator
                 intergerPart = CDec(fracComp3.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(jp, ip, intergerPart)
+        xfl.SetValues(numerator, ip, intergerPart)
 
         Return xfl
 
@@ -140,7 +140,7 @@ Public Class ShapeRectangle
 
     Public Overrides Function AcquireArea() As XFractionLabel
 
-        Dim ip, jp As Integer
+        Dim ip, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -169,14 +169,14 @@ Public Class ShapeRectangle
                 ' For example, 2 1/2 × 1 3/4 = 35/8, which is shown as 4 3/8.
                 Dim fracComp3 As Fraction = fracComp1 * fracComp2
                 fracComp3.Normalize(True)
-                jp = fracComp3.Numerator
+                numerator = fracComp3.Numerator
                 ip = fracComp3.Denominator
                 intergerPart = CDec(fracComp3.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(jp, ip, intergerPart)
+        xfl.SetValues(numerator, ip, intergerPart)
 
         Return xfl
 

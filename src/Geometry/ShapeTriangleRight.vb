@@ -120,7 +120,7 @@ Public Class ShapeTriangleRight
 
     Public Overrides Function AcquirePerimeter() As XFractionLabel
 
-        Dim ip, jp As Integer
+        Dim ip, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -142,14 +142,14 @@ Public Class ShapeTriangleRight
                 Dim fracComp3 As New Fraction(_fractionHypotenuse)
                 Dim fracComp4 As Fraction = fracComp1 + fracComp2 + fracComp3
                 fracComp4.Normalize(True)
-                jp = fracComp4.Numerator
+                numerator = fracComp4.Numerator
                 ip = fracComp4.Denominator
                 intergerPart = CDec(fracComp4.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(jp, ip, intergerPart)
+        xfl.SetValues(numerator, ip, intergerPart)
 
         Return xfl
 
@@ -157,7 +157,7 @@ Public Class ShapeTriangleRight
 
     Public Overrides Function AcquireArea() As XFractionLabel
 
-        Dim ip, jp As Integer
+        Dim ip, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -180,14 +180,14 @@ Public Class ShapeTriangleRight
                 Dim fracComp3 As New Fraction(1, 2, 0)
                 Dim fracComp4 As Fraction = fracComp1 * fracComp2 * fracComp3
                 fracComp4.Normalize(True)
-                jp = fracComp4.Numerator
+                numerator = fracComp4.Numerator
                 ip = fracComp4.Denominator
                 intergerPart = CDec(fracComp4.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(jp, ip, intergerPart)
+        xfl.SetValues(numerator, ip, intergerPart)
 
         Return xfl
 
