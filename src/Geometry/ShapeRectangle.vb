@@ -90,7 +90,7 @@ Public Class ShapeRectangle
 
     Public Overrides Function AcquirePerimeter() As XFractionLabel
 
-        Dim ip, numerator As Integer
+        Dim denominator, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -98,7 +98,7 @@ Public Class ShapeRectangle
             Case PerimeterAreaFractionalEnumeration.None
 
                 ' The perimeter is 2 × (width + height), read back from the label text with CDec,
-                ' which parses using the current culture. numerator and ip stay 0 here, so the returned
+                ' which parses using the current culture. numerator and denominator stay 0 here, so the returned
                 ' label carries only the whole or decimal value.
                 intergerPart = CDec(_fractionWidth.CardinalNumber.Text) + CDec(_fractionHeight.CardinalNumber.Text) + _
                                CDec(_fractionWidth.CardinalNumber.Text) + CDec(_fractionHeight.CardinalNumber.Text)
@@ -126,13 +126,13 @@ Public Class ShapeRectangle
                 fracComp3 = fracComp1 + fracComp2 + fracComp1 + fracComp2
                 fracComp3.Normalize(True)
                 numerator = fracComp3.Numerator
-                ip = fracComp3.Denominator
+                denominator = fracComp3.Denominator
                 intergerPart = CDec(fracComp3.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(numerator, ip, intergerPart)
+        xfl.SetValues(numerator, denominator, intergerPart)
 
         Return xfl
 
@@ -140,7 +140,7 @@ Public Class ShapeRectangle
 
     Public Overrides Function AcquireArea() As XFractionLabel
 
-        Dim ip, numerator As Integer
+        Dim denominator, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -170,13 +170,13 @@ Public Class ShapeRectangle
                 Dim fracComp3 As Fraction = fracComp1 * fracComp2
                 fracComp3.Normalize(True)
                 numerator = fracComp3.Numerator
-                ip = fracComp3.Denominator
+                denominator = fracComp3.Denominator
                 intergerPart = CDec(fracComp3.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(numerator, ip, intergerPart)
+        xfl.SetValues(numerator, denominator, intergerPart)
 
         Return xfl
 

@@ -120,7 +120,7 @@ Public Class ShapeTriangleRight
 
     Public Overrides Function AcquirePerimeter() As XFractionLabel
 
-        Dim ip, numerator As Integer
+        Dim denominator, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -143,13 +143,13 @@ Public Class ShapeTriangleRight
                 Dim fracComp4 As Fraction = fracComp1 + fracComp2 + fracComp3
                 fracComp4.Normalize(True)
                 numerator = fracComp4.Numerator
-                ip = fracComp4.Denominator
+                denominator = fracComp4.Denominator
                 intergerPart = CDec(fracComp4.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(numerator, ip, intergerPart)
+        xfl.SetValues(numerator, denominator, intergerPart)
 
         Return xfl
 
@@ -157,7 +157,7 @@ Public Class ShapeTriangleRight
 
     Public Overrides Function AcquireArea() As XFractionLabel
 
-        Dim ip, numerator As Integer
+        Dim denominator, numerator As Integer
         Dim intergerPart As Decimal
 
         Select Case FractionalValues
@@ -181,13 +181,13 @@ Public Class ShapeTriangleRight
                 Dim fracComp4 As Fraction = fracComp1 * fracComp2 * fracComp3
                 fracComp4.Normalize(True)
                 numerator = fracComp4.Numerator
-                ip = fracComp4.Denominator
+                denominator = fracComp4.Denominator
                 intergerPart = CDec(fracComp4.CardinalNumber)
 
         End Select
 
         Dim xfl As New XFractionLabel
-        xfl.SetValues(numerator, ip, intergerPart)
+        xfl.SetValues(numerator, denominator, intergerPart)
 
         Return xfl
 
