@@ -110,18 +110,18 @@ Public Class ShapeRectangle
 
             Case PerimeterAreaFractionalEnumeration.Common
 
-                Dim ipf, sideCardinal, sideNumerator As Integer
+                Dim sideDenominator, sideCardinal, sideNumerator As Integer
                 Dim fracComp1, fracComp2, fracComp3 As Fraction
                 ' The Fraction arguments go in as numerator, denominator and whole part, whatever
                 ' the local names suggest.
                 sideCardinal = CInt(_fractionWidth.CardinalNumber.Text)
                 sideNumerator = CInt(_fractionWidth.Numerator.Text)
-                ipf = CInt(_fractionWidth.Denominator.Text)
-                fracComp1 = New Fraction(sideNumerator, ipf, sideCardinal)
+                sideDenominator = CInt(_fractionWidth.Denominator.Text)
+                fracComp1 = New Fraction(sideNumerator, sideDenominator, sideCardinal)
                 sideCardinal = CInt(_fractionHeight.CardinalNumber.Text)
                 sideNumerator = CInt(_fractionHeight.Numerator.Text)
-                ipf = CInt(_fractionHeight.Denominator.Text)
-                fracComp2 = New Fraction(sideNumerator, ipf, sideCardinal)
+                sideDenominator = CInt(_fractionHeight.Denominator.Text)
+                fracComp2 = New Fraction(sideNumerator, sideDenominator, sideCardinal)
                 ' For example, 2 1/2 by 1 3/4 gives 2 × 4 1/4 = 8 1/2.
                 fracComp3 = fracComp1 + fracComp2 + fracComp1 + fracComp2
                 fracComp3.Normalize(True)
@@ -156,16 +156,16 @@ Public Class ShapeRectangle
 
             Case PerimeterAreaFractionalEnumeration.Common
 
-                Dim ipf, sideCardinal, sideNumerator As Integer
+                Dim sideDenominator, sideCardinal, sideNumerator As Integer
                 Dim fracComp1, fracComp2 As Fraction
                 sideCardinal = CInt(_fractionWidth.CardinalNumber.Text)
                 sideNumerator = CInt(_fractionWidth.Numerator.Text)
-                ipf = CInt(_fractionWidth.Denominator.Text)
-                fracComp1 = New Fraction(sideNumerator, ipf, sideCardinal)
+                sideDenominator = CInt(_fractionWidth.Denominator.Text)
+                fracComp1 = New Fraction(sideNumerator, sideDenominator, sideCardinal)
                 sideCardinal = CInt(_fractionHeight.CardinalNumber.Text)
                 sideNumerator = CInt(_fractionHeight.Numerator.Text)
-                ipf = CInt(_fractionHeight.Denominator.Text)
-                fracComp2 = New Fraction(sideNumerator, ipf, sideCardinal)
+                sideDenominator = CInt(_fractionHeight.Denominator.Text)
+                fracComp2 = New Fraction(sideNumerator, sideDenominator, sideCardinal)
                 ' For example, 2 1/2 × 1 3/4 = 35/8, which is shown as 4 3/8.
                 Dim fracComp3 As Fraction = fracComp1 * fracComp2
                 fracComp3.Normalize(True)
