@@ -112,8 +112,7 @@ Public Class ShapeRectangle
 
                 Dim sideDenominator, sideCardinal, sideNumerator As Integer
                 Dim fracComp1, fracComp2, fracComp3 As Fraction
-                ' The Fraction arguments go in as numerator, denominator and whole part, whatever
-                ' the local names suggest.
+                ' The Fraction arguments go in as numerator, denominator and whole part.
                 sideCardinal = CInt(_fractionWidth.CardinalNumber.Text)
                 sideNumerator = CInt(_fractionWidth.Numerator.Text)
                 sideDenominator = CInt(_fractionWidth.Denominator.Text)
