@@ -314,10 +314,10 @@ Namespace Geometry
         Public Overrides Function Clone() As Object
             ' MemberwiseClone would leave both copies sharing the two label objects. Cloning them
             ' lets the copy be moved and recoloured on its own.
-            Dim clonedRectangularPrism As Cylinder = CType(Me.MemberwiseClone, Cylinder)
-            clonedRectangularPrism.m_fractionDiameter = CType(Me.m_fractionDiameter.Clone, XFractionLabel)
-            clonedRectangularPrism.m_fractionHeight = CType(Me.m_fractionHeight.Clone, XFractionLabel)
-            Return clonedRectangularPrism
+            Dim clonedCylinder As Cylinder = CType(Me.MemberwiseClone, Cylinder)
+            clonedCylinder.m_fractionDiameter = CType(Me.m_fractionDiameter.Clone, XFractionLabel)
+            clonedCylinder.m_fractionHeight = CType(Me.m_fractionHeight.Clone, XFractionLabel)
+            Return clonedCylinder
         End Function
     End Class
 End Namespace
