@@ -8,58 +8,58 @@ Module MakeLineGraphUtilities
     ''' </summary>
     Public Function GetDefaultItems() As TCollection(Of DataLabel)
         '[November 29, 2022]
-        Dim params As New TCollection(Of DataLabel)
+        Dim defaultItems As New TCollection(Of DataLabel)
 
         ' The order of the Add calls is the order of the labels.
         Dim item As New DataLabel()
         item.Name = "January"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "February"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "March"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "April"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "May"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "June"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "July"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "August"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "September"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "October"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "November"
-        params.Add(item)
+        defaultItems.Add(item)
 
         item = New DataLabel()
         item.Name = "December"
-        params.Add(item)
+        defaultItems.Add(item)
 
-        Return params
+        Return defaultItems
     End Function
 End Module
 
