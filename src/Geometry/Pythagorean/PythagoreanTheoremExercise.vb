@@ -126,8 +126,7 @@ Namespace Geometry.Pythagorean
         ''' For later copy and paste operations
         ''' </summary>
         Public Overrides Function AcquireFormattedSolution() As String
-            Dim myFormattedSolution = "S=" & m_fractionAnswer.ToString
-            Return myFormattedSolution
+            Return "S=" & m_fractionAnswer.ToString
         End Function
 #End Region
 
