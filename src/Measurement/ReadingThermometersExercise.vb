@@ -398,8 +398,7 @@ Public Class ReadingThermometersExercise
         m_answerLine.Width = answerLineOptions.MyAnswerLineWidth
     End Sub
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim answer As String = String.Empty
-        Return answer
+        Return String.Empty
     End Function
     Public Overrides Sub ApplyKeyColorChange(ByVal keyColor As System.Drawing.Color)
         If m_valueSet.Activity = 0 Then
