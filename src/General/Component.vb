@@ -78,8 +78,7 @@ Public Class Component
     'Note: this is ShallowCopy
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Font is a reference type, so the copy and the original share the same Font object.
-        Dim Component As Component = CType(MemberwiseClone(), Component)
-        Return Component
+        Return MemberwiseClone()
     End Function
 #End Region
 
