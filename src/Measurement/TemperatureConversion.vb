@@ -183,7 +183,7 @@ Public Class TemperatureConversion
 
         Dim propEnum As PropertyEnumerator = Nothing
         Dim prop As PropertyEnumerator = Nothing
-        Dim separator As PropertyEnumerator = Nothing
+        Dim rangeProperty As PropertyEnumerator = Nothing
 
         propEnum = GetInitialProperties(propGrid)
 
@@ -202,13 +202,13 @@ Public Class TemperatureConversion
         Dim msg As String = (-148).ToString("N0", CultureInfo.CurrentCulture) _
             & " to " _
             & (220).ToString("N0", CultureInfo.CurrentCulture)
-        separator = propGrid.AppendProperty(prop, 1, "Range High", Me, "FahrenheitRangeHigh", "")
-        separator.Property.Comment = "Sets the high end of the value range. Valid range: " & msg
-        separator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        rangeProperty = propGrid.AppendProperty(prop, 1, "Range High", Me, "FahrenheitRangeHigh", "")
+        rangeProperty.Property.Comment = "Sets the high end of the value range. Valid range: " & msg
+        rangeProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        separator = propGrid.AppendProperty(prop, 1, "Range Low", Me, "FahrenheitRangeLow", "")
-        separator.Property.Comment = "Sets the low end of the value range. Valid range: " & msg
-        separator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        rangeProperty = propGrid.AppendProperty(prop, 1, "Range Low", Me, "FahrenheitRangeLow", "")
+        rangeProperty.Property.Comment = "Sets the low end of the value range. Valid range: " & msg
+        rangeProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
         prop = propGrid.AppendSubCategory(propEnum, 1, "Celsius Range")
         ' This text repeats the validator bounds on the Celsius properties, so change both
@@ -216,13 +216,13 @@ Public Class TemperatureConversion
         msg = (-100).ToString("N0", CultureInfo.CurrentCulture) _
             & " to " _
             & (100).ToString("N0", CultureInfo.CurrentCulture)
-        separator = propGrid.AppendProperty(prop, 1, "Range High", Me, "CelsiusRangeHigh", "")
-        separator.Property.Comment = "Sets the high end of the value range. Valid range: " & msg
-        separator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        rangeProperty = propGrid.AppendProperty(prop, 1, "Range High", Me, "CelsiusRangeHigh", "")
+        rangeProperty.Property.Comment = "Sets the high end of the value range. Valid range: " & msg
+        rangeProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
-        separator = propGrid.AppendProperty(prop, 1, "Range Low", Me, "CelsiusRangeLow", "")
-        separator.Property.Comment = "Sets the low end of the value range. Valid range: " & msg
-        separator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+        rangeProperty = propGrid.AppendProperty(prop, 1, "Range Low", Me, "CelsiusRangeLow", "")
+        rangeProperty.Property.Comment = "Sets the low end of the value range. Valid range: " & msg
+        rangeProperty.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
 
         prop = propGrid.AppendProperty(propEnum, 4, "Round Answers To", Me, "RoundAnswersTo", "")
