@@ -46,8 +46,8 @@ Namespace MetricConversion
         End Function
 
         Public Sub CalculateSolution()
-            Dim fromUnit As String = If(ConversionDirection = 0, UnitMetric, UnitUS)
-            Dim toUnit As String = If(ConversionDirection = 0, UnitUS, UnitMetric)
+            Dim fromUnit As String = If(ConversionDirection = ConversionDirectionEnumeration.MetricToUs, UnitMetric, UnitUS)
+            Dim toUnit As String = If(ConversionDirection = ConversionDirectionEnumeration.MetricToUs, UnitUS, UnitMetric)
             Dim result As Decimal = Math.Round(ValueConvert * GetUnitSize(fromUnit) / GetUnitSize(toUnit), 2, MidpointRounding.AwayFromZero)
             FormattedQuestion = MyMath.Utilities.NumberToCurrentCultureFormat(MyMath.Utilities.RemoveTrailingZerosInDecimal(ValueConvert)) & " " & fromUnit
             FormattedSolution = MyMath.Utilities.NumberToCurrentCultureFormat(MyMath.Utilities.RemoveTrailingZerosInDecimal(result))
