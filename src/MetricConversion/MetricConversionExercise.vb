@@ -99,7 +99,7 @@ Public Class MetricConversionExercise
                     xLabel.CalculateDimensions()
                 Case "symbol"
                     ' Direction 0 puts UnitUS beside the answer; any other value puts UnitMetric.
-                    If ValueSet.ConversionDirection = 0 Then
+                    If ValueSet.ConversionDirection = ConversionDirectionEnumeration.MetricToUs Then
                         xLabel.Text = ValueSet.UnitUS
                     Else
                         xLabel.Text = ValueSet.UnitMetric
