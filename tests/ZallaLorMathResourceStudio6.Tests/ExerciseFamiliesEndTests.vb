@@ -3,7 +3,7 @@ Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
 ''' <summary>
-''' The exercise families taken from the end of issue 13's list, as a user takes them: chosen from
+''' More exercise families, as a user takes them: chosen from
 ''' the Activities menu, written as a saved document holds them and read back.
 ''' </summary>
 Public Class ExerciseFamiliesEndTests

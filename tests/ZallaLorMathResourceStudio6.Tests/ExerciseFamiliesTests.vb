@@ -3,7 +3,7 @@ Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
 ''' <summary>
-''' Exercise families that had no exercise set (issue 13), as a user takes them: chosen from the
+''' Exercise families that had no exercise set, as a user takes them: chosen from the
 ''' Activities menu, written as a saved document holds them and read back.
 ''' </summary>
 Public Class ExerciseFamiliesTests

@@ -3,7 +3,7 @@ Imports ZallaLor.MathResourceStudio6
 Imports ZallaLor.MathResourceStudio6.DocData
 
 ''' <summary>
-''' The activities about fractions, decimals, percent and ratio (issue 10).
+''' The activities about fractions, decimals, percent and ratio.
 ''' </summary>
 Public Class FractionsActivityTests
 

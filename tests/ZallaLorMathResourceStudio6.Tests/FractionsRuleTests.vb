@@ -4,7 +4,7 @@ Imports ZallaLor.MathResourceStudio6.Enumerations
 Imports ZallaLor.MathResourceStudio6.Fractions
 
 ''' <summary>
-''' The rules the fraction, percent and ratio activities keep when they make exercises (issue 10).
+''' The rules the fraction, percent and ratio activities keep when they make exercises.
 ''' </summary>
 Public Class FractionsRuleTests
 

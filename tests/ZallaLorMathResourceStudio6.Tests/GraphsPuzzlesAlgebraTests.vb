@@ -5,7 +5,7 @@ Imports ZallaLor.MathResourceStudio6.DocData
 Imports ZallaLor.MathResourceStudio6.Enumerations
 
 ''' <summary>
-''' The activities of graphs, coordinates, algebra, puzzles and custom word problems (issue 12).
+''' The activities of graphs, coordinates, algebra, puzzles and custom word problems.
 ''' </summary>
 Public Class GraphsPuzzlesAlgebraTests
 

@@ -6,7 +6,7 @@ Imports ZallaLor.MathResourceStudio6.NumberLines
 Imports ZallaLor.MathResourceStudio6.Numeration
 
 ''' <summary>
-''' The activities about numbers, place value, number theory and number lines (issue 9).
+''' The activities about numbers, place value, number theory and number lines.
 ''' </summary>
 Public Class NumbersActivitiesTests
 
