@@ -313,7 +313,7 @@ Public Class ExerciseFamiliesEndTests
     ''' </summary>
     <Fact>
     Public Sub CountingMoneyCountsTheActiveUnitsOfTheCurrencyCollection()
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act13b-currency.xml")
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "currency-collection.xml")
         Dim units As New MyCollections.TCollection(Of Money.CurrencyUnit)
         For Each value As Decimal In {0.05D, 0.25D, 1D}
             Dim unit As New Money.CurrencyUnit With {.Value = value, .IsActive = value <> 1D}

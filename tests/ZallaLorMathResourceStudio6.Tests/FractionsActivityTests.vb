@@ -28,7 +28,7 @@ Public Class FractionsActivityTests
     <InlineData("Ratio Conversions", "RatioPercent.RatioConversions")>
     Public Sub ActivityFromTheListIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "act10-" & elementName & ".mrd")
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "fractions-" & elementName & ".mrd")
         Try
             Dim added As Element = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)

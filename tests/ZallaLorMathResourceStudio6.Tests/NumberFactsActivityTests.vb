@@ -34,7 +34,7 @@ Public Class NumberFactsActivityTests
     <InlineData("Magic Squares", "MagicSquares")>
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act8-" & elementName & ".mrd")
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "number-facts-" & elementName & ".mrd")
         Try
             Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)

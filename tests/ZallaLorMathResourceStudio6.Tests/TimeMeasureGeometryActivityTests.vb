@@ -58,7 +58,7 @@ Public Class TimeMeasureGeometryActivityTests
     Public Sub ActivityFromTheMenuIsSavedAndOpenedWithTheSameExercises(listName As String, elementName As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim closer As Timer = CloseMessageBoxes(New List(Of String))
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "act11-" & elementName & ".mrd")
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "time-measure-geometry-" & elementName & ".mrd")
         Try
             Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
             Dim view As UDocumentView = SelectedView(workspace)
