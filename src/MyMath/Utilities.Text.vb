@@ -19,7 +19,7 @@ Partial Module Utilities
         Dim currentLineWidth As Decimal
         Dim i As Integer
         Dim j As Integer
-        Dim weirdK As Integer
+        Dim lineLength As Integer
         ' Never reassigned, so every Substring below starts at the beginning of the current
         ' buffer.
         Dim lineStart As Integer = 0
@@ -32,10 +32,10 @@ Partial Module Utilities
             ' A carriage return closes the current line. In a CR LF pair the line feed then only
             ' clears the already empty buffer, so the pair yields one line.
             If currentCharacter = ControlChars.Cr Then
-                weirdK = currentCharacterWidth - 1
+                lineLength = currentCharacterWidth - 1
                 Try
-                    If weirdK - lineStart > 1 Then
-                        line = sbCurrentLine.ToString.Substring(lineStart, weirdK)
+                    If lineLength - lineStart > 1 Then
+                        line = sbCurrentLine.ToString.Substring(lineStart, lineLength)
                     Else
                         line = String.Empty
                     End If
