@@ -69,8 +69,7 @@ Public Class Digit
     ''' A shallow copy is enough here, because every field is a String or a Boolean.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim o As Digit = CType(Me.MemberwiseClone, Digit)
-        Return o
+        Return Me.MemberwiseClone
     End Function
 
 #End Region
