@@ -463,8 +463,7 @@ Partial Module Utilities
             If gModified > 255 Then gModified = 255
             If bModified < 0 Then bModified = 0
             If bModified > 255 Then bModified = 255
-            Dim modifiedColor As Color = Color.FromArgb(aModified, rModified, gModified, bModified)
-            Return modifiedColor
+            Return Color.FromArgb(aModified, rModified, gModified, bModified)
         Catch ex As ArgumentException
             Return color
         Finally
