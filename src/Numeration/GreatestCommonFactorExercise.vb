@@ -320,8 +320,7 @@ Public Class GreatestCommonFactorExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim s As String = m_valueSet.Solution
-        Return s
+        Return m_valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineOptions(ByVal answerLineOptions As AnswerLineProperties)
