@@ -389,8 +389,7 @@ Public Class NumberingProperties
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim cloned As NumberingProperties = DirectCast(MyBase.MemberwiseClone, NumberingProperties)
-        Return cloned
+        Return MyBase.MemberwiseClone
     End Function
 End Class
 
@@ -550,8 +549,7 @@ Public Class AnswerLineProperties
     ''' Shallow copy. All fields are value types, so the copy is fully independent.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim cloned As AnswerLineProperties = DirectCast(MyBase.MemberwiseClone, AnswerLineProperties)
-        Return cloned
+        Return MyBase.MemberwiseClone
     End Function
 End Class
 End Namespace
