@@ -372,8 +372,7 @@ Public Class MultiplicationBoxTable
         Public Function Clone() As Object Implements ICloneable.Clone
             ' All Cell fields are values, strings or a Font reference, so MemberwiseClone copies
             ' them. The clone shares the same Font object.
-            Dim CloneMe As Cell = CType(Me.MemberwiseClone(), Cell)
-            Return CloneMe
+            Return Me.MemberwiseClone()
         End Function
     End Class
 
