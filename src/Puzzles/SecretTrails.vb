@@ -857,8 +857,7 @@ Namespace Puzzles
 		''' original, so changes made through either one are seen by both.
 		''' </summary>
 		Public Function Clone() As Object Implements ICloneable.Clone
-			Dim set2 As SecretTrailsValueSet = DirectCast(Me.MemberwiseClone, SecretTrailsValueSet)
-			Return set2
+			Return Me.MemberwiseClone
 		End Function
 
 	End Class
