@@ -311,8 +311,7 @@ Namespace WordProblems
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' All fields are integers, strings or an enum, so the shallow copy shares nothing that
             ' can change.
-            Dim copy As ProblemsDivisionValueSet = DirectCast(Me.MemberwiseClone, ProblemsDivisionValueSet)
-            Return copy
+            Return Me.MemberwiseClone
         End Function
 
 
