@@ -184,7 +184,7 @@ Public Class Sudoku
                 cells = cellFiller.GeneratePuzzle()
 
                 'Call New MaskPuzzle() and pass cells to their new instance
-                groupRemover.l(cells)
+                groupRemover.Mask(cells)
                 If groupRemover.LevelChanged Then
                     groupRemover = New MaskPuzzle(DifficultyLevel)
                 End If

@@ -82,7 +82,7 @@ Namespace SudokuGenerator
         ''' <summary>
         ''' Masks cells (the grid GeneratePuzzle made).
         ''' </summary>
-        Friend Sub l(ByVal cells As CellStateClass(,))
+        Friend Sub Mask(ByVal cells As CellStateClass(,))
             Dim grid(9, 9) As Integer
             For r As Integer = 1 To 9
                 For c As Integer = 1 To 9
