@@ -345,7 +345,6 @@ Namespace NumberLines
         Private Function GetDisplayedValuesArray(ByVal displayedValues As DisplayedValuesEnumeration, ByVal numberOfDisplayedPoints As Integer, _
         ByVal displayedPointIncrement As Decimal) As ArrayList
             Dim points As ArrayList = New ArrayList
-            Dim rv As Random = New Random()
             Dim randomIndexes As ArrayList = GetRandomIndexArray(numberOfDisplayedPoints, numberOfDisplayedPoints)
             Select Case displayedValues
                 Case DisplayedValuesEnumeration.FirstLast
