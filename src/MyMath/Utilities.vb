@@ -434,11 +434,11 @@ Partial Module Utilities
 
     ''' <summary>
     ''' The shell opens the string with its default handler, and launch failures are shown as info
-    ''' messages. A Nothing uriString throws NullReferenceException, which is not caught.
+    ''' messages. A Nothing uri throws NullReferenceException, which is not caught.
     ''' </summary>
-    Public Sub OpenInBrowser(ByVal uriString As Uri)
+    Public Sub OpenInBrowser(ByVal uri As Uri)
         Try
-            Process.Start(uriString.OriginalString)
+            Process.Start(uri.OriginalString)
         Catch ex As System.ComponentModel.Win32Exception
             ShowInfoMessage("Internet browser could not be opened. Reason: " & ex.Message)
         Catch ex As ObjectDisposedException
