@@ -513,13 +513,13 @@ Public Class MultiplicationBoxTable
     Public Sub Refresh(ByVal font As Font, ByVal color As Color, ByVal keyColor As Color)
         MyColor = color
 
-        Dim shortestString As String = String.Empty
+        Dim widestText As String = String.Empty
         ' The cell is sized to a run of nines as long as the longest answer. For example,
         ' m_maxTextLength 4 gives "9999", and its width plus 8 of padding becomes m_cellWidth.
         For i As Integer = 0 To m_maxTextLength - 1
-            shortestString &= "9"
+            widestText &= "9"
         Next
-        m_cellWidth = CInt(StringUtilities.GetBufferedStringWidth(shortestString, font)) + 8
+        m_cellWidth = CInt(StringUtilities.GetBufferedStringWidth(widestText, font)) + 8
         ' font must not be Nothing. Refresh has to run before SetLocationLeft and SetLocationTop,
         ' because both of them place items by m_cellWidth and m_cellHeight.
         m_cellHeight = CInt(font.Height * 1.6)
