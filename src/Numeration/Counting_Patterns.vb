@@ -356,32 +356,32 @@ Namespace Numeration
 
         Private Sub SetPatternInstructions()
 
-            Dim typeset As CountingPatternsValueSet
+            Dim valueSet As CountingPatternsValueSet
 
-            For Each typeset In ValueSets
-                typeset.SetPatternInstructions()
+            For Each valueSet In ValueSets
+                valueSet.SetPatternInstructions()
             Next
 
         End Sub
 
         Private Sub SetHints()
 
-            Dim typeset As CountingPatternsValueSet
+            Dim valueSet As CountingPatternsValueSet
 
-            For Each typeset In ValueSets
-                typeset.NumberOfCounts = NumberOfCounts
-                typeset.SetHints(Hints)
+            For Each valueSet In ValueSets
+                valueSet.NumberOfCounts = NumberOfCounts
+                valueSet.SetHints(Hints)
             Next
 
         End Sub
 
         Private Sub SetSolutions()
 
-            Dim typeset As CountingPatternsValueSet
+            Dim valueSet As CountingPatternsValueSet
 
-            For Each typeset In ValueSets
-                typeset.Direction = Direction
-                typeset.CalculateSolution()
+            For Each valueSet In ValueSets
+                valueSet.Direction = Direction
+                valueSet.CalculateSolution()
             Next
 
         End Sub
@@ -467,10 +467,10 @@ Namespace Numeration
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             writer = MyBase.WriteElement(writer)
             writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
-            For Each _Typeset As CountingPatternsValueSet In ValueSets
+            For Each valueSet As CountingPatternsValueSet In ValueSets
                 ' Each value set stores only countBy, startAt, numberOfCounts, instructions and
                 ' hint flags. Values and Direction are rebuilt after loading.
-                writer = _Typeset.WriteXml(writer)
+                writer = valueSet.WriteXml(writer)
             Next
             writer.WriteEndElement() 'ValueSets
             writer.WriteEndElement() 'element
@@ -505,9 +505,9 @@ Namespace Numeration
                 ' element's own children are passed to ReadXml.
                 While _iterator.MoveNext
                     _operator = _iterator.Current.SelectChildren(XPathNodeType.Element)
-                    Dim _Typeset As New CountingPatternsValueSet
-                    _Typeset.ReadXml(_operator)
-                    ValueSets.Add(_Typeset)
+                    Dim valueSet As New CountingPatternsValueSet
+                    valueSet.ReadXml(_operator)
+                    ValueSets.Add(valueSet)
                 End While
             End If
 
