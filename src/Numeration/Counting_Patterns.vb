@@ -493,7 +493,7 @@ Namespace Numeration
 
             If iterator Is Nothing Then Return
             Dim _iterator As XPathNodeIterator
-            Dim _operator As XPathNodeIterator
+            Dim _valueSetNodes As XPathNodeIterator
             XmlUtilities.ReadProperties(iterator, Me, "General")
             MyBase.ReadElement(iterator)
             ' Only the first ValueSets element below this node is used.
@@ -504,9 +504,9 @@ Namespace Numeration
                 ' Loaded sets are appended to whatever ValueSets already holds. Each child
                 ' element's own children are passed to ReadXml.
                 While _iterator.MoveNext
-                    _operator = _iterator.Current.SelectChildren(XPathNodeType.Element)
+                    _valueSetNodes = _iterator.Current.SelectChildren(XPathNodeType.Element)
                     Dim valueSet As New CountingPatternsValueSet
-                    valueSet.ReadXml(_operator)
+                    valueSet.ReadXml(_valueSetNodes)
                     ValueSets.Add(valueSet)
                 End While
             End If
