@@ -660,17 +660,17 @@ Public Class NumberLinesIntegers
         'Next read the value sets
         Dim iterNode As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         Dim subNode As XPathNodeIterator
-        Dim tileValueSet As NumberLinesIntegersValueSet
+        Dim newValueSet As NumberLinesIntegersValueSet
         ' Moves onto the first ValueSets node found. Any later ones are ignored.
         iterNode.MoveNext()
         iterNode = iterNode.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
         ' An empty ValueSets element adds nothing.
         If iterNode.Count > 0 Then
             Do While iterNode.MoveNext
-                tileValueSet = New NumberLinesIntegersValueSet
+                newValueSet = New NumberLinesIntegersValueSet
                 subNode = iterNode.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
-                tileValueSet.ReadXml(subNode)
-                _valueSets.Add(tileValueSet)
+                newValueSet.ReadXml(subNode)
+                _valueSets.Add(newValueSet)
             Loop
         End If
     End Sub
