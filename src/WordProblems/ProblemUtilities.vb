@@ -468,7 +468,7 @@ Friend Module ProblemUtilities
 
     Public Function InsertObjects(text As String, singularObject As String, pluralObject As String, numberFormat As NumberFormatType) As String
 
-        Dim miscIndex As Integer
+        Dim tagIndex As Integer
         Dim indexOld As Integer
         Dim indexStart As Integer
         Dim objPos As Integer
@@ -507,7 +507,7 @@ Friend Module ProblemUtilities
         ' With no tags, objCount is 0, the loop is skipped, and only the agreement fixes below
         ' apply.
         For index As Integer = 0 To objCount - 1
-            miscIndex = text.IndexOf("<obj>", objPos)
+            tagIndex = text.IndexOf("<obj>", objPos)
             ' Only for the first tag, the number may also open the text with no leading space. It
             ' counts only when found at index 0.
             If objPos = 0 Then
@@ -527,17 +527,17 @@ Friend Module ProblemUtilities
             ' objPos, before the tag, and the tag begins fewer than 15 characters after it. For
             ' "Sam has 1 red <obj>." the phrase " 1 " starts at 7 and the tag at 14. Since 14 < 7
             ' + 15 = 22, the tag becomes <sng>.
-            If indexStart >= objPos AndAlso indexStart < miscIndex AndAlso miscIndex < indexStart + 15 Then
-                singularPhrase = text.Substring(objPos, miscIndex + 5 - objPos)
+            If indexStart >= objPos AndAlso indexStart < tagIndex AndAlso tagIndex < indexStart + 15 Then
+                singularPhrase = text.Substring(objPos, tagIndex + 5 - objPos)
                 singularPhrase = System.Text.RegularExpressions.Regex.Replace(singularPhrase, "<obj>", "<sng>")
                 ' "<obj>" and "<sng>" are both five characters, so swapping them keeps the text
                 ' length unchanged. Every later index in text stays valid.
-                text = text.Remove(objPos, miscIndex + 5 - objPos)
+                text = text.Remove(objPos, tagIndex + 5 - objPos)
                 text = text.Insert(objPos, singularPhrase)
             End If
 
             ' Five is the length of "<obj>", so the next search starts just past this tag.
-            objPos = miscIndex + 5
+            objPos = tagIndex + 5
         Next
 
         ' These agreement fixes match the "<sng>" tag and the literal "one" and "1". They must run
