@@ -447,14 +447,14 @@ Friend Module ProblemUtilities
         "fifty", "sixty", "seventy", "eighty", "ninety"}
                 ' The tens digit minus two indexes the tens array. For 47 that is 4 - 2 = 2, which
                 ' is "forty".
-                Dim startTen As Integer = CInt(Fix(number / 10)) - 2
+                Dim tensIndex As Integer = CInt(Fix(number / 10)) - 2
                 Dim numberString As String = CType(number, String)
                 ' Every value here has two digits, so the second character is the ones digit. A
                 ' zero ones digit gives the tens word alone, so 40 becomes "forty ".
                 If numberString.Substring(1, 1) <> "0" Then
-                    Return arr(startTen) + "-" + NumberToWords(number Mod 10)
+                    Return arr(tensIndex) + "-" + NumberToWords(number Mod 10)
                 Else
-                    Return arr(startTen) + " "
+                    Return arr(tensIndex) + " "
                 End If
             Case 100 To 999
                 Return NumberToWords(number \ 100) + "hundred " + If(number Mod 100 = 0, String.Empty, NumberToWords(number Mod 100))
