@@ -191,7 +191,6 @@ Public Class NumberLinesDecimalsValueSet
     ''' </summary>
     Private Function GetDisplayedValuesArray(displayedValues As DisplayedValuesEnumeration, numberOfDisplayedPoints As Integer, displayedPointIncrement As Decimal) As ArrayList
         Dim returnArray As New ArrayList
-        Dim randomNumbers = New Random
         Dim displayIndexes As ArrayList = Utilities.GetRandomIndexArray(numberOfDisplayedPoints, numberOfDisplayedPoints)
         Select Case displayedValues
             Case DisplayedValuesEnumeration.FirstLast
