@@ -169,7 +169,6 @@ Namespace NumberLines
       Private Function GetDisplayedValuesArray(ByVal displayedValues As DisplayedValuesEnumeration, ByVal numberOfDisplayedPoints As Integer, ByVal displayedPointIncrement As Integer) As ArrayList
          Dim myArray As New ArrayList
 
-         Dim myRandom As New Random
          Dim myIndexArray As ArrayList = MyMath.Utilities.GetRandomIndexArray(numberOfDisplayedPoints, numberOfDisplayedPoints)
 
          Select Case displayedValues
