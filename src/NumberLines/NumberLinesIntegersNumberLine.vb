@@ -145,7 +145,6 @@ Public Class NumberLinesIntegersNumberLine
         'This function returns an array list of integers that reflect index numbers
 
         Dim myArrayList As New ArrayList
-        Dim myRandom As New Random
         Dim myRandomIndexArray As ArrayList
 
         myRandomIndexArray = MyMath.Utilities.GetRandomIndexArray(numberOfDisplayedPoints, numberOfDisplayedPoints)
