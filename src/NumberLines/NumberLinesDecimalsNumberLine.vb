@@ -129,7 +129,6 @@ Public Class NumberLinesDecimalsNumberLine
 
     Private Function GetDisplayedValuesArray(ByVal displayedValues As DisplayedValuesEnumeration, ByVal numberOfDisplayedPoints As Integer, ByVal displayedPointIncrement As Integer) As ArrayList
         Dim result As New ArrayList()
-        Dim random1 As New Random()
         Dim randomIndex As ArrayList = MyMath.Utilities.GetRandomIndexArray(numberOfDisplayedPoints, numberOfDisplayedPoints)
 
         Select Case displayedValues
