@@ -127,7 +127,7 @@ Public Class NumberLinesDecimals
         subCat.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         subCat.Property.Comment = "Sets the number of decimal places to show in the number line values."
 
-        subCat = propGrid.AppendProperty(cat, 3, "Number of Placement Points", Me, "NumberOfPlacementPoints", "")
+        subCat = propGrid.AppendProperty(cat, PropertyItemType.RadioButtonList, "Number of Placement Points", Me, "NumberOfPlacementPoints", "")
         subCat.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         subCat.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row per displayed value, so every radio button is visible.
@@ -136,7 +136,7 @@ Public Class NumberLinesDecimals
         subCat.Property.Comment =
             "Sets the number of points and corresponding point values that are to be placed on the number line."
 
-        subCat = propGrid.AppendProperty(cat, 2, "Show Hidden Placement Points", Me, "ShowPlacementPoints", "")
+        subCat = propGrid.AppendProperty(cat, PropertyItemType.CheckBox, "Show Hidden Placement Points", Me, "ShowPlacementPoints", "")
         subCat.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         subCat.Property.Value.Look = New PropertyCheckboxLook()
         ' Tagged Refresh rather than ExerciseSetGenerate because ShowPlacementPoints is used only
@@ -147,7 +147,7 @@ Public Class NumberLinesDecimals
             "Sets whether the hidden placement points and answer lines are shown on the number line so " &
             "that only the point values must be identified."
 
-        subCat = propGrid.AppendProperty(cat, 3, "Displayed Point Values", Me, "DisplayedValues", "")
+        subCat = propGrid.AppendProperty(cat, PropertyItemType.RadioButtonList, "Displayed Point Values", Me, "DisplayedValues", "")
         subCat.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         subCat.Property.Value.Look = New PropertyRadioButtonLook()
         subCat.Property.HeightMultiplier = subCat.Property.Value.GetDisplayedValues().Length
@@ -155,38 +155,38 @@ Public Class NumberLinesDecimals
         subCat.Property.Comment = "Sets which point values are displayed on the number line."
 
 
-        subCat = propGrid.AppendSubCategory(cat, 1, "Number of Displayed Points")
+        subCat = propGrid.AppendSubCategory(cat, PropertyItemType.SubCategory, "Number of Displayed Points")
         ' This text must match the 2 to 11 limits in the PropertyValidator attributes on the point
         ' count properties.
         validRangeText = (2).ToString("N0", CultureInfo.CurrentCulture) & " to " &
                          (11).ToString("N0", CultureInfo.CurrentCulture)
-        propEnum = propGrid.AppendProperty(subCat, 1, "Points Low", Me, "NumberOfPointsLow", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Points Low", Me, "NumberOfPointsLow", "")
         propEnum.Property.Comment = "Sets the low end of the number of points to be displayed on the " &
                                     "number line. Valid values: " & validRangeText
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCat, 1, "Points High", Me, "NumberOfPointsHigh", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Points High", Me, "NumberOfPointsHigh", "")
         propEnum.Property.Comment = "Sets the high end of the number of points to be displayed on the " &
                                     "number line. Valid values: " & validRangeText
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
 
-        subCat = propGrid.AppendSubCategory(cat, 1, "Starting Point")
+        subCat = propGrid.AppendSubCategory(cat, PropertyItemType.SubCategory, "Starting Point")
         ' This text must match the -9999 to 9999 limits on the start point properties.
         validRangeText = (-9999).ToString("N0", CultureInfo.CurrentCulture) & " to " &
                          (9999).ToString("N0", CultureInfo.CurrentCulture)
-        propEnum = propGrid.AppendProperty(subCat, 1, "Start Point Low", Me, "StartPointLow", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Start Point Low", Me, "StartPointLow", "")
         propEnum.Property.Comment =
             "Sets the low end of the starting point of the points displayed on the number line. " &
             "Valid values: " & validRangeText
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCat, 1, "Start Point High", Me, "StartPointHigh", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Start Point High", Me, "StartPointHigh", "")
         propEnum.Property.Comment = "Sets the high end of the starting point of the points displayed on the " &
                                     "number line. Valid values: " & validRangeText
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCat, 3, "Distribution", Me, "Distribution", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.RadioButtonList, "Distribution", Me, "Distribution", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook()
         propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues().Length
@@ -194,27 +194,27 @@ Public Class NumberLinesDecimals
             "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        subCat = propGrid.AppendSubCategory(cat, 1, "Line Format")
-        propEnum = propGrid.AppendProperty(subCat, 1, "Line Color", Me, "LineColor", "")
+        subCat = propGrid.AppendSubCategory(cat, PropertyItemType.SubCategory, "Line Format")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Line Color", Me, "LineColor", "")
         propEnum.Property.Tag = PropertyTagEnumeration.Refresh
         propEnum.Property.Comment =
             "The color used to display the number line. Press the ellipsis button to display the color selection dialog."
 
-        propEnum = propGrid.AppendProperty(subCat, 4, "Line Width", Me, "LineWidth", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.Updown, "Line Width", Me, "LineWidth", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEnum.Property.Tag = PropertyTagEnumeration.Refresh
         propEnum.Property.Comment = "Determines the width of the number line. Valid values: 1 to 4."
 
         ' The grid edits this text rather than LineFont itself. The edit button opens the font
         ' dialog in EditElement1, which sets LineFont and so refreshes this text.
-        propEnum = propGrid.AppendProperty(subCat, 12, "Line Labels Font", Me, "EditLineFont", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.Font, "Line Labels Font", Me, "EditLineFont", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         propEnum.Property.Tag = PropertyTagEnumeration.Refresh
         propEnum.Property.Comment =
             "The font used to display the point labels on the line. Press the ellipsis button to display " &
             "the font selection dialog. Maximum font size is 144 points."
 
-        propEnum = propGrid.AppendProperty(subCat, 1, "Line Labels Color", Me, "LineFontColor", "")
+        propEnum = propGrid.AppendProperty(subCat, PropertyItemType.List, "Line Labels Color", Me, "LineFontColor", "")
         propEnum.Property.Tag = PropertyTagEnumeration.Refresh
         propEnum.Property.Comment =
             "The color used to display the point labels on the line. Press the ellipsis button to display " &
