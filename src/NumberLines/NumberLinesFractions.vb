@@ -101,14 +101,14 @@ Public Class NumberLinesFractions
         propEnum = GetInitialProperties(propGrid)
 
         'Fractions
-        subEnum = propGrid.AppendProperty(propEnum, 1, "Fractions", Me, "Denominators", "")
+        subEnum = propGrid.AppendProperty(propEnum, PropertyItemType.List, "Fractions", Me, "Denominators", "")
         ' Properties tagged ExerciseSetGenerate are all inputs of GenerateNewData. The ones tagged
         ' Refresh (colors, width, font, shown points) are inputs of RefreshStructure only.
         subEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         subEnum.Property.Comment = "Sets the possible fractional values."
 
         'Placement Points
-        subEnum = propGrid.AppendProperty(propEnum, 3, "Number of Placement Points", Me, "NumberOfPlacementPoints", "")
+        subEnum = propGrid.AppendProperty(propEnum, PropertyItemType.RadioButtonList, "Number of Placement Points", Me, "NumberOfPlacementPoints", "")
         subEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         subEnum.Property.Value.Look = New PropertyRadioButtonLook
         ' One row for each displayed choice, so every radio button gets its own line in the grid.
@@ -116,14 +116,14 @@ Public Class NumberLinesFractions
         subEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         subEnum.Property.Comment = "Sets the number of points and corresponding point values that are to be placed on the number line."
 
-        subEnum = propGrid.AppendProperty(propEnum, 2, "Show Hidden Placement Points", Me, "ShowPlacementPoints", "")
+        subEnum = propGrid.AppendProperty(propEnum, PropertyItemType.CheckBox, "Show Hidden Placement Points", Me, "ShowPlacementPoints", "")
         subEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         subEnum.Property.Value.Look = New PropertyCheckboxLook()
         subEnum.Property.Tag = PropertyTagEnumeration.Refresh
         subEnum.Property.Comment = "Sets whether the hidden placement points and answer lines are shown on the number line so that only the point values must be identified."
 
         'Displayed values
-        subEnum = propGrid.AppendProperty(propEnum, 3, "Displayed Point Values", Me, "DisplayedValues", "")
+        subEnum = propGrid.AppendProperty(propEnum, PropertyItemType.RadioButtonList, "Displayed Point Values", Me, "DisplayedValues", "")
         subEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         subEnum.Property.Value.Look = New PropertyRadioButtonLook
         subEnum.Property.HeightMultiplier = subEnum.Property.Value.GetDisplayedValues.Length
@@ -131,54 +131,54 @@ Public Class NumberLinesFractions
         subEnum.Property.Comment = "Sets which point values are displayed on the number line."
 
         'Number of displayed points
-        subEnum = propGrid.AppendSubCategory(propEnum, 1, "Number of Displayed Points")
+        subEnum = propGrid.AppendSubCategory(propEnum, PropertyItemType.SubCategory, "Number of Displayed Points")
         ' This range text must stay equal to the 2 to 11 validator on the point count properties.
         numericRange = (2).ToString("N0", Globalization.CultureInfo.CurrentCulture) _
                             & " to " & (11).ToString("N0", Globalization.CultureInfo.CurrentCulture)
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Points Low", Me, "NumberOfPointsLow", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Points Low", Me, "NumberOfPointsLow", "")
         childEnum.Property.Comment = "Sets the low end of the number of points to be displayed on the number line. Valid values: " & numericRange
         childEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Points High", Me, "NumberOfPointsHigh", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Points High", Me, "NumberOfPointsHigh", "")
         childEnum.Property.Comment = "Sets the high end of the number of points to be displayed on the number line. Valid values: " & numericRange
         childEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Starting Point
-        subEnum = propGrid.AppendSubCategory(propEnum, 1, "Starting Point")
+        subEnum = propGrid.AppendSubCategory(propEnum, PropertyItemType.SubCategory, "Starting Point")
         ' This range text must stay equal to the -99 to 99 validator on the start point
         ' properties.
         numericRange = (-99).ToString("N0", Globalization.CultureInfo.CurrentCulture) _
                             & " to " & (99).ToString("N0", Globalization.CultureInfo.CurrentCulture)
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Start Point Low", Me, "StartPointLow", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Start Point Low", Me, "StartPointLow", "")
         childEnum.Property.Comment = "Sets the low end of the starting point of the points displayed on the number line. Valid values: " & numericRange
         childEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Start Point High", Me, "StartPointHigh", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Start Point High", Me, "StartPointHigh", "")
         childEnum.Property.Comment = "Sets the high end of the starting point of the points displayed on the number line. Valid values: " & numericRange
         childEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Line Format
-        subEnum = propGrid.AppendSubCategory(propEnum, 1, "Line Format")
+        subEnum = propGrid.AppendSubCategory(propEnum, PropertyItemType.SubCategory, "Line Format")
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Line Color", Me, "LineColor", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Line Color", Me, "LineColor", "")
         childEnum.Property.Tag = PropertyTagEnumeration.Refresh
         childEnum.Property.Comment = "The color used to display the number line. Press the ellipsis button to display the color selection dialog."
 
-        childEnum = propGrid.AppendProperty(subEnum, 4, "Line Width", Me, "LineWidth", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.Updown, "Line Width", Me, "LineWidth", "")
         childEnum.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         childEnum.Property.Tag = PropertyTagEnumeration.Refresh
         ' This comment repeats the 1 to 4 validator on LineWidth.
         childEnum.Property.Comment = "Determines the width of the number line. Valid values: 1 to 4."
 
 
-        childEnum = propGrid.AppendProperty(subEnum, 12, "Line Labels Font", Me, "EditLineFont", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.Font, "Line Labels Font", Me, "EditLineFont", "")
         childEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         childEnum.Property.Tag = PropertyTagEnumeration.Refresh
         childEnum.Property.Comment = "The font used to display the point labels on the line. Press the ellipsis button to display the font selection dialog. Maximum font size is 144 points."
 
-        childEnum = propGrid.AppendProperty(subEnum, 1, "Line Labels Color", Me, "LineFontColor", "")
+        childEnum = propGrid.AppendProperty(subEnum, PropertyItemType.List, "Line Labels Color", Me, "LineFontColor", "")
         childEnum.Property.Tag = PropertyTagEnumeration.Refresh
         childEnum.Property.Comment = "The color used to display the point labels on the line. Press the ellipsis button to display the color selection dialog."
 
