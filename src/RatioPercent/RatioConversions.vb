@@ -197,7 +197,7 @@ Namespace RatioPercent
             ValueSets.Clear()
             DuplicateCount = 0
 
-            Dim duplicateFlag As Integer
+            Dim tryCount As Integer
             Dim equivFlag As Boolean
             Dim numerator As Integer
             Dim denominator As Integer
@@ -208,7 +208,7 @@ Namespace RatioPercent
                 equivFlag = False
 
                 For j As Integer = 0 To NumberOfConversions - 1
-                    duplicateFlag = 0
+                    tryCount = 0
 
                     Do
                         newValue = New RatioValue
@@ -222,7 +222,7 @@ Namespace RatioPercent
                             If Not equivFlag Then
                                 equivFlag = True
                             Else
-                                duplicateFlag += 1
+                                tryCount += 1
                                 Continue Do
                             End If
                         End If
@@ -233,14 +233,14 @@ Namespace RatioPercent
                         Else
                             ' The retry counter also grows on rejected equal-parts draws, so both
                             ' kinds of rejection share the 1000-try limit.
-                            If duplicateFlag = 1000 Then
+                            If tryCount = 1000 Then
                                 valueSet.RatioValues.Add(newValue)
                                 DuplicateCount += 1
                                 Exit Do
                             End If
                         End If
-                        duplicateFlag += 1
-                    Loop Until duplicateFlag > 1000
+                        tryCount += 1
+                    Loop Until tryCount > 1000
                 Next
 
                 ValueSets.Add(valueSet)
