@@ -43,7 +43,7 @@ Public Class MetricMeasuresSelector
     ''' </summary>
     Private Sub MeasuresSelector_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If (DialogResult.OK = DialogResult()) Then
-            Dim um As Boolean = False
+            Dim checkedUnitFound As Boolean = False
             Dim parent As TreeNode
             Dim child As TreeNode
             For ix As Integer = 0 To TreeView1.Nodes.Count - 1
@@ -52,17 +52,17 @@ Public Class MetricMeasuresSelector
                     For jx As Integer = 0 To parent.Nodes.Count - 1
                         child = parent.Nodes.Item(jx)
                         If (child.Checked) Then
-                            um = True
+                            checkedUnitFound = True
                             Exit For
                         End If
                     Next
                 End If
                 ' One qualifying unit is enough, so the outer loop stops here.
-                If (um) Then
+                If (checkedUnitFound) Then
                     Exit For
                 End If
             Next
-            If Not (um) Then
+            If Not (checkedUnitFound) Then
                 Utilities.ShowWarningMessage(My.Resources.MessageSelectAtLeastOneItem)
                 e.Cancel = True
             End If
