@@ -239,7 +239,7 @@ Public Class ExpandedNotation
         Dim vSet As ExpandedNotationValueSet
         Dim value As Decimal
         Dim c As Integer
-        Dim d As Boolean
+        Dim duplicate As Boolean
         Dim lo As Long = RangeLow, hi As Long = RangeHigh
         Dim multipliers() As Decimal = Utilities.AcquireDecimalMultipliers(DecimalPlaces, 100)
         Dim ranges As TCollection(Of DigitRange)
@@ -261,16 +261,16 @@ Public Class ExpandedNotation
                 ' differ once scaled.
                 value *= multipliers(Utilities.GetRandomCounter100)
                 ' Only earlier value sets are compared, so for the first exercise the loop is
-                ' empty and d stays False.
+                ' empty and duplicate stays False.
                 For i As Integer = 0 To j - 1
                     If value = ValueSets(i).Number Then
-                        d = True
+                        duplicate = True
                         Exit For
                     Else
-                        d = False
+                        duplicate = False
                     End If
                 Next
-                If Not d Then
+                If Not duplicate Then
                     vSet = New ExpandedNotationValueSet
                     vSet.Number = value
                     ValueSets.Add(vSet)
