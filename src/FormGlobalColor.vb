@@ -676,21 +676,21 @@ Public Class FormGlobalColor
         If myColor.IsNamedColor Then
             GetColorStringFromColor = myColor.Name
         Else
-            Dim colorString As Color
+            Dim candidateColor As Color
             Dim knownColorIndex As KnownColor
 
             ' A color made with FromArgb is never named, even if it equals a named color. This
             ' scan gives it a name, for example FromArgb(255, 0, 0) gives "Red".
             For knownColorIndex = KnownColor.AliceBlue To KnownColor.YellowGreen
-                colorString = Color.FromKnownColor(knownColorIndex)
+                candidateColor = Color.FromKnownColor(knownColorIndex)
                 ' System colors are skipped because their value follows the Windows theme, so
                 ' matching one by value would give an unstable name.
-                If Not colorString.IsSystemColor Then
+                If Not candidateColor.IsSystemColor Then
                     ' ToArgb compares alpha too, so a half-transparent red matches nothing. The
                     ' first match wins: Aqua and Cyan share the same value, and the scan returns
                     ' "Aqua".
-                    If colorString.ToArgb = myColor.ToArgb Then
-                        GetColorStringFromColor = colorString.Name
+                    If candidateColor.ToArgb = myColor.ToArgb Then
+                        GetColorStringFromColor = candidateColor.Name
                         Exit For
                     End If
                 End If
@@ -713,14 +713,14 @@ Public Class FormGlobalColor
         ' test IsNamedColor on the result to tell the cases apart.
         GetKnownColor = myUnknownColor
 
-        Dim colorString As Color
+        Dim candidateColor As Color
         Dim knownColorIndex As KnownColor
 
         For knownColorIndex = KnownColor.AliceBlue To KnownColor.YellowGreen
-            colorString = Color.FromKnownColor(knownColorIndex)
-            If Not colorString.IsSystemColor Then
-                If colorString.ToArgb = myUnknownColor.ToArgb Then
-                    GetKnownColor = colorString
+            candidateColor = Color.FromKnownColor(knownColorIndex)
+            If Not candidateColor.IsSystemColor Then
+                If candidateColor.ToArgb = myUnknownColor.ToArgb Then
+                    GetKnownColor = candidateColor
                     Exit For
                 End If
             End If
