@@ -585,19 +585,19 @@ Public Class FormGlobalFont
             Exit Sub
         Else
             Dim fs As FontStyle
-            Dim fr As Single
+            Dim fontSize As Single
             Dim sampleFont As Font
             Dim ffamily As String
             fs = GetFontStyleFromString(Me.ComboBoxExStyles.Text)
-            fr = CSng(Me.ComboBoxExSizes.Text)
+            fontSize = CSng(Me.ComboBoxExSizes.Text)
             ffamily = Me.ComboBoxExFont.Text
             Try
                 ' If the family can't supply the requested style, the Font constructor throws
                 ' ArgumentException. The fallback keeps the chosen size.
-                sampleFont = New Font(ffamily, fr, fs)
+                sampleFont = New Font(ffamily, fontSize, fs)
             Catch ex As ArgumentException
                 ' use a sans serif font that has all the font styles 
-                sampleFont = FontUtilities.GetFullStyleSansSerifFont(fr)
+                sampleFont = FontUtilities.GetFullStyleSansSerifFont(fontSize)
             End Try
             Me.LabelSampleText.Font = sampleFont
         End If
