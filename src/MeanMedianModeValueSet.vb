@@ -172,7 +172,7 @@ Public Class MeanMedianModeValueSet
         Dim currentValue As Decimal = Nothing
         Dim currentOccurrence As Integer = Nothing
         Dim modeValueHighCount As Decimal = Nothing
-        Dim teller As ModeValue = Nothing
+        Dim orderedMode As ModeValue = Nothing
         Dim highestOccurrence As Decimal = Nothing
         'count the occurrences of each value
         For i As Integer = 0 To values.Count - 1
@@ -197,7 +197,7 @@ Public Class MeanMedianModeValueSet
         Next
         'sort the values according to highest occurrence
         Dim count As Integer = modes.Count
-        teller = Nothing
+        orderedMode = Nothing
         Dim orderedModes As New MyCollections.TCollection(Of ModeValue)
         ' Each pass picks the entry with the highest remaining count. The strict > keeps the
         ' earliest entry among ties. The picked entry is then removed by value, which is
@@ -213,10 +213,10 @@ Public Class MeanMedianModeValueSet
             'should have the highest value for that occurrence count at this point
             'because this only happens once, I will modify the approach and add the mode into orderedmodes here
             If currentOccurrence > 0 Then
-                teller = New ModeValue
-                teller.Occurrences = currentOccurrence
-                teller.Value = modeValueHighCount
-                orderedModes.Add(teller)
+                orderedMode = New ModeValue
+                orderedMode.Occurrences = currentOccurrence
+                orderedMode.Value = modeValueHighCount
+                orderedModes.Add(orderedMode)
             End If
             'I now need to remove this highest occurrence from the modes so that can get the second highest occurrence
             For i As Integer = modes.Count - 1 To 0 Step -1
