@@ -576,8 +576,8 @@ Public Class MeanMedianModeTable
             Me.Top = top
 
             ' Children 
-            For Each myCondition As Cell In Cells
-                myCondition.SetLocationTop(Me.Top)
+            For Each myCell As Cell In Cells
+                myCell.SetLocationTop(Me.Top)
             Next
         End Sub
 
