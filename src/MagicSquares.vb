@@ -721,19 +721,19 @@ Public Class MagicSquares : Inherits DocData.ExerciseSet
             MyBase.ReadElement(iterator)
 
             Dim childNodeIterator As XPath.XPathNodeIterator
-            Dim schoolHouseChildNodeIterator As XPath.XPathNodeIterator
+            Dim valueSetIterator As XPath.XPathNodeIterator
 
             ' Each child element of ValueSets is one value set, and its own child elements are
             ' handed to ReadXml, mirroring WriteXml. Sets are appended to ValueSets, which is
             ' not cleared here.
             childNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
             childNodeIterator.MoveNext()
-            schoolHouseChildNodeIterator = childNodeIterator.Current.SelectChildren(XPath.XPathNodeType.Element)
+            valueSetIterator = childNodeIterator.Current.SelectChildren(XPath.XPathNodeType.Element)
 
-            If schoolHouseChildNodeIterator.Count > 0 Then
-                Do While schoolHouseChildNodeIterator.MoveNext
+            If valueSetIterator.Count > 0 Then
+                Do While valueSetIterator.MoveNext
                     Dim vs As New MagicSquaresValueSet
-                    Dim tmpIterator As XPath.XPathNodeIterator = schoolHouseChildNodeIterator.Current.SelectChildren(XPath.XPathNodeType.Element)
+                    Dim tmpIterator As XPath.XPathNodeIterator = valueSetIterator.Current.SelectChildren(XPath.XPathNodeType.Element)
                     vs.ReadXml(tmpIterator)
                     ValueSets.Add(vs)
                 Loop
