@@ -530,10 +530,10 @@ Public Class InputOutput
         ' handed to ReadXml. Sets are appended; ValueSets is not emptied first.
         If iterator1.Count > 0 Then
             While iterator1.MoveNext()
-                Dim comparisonExercise As New InputOutputValueSet
+                Dim valueSet As New InputOutputValueSet
                 Dim iterator2 As XPathNodeIterator = iterator1.Current.SelectChildren(XPathNodeType.Element)
-                comparisonExercise.ReadXml(iterator2)
-                ValueSets.Add(comparisonExercise)
+                valueSet.ReadXml(iterator2)
+                ValueSets.Add(valueSet)
             End While
         End If
     End Sub
