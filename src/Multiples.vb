@@ -405,13 +405,13 @@ Public Class Multiples
     End Function
 
     Public Overrides Function Clone() As Object
-        Dim myMath As Multiples = CType(MemberwiseClone(), Multiples)
+        Dim copy As Multiples = CType(MemberwiseClone(), Multiples)
         ' The value sets are cloned before the base Clone, so the copy owns its own
         ' collection. The base receives this partly copied object and returns the result.
-        myMath._valueSets = CType(ValueSets.Clone(), TCollection(Of MultiplesValueSet))
-        myMath = CType(MyBase.Clone(myMath), Multiples)
+        copy._valueSets = CType(ValueSets.Clone(), TCollection(Of MultiplesValueSet))
+        copy = CType(MyBase.Clone(copy), Multiples)
 
-        Return myMath
+        Return copy
     End Function
 
 #End Region 'Methods
