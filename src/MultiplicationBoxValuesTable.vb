@@ -131,38 +131,38 @@ Public Class MultiplicationBoxValuesTable
         Next
 
         Dim aCellCounter As Integer
-        Dim e As Cell
+        Dim cell As Cell
         For rowCounter As Integer = 0 To Rows.Count - 1
             For columnCounter As Integer = 0 To Columns.Count - 1
 
-                e = New Cell
+                cell = New Cell
 
-                e.RowIndex = rowCounter
-                Rows(rowCounter).Cells.Add(e)
+                cell.RowIndex = rowCounter
+                Rows(rowCounter).Cells.Add(cell)
 
-                e.ColumnIndex = columnCounter
-                Columns(columnCounter).Cells.Add(e)
+                cell.ColumnIndex = columnCounter
+                Columns(columnCounter).Cells.Add(cell)
 
                 ' Cells are numbered row by row, so Index = row * Columns.Count + column.
-                e.Index = aCellCounter
+                cell.Index = aCellCounter
                 aCellCounter += 1
 
-                Cells.Add(e)
+                Cells.Add(cell)
 
             Next
         Next
 
         ' answer block here
         For columnCounter As Integer = 0 To Columns.Count - 1
-            e = New Cell
-            e.ColumnIndex = columnCounter
-            AnswerRow.Cells.Add(e)
+            cell = New Cell
+            cell.ColumnIndex = columnCounter
+            AnswerRow.Cells.Add(cell)
         Next
 
         For i As Integer = 0 To Rows.Count - 1
-            e = New Cell
-            e.RowIndex = i
-            AnswerColumn.Cells.Add(e)
+            cell = New Cell
+            cell.RowIndex = i
+            AnswerColumn.Cells.Add(cell)
 
         Next
 
