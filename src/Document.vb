@@ -141,31 +141,31 @@ Public Class HeaderProperties
         End If
 
         Dim gf As PropertyEnumerator = Nothing
-        Dim my As PropertyEnumerator = Nothing
+        Dim category As PropertyEnumerator = Nothing
         Dim p As PropertyEnumerator = Nothing
 
         'default behaviour : append to the tree view root and display category node
-        my = propGrid.AppendRootCategory(1, "General")
-        my.Property.Tag = PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "General")
+        category.Property.Tag = PropertyTagEnumeration.Category
 
-        gf = propGrid.AppendProperty(my, 2, "Visible", Me, "Visible", "")
+        gf = propGrid.AppendProperty(category, 2, "Visible", Me, "Visible", "")
         gf.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         gf.Property.Value.Look = New PropertyCheckboxLook()
         gf.Property.Tag = PropertyTagEnumeration.Refresh
         gf.Property.Comment = "Determines whether the header is visible."
 
 
-        gf = propGrid.AppendProperty(my, 4, "Starting Page", Me, "StartPage", "")
+        gf = propGrid.AppendProperty(category, 4, "Starting Page", Me, "StartPage", "")
         gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         gf.Property.Tag = PropertyTagEnumeration.Refresh
         gf.Property.Comment = "Sets the starting page for the header. Range 1 to 2."
 
-        gf = propGrid.AppendProperty(my, 4, "Page Count From", Me, "CountFromPage", "")
+        gf = propGrid.AppendProperty(category, 4, "Page Count From", Me, "CountFromPage", "")
         gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         gf.Property.Tag = PropertyTagEnumeration.Refresh
         gf.Property.Comment = "Sets the page number to start the page count from. Useful when combining documents into a single package."
 
-        gf = propGrid.AppendProperty(my, 4, "Padding", Me, "Padding", "")
+        gf = propGrid.AppendProperty(category, 4, "Padding", Me, "Padding", "")
         gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         gf.Property.Tag = PropertyTagEnumeration.Refresh
         gf.Property.Comment = "Sets the padding between the header and the document items in hundredths of an inch. Range 0 to 100."
@@ -175,52 +175,52 @@ Public Class HeaderProperties
         ' that position.
         Fields.GetProperties(propGrid)
 
-        my = propGrid.AppendRootCategory(1, "Line")
-        my.Property.Tag = PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "Line")
+        category.Property.Tag = PropertyTagEnumeration.Category
 
-        p = propGrid.AppendProperty(my, 2, "Visible", Line, "Visible", "")
+        p = propGrid.AppendProperty(category, 2, "Visible", Line, "Visible", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New PropertyCheckboxLook()
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Determines whether a line is visible below the header."
 
-        p = propGrid.AppendProperty(my, 1, "Color", Line, "LineColor", "")
+        p = propGrid.AppendProperty(category, 1, "Color", Line, "LineColor", "")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Specifies the color used to display the line. Press the ellipsis button to display the color selection dialog."
 
-        p = propGrid.AppendProperty(my, 4, "Width", Line, "LineWidth", "")
+        p = propGrid.AppendProperty(category, 4, "Width", Line, "LineWidth", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Sets the width of the line in 100ths of an inch. Valid range is 1 to 10."
 
-        p = propGrid.AppendProperty(my, 4, "Padding", Line, "LinePadding", "")
+        p = propGrid.AppendProperty(category, 4, "Padding", Line, "LinePadding", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Sets padding between the line and the rest of the header in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 1 to 50."
 
-        my = propGrid.AppendRootCategory(1, "Picture")
-        my.Property.Tag = PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "Picture")
+        category.Property.Tag = PropertyTagEnumeration.Category
 
 
-        p = propGrid.AppendProperty(my, 2, "Visible", Picture, "PictureVisible", "")
+        p = propGrid.AppendProperty(category, 2, "Visible", Picture, "PictureVisible", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New PropertyCheckboxLook()
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Determines whether the picture is displayed in the header."
 
-        p = propGrid.AppendProperty(my, 12, "Picture", Picture, "MyPicture", "")
+        p = propGrid.AppendProperty(category, 12, "Picture", Picture, "MyPicture", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "To select or modify a picture, click the ellipsis button to display the Picture Editor."
 
-        p = propGrid.AppendProperty(my, 1, "Alignment", Picture, "PictureAlign", "")
+        p = propGrid.AppendProperty(category, 1, "Alignment", Picture, "PictureAlign", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("list")
         p.Property.Comment = "Specifies the alignment of the picture in the header."
         p.Property.Tag = PropertyTagEnumeration.Refresh
 
 
         ' The row label differs from the property name; the binding is to FrameHeight.
-        p = propGrid.AppendProperty(my, 4, "Size Adjustment", Picture, "FrameHeight", "")
+        p = propGrid.AppendProperty(category, 4, "Size Adjustment", Picture, "FrameHeight", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Adjusts the height of the picture in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). The picture width is automatically adjusted to maintain the image's aspect ratio. This setting is only an adjustment and does not change the actual size of the image. Valid range is 10 to 800."
@@ -403,28 +403,28 @@ Public Class LineProperties
             Throw New ArgumentNullException("propGrid")
         End If
 
-        Dim my As PropertyEnumerator = Nothing
+        Dim category As PropertyEnumerator = Nothing
         Dim p As PropertyEnumerator = Nothing
 
-        my = propGrid.AppendRootCategory(1, "Line")
-        my.Property.Tag = PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "Line")
+        category.Property.Tag = PropertyTagEnumeration.Category
 
-        p = propGrid.AppendProperty(my, 2, "Visible", Me, "Visible", "")
+        p = propGrid.AppendProperty(category, 2, "Visible", Me, "Visible", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New PropertyCheckboxLook()
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Determines whether a line is visible below the header."
 
-        p = propGrid.AppendProperty(my, 1, "Color", Me, "LineColor", "")
+        p = propGrid.AppendProperty(category, 1, "Color", Me, "LineColor", "")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Specifies the color used to display the line. Press the ellipsis button to display the color selection dialog."
 
-        p = propGrid.AppendProperty(my, 4, "Width", Me, "LineWidth", "")
+        p = propGrid.AppendProperty(category, 4, "Width", Me, "LineWidth", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Sets the width of the line in 100ths of an inch. Valid range is 1 to 10."
 
-        p = propGrid.AppendProperty(my, 4, "Padding", Me, "LinePadding", "")
+        p = propGrid.AppendProperty(category, 4, "Padding", Me, "LinePadding", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Sets padding between the line and the rest of the header in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 1 to 50."
@@ -630,31 +630,31 @@ Public Class PictureProperties
             Throw New ArgumentNullException("propGrid")
         End If
 
-        Dim my As PropertyEnumerator = Nothing
+        Dim category As PropertyEnumerator = Nothing
         Dim p As PropertyEnumerator = Nothing
 
-        my = propGrid.AppendRootCategory(1, "Picture")
-        my.Property.Tag = PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "Picture")
+        category.Property.Tag = PropertyTagEnumeration.Category
 
 
-        p = propGrid.AppendProperty(my, 2, "Visible", Me, "PictureVisible", "")
+        p = propGrid.AppendProperty(category, 2, "Visible", Me, "PictureVisible", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New PropertyCheckboxLook()
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Determines whether the picture is displayed in the header."
 
-        p = propGrid.AppendProperty(my, 12, "Picture", Me, "MyPicture", "")
+        p = propGrid.AppendProperty(category, 12, "Picture", Me, "MyPicture", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "To select or modify a picture, click the ellipsis button to display the Picture Editor."
 
-        p = propGrid.AppendProperty(my, 1, "Alignment", Me, "PictureAlign", "")
+        p = propGrid.AppendProperty(category, 1, "Alignment", Me, "PictureAlign", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("list")
         p.Property.Comment = "Specifies the alignment of the picture in the header."
         p.Property.Tag = PropertyTagEnumeration.Refresh
 
 
-        p = propGrid.AppendProperty(my, 4, "Size Adjustment", Me, "FrameHeight", "")
+        p = propGrid.AppendProperty(category, 4, "Size Adjustment", Me, "FrameHeight", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = PropertyTagEnumeration.Refresh
         p.Property.Comment = "Adjusts the height of the picture in 100ths of an inch (25 = 1/4 inch, 40 = 1 cm). The picture width is automatically adjusted to maintain the image's aspect ratio. This setting is only an adjustment and does not change the actual size of the image. Valid range is 10 to 800."
