@@ -140,7 +140,7 @@ Public Class HeaderProperties
             Throw New ArgumentNullException("propGrid")
         End If
 
-        Dim gf As PropertyEnumerator = Nothing
+        Dim generalProperty As PropertyEnumerator = Nothing
         Dim category As PropertyEnumerator = Nothing
         Dim p As PropertyEnumerator = Nothing
 
@@ -148,27 +148,27 @@ Public Class HeaderProperties
         category = propGrid.AppendRootCategory(1, "General")
         category.Property.Tag = PropertyTagEnumeration.Category
 
-        gf = propGrid.AppendProperty(category, 2, "Visible", Me, "Visible", "")
-        gf.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
-        gf.Property.Value.Look = New PropertyCheckboxLook()
-        gf.Property.Tag = PropertyTagEnumeration.Refresh
-        gf.Property.Comment = "Determines whether the header is visible."
+        generalProperty = propGrid.AppendProperty(category, 2, "Visible", Me, "Visible", "")
+        generalProperty.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+        generalProperty.Property.Value.Look = New PropertyCheckboxLook()
+        generalProperty.Property.Tag = PropertyTagEnumeration.Refresh
+        generalProperty.Property.Comment = "Determines whether the header is visible."
 
 
-        gf = propGrid.AppendProperty(category, 4, "Starting Page", Me, "StartPage", "")
-        gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        gf.Property.Tag = PropertyTagEnumeration.Refresh
-        gf.Property.Comment = "Sets the starting page for the header. Range 1 to 2."
+        generalProperty = propGrid.AppendProperty(category, 4, "Starting Page", Me, "StartPage", "")
+        generalProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+        generalProperty.Property.Tag = PropertyTagEnumeration.Refresh
+        generalProperty.Property.Comment = "Sets the starting page for the header. Range 1 to 2."
 
-        gf = propGrid.AppendProperty(category, 4, "Page Count From", Me, "CountFromPage", "")
-        gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        gf.Property.Tag = PropertyTagEnumeration.Refresh
-        gf.Property.Comment = "Sets the page number to start the page count from. Useful when combining documents into a single package."
+        generalProperty = propGrid.AppendProperty(category, 4, "Page Count From", Me, "CountFromPage", "")
+        generalProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+        generalProperty.Property.Tag = PropertyTagEnumeration.Refresh
+        generalProperty.Property.Comment = "Sets the page number to start the page count from. Useful when combining documents into a single package."
 
-        gf = propGrid.AppendProperty(category, 4, "Padding", Me, "Padding", "")
-        gf.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
-        gf.Property.Tag = PropertyTagEnumeration.Refresh
-        gf.Property.Comment = "Sets the padding between the header and the document items in hundredths of an inch. Range 0 to 100."
+        generalProperty = propGrid.AppendProperty(category, 4, "Padding", Me, "Padding", "")
+        generalProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
+        generalProperty.Property.Tag = PropertyTagEnumeration.Refresh
+        generalProperty.Property.Comment = "Sets the padding between the header and the document items in hundredths of an inch. Range 0 to 100."
 
 
         ' Field rows are appended between the General and Line categories, so they show in
