@@ -60,45 +60,45 @@ Public Class MeanMedianMode
 	Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
 		If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 		Dim category As PropertyEnumerator = Nothing
-		Dim cd As PropertyEnumerator = Nothing
+		Dim prop As PropertyEnumerator = Nothing
 
 		category = GetInitialProperties(propGrid)
 
 		'****************************************************************************************************************************************************************
 		'Settings
 		'****************************************************************************************************************************************************************
-		cd = propGrid.AppendProperty(category, 2, "Operation", Me, "OperationType", "")
-		cd.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
-		cd.Property.Value.Look = New PropertyCheckboxLook
+		prop = propGrid.AppendProperty(category, 2, "Operation", Me, "OperationType", "")
+		prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+		prop.Property.Value.Look = New PropertyCheckboxLook
 		' One row per displayed value, so every checkbox shows.
-		cd.Property.HeightMultiplier = cd.Property.Value.GetDisplayedValues.Length
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-		cd.Property.Comment = "Sets the activity types. NOTE: If no activity types are selected, the activity will default to the Mean activity type."
+		prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop.Property.Comment = "Sets the activity types. NOTE: If no activity types are selected, the activity will default to the Mean activity type."
 
-		cd = propGrid.AppendProperty(category, 1, "Numbers", Me, "Numbers", "")
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-		cd.Property.Comment = "Sets the number of values in each set of numbers."
+		prop = propGrid.AppendProperty(category, 1, "Numbers", Me, "Numbers", "")
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop.Property.Comment = "Sets the number of values in each set of numbers."
 
 		' This text must match the 1 to 99 limits in the RangeHigh and RangeLow validators.
 		Dim dr As String = 1.ToString("N0", CultureInfo.CurrentCulture) & " to " & 99.ToString("N0", CultureInfo.CurrentCulture)
-		cd = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
-		cd.Property.Comment = "Sets the high end of the value range. Valid values: " & dr
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-		cd = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
-		cd.Property.Comment = "Sets the low end of the value range. Valid values: " & dr
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
+		prop.Property.Comment = "Sets the high end of the value range. Valid values: " & dr
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
+		prop.Property.Comment = "Sets the low end of the value range. Valid values: " & dr
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-		cd = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
-		cd.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-		cd.Property.Value.Look = New PropertyRadioButtonLook
+		prop = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
+		prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+		prop.Property.Value.Look = New PropertyRadioButtonLook
 		' One row per displayed value, so every radio button shows.
-		cd.Property.HeightMultiplier = cd.Property.Value.GetDisplayedValues.Length
-		cd.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
+		prop.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-		cd = propGrid.AppendProperty(category, 8001, "Decimals", Me, "Decimals", "")
-		cd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-		cd.Property.Comment = "Sets the number of decimal places in the numbers."
+		prop = propGrid.AppendProperty(category, 8001, "Decimals", Me, "Decimals", "")
+		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+		prop.Property.Comment = "Sets the number of decimal places in the numbers."
 
 		GetFinalProperties(propGrid)
 
