@@ -80,12 +80,12 @@ Public Class MeanMedianMode
 		prop.Property.Comment = "Sets the number of values in each set of numbers."
 
 		' This text must match the 1 to 99 limits in the RangeHigh and RangeLow validators.
-		Dim dr As String = 1.ToString("N0", CultureInfo.CurrentCulture) & " to " & 99.ToString("N0", CultureInfo.CurrentCulture)
+		Dim rangeText As String = 1.ToString("N0", CultureInfo.CurrentCulture) & " to " & 99.ToString("N0", CultureInfo.CurrentCulture)
 		prop = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
-		prop.Property.Comment = "Sets the high end of the value range. Valid values: " & dr
+		prop.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 		prop = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
-		prop.Property.Comment = "Sets the low end of the value range. Valid values: " & dr
+		prop.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
 		prop = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
