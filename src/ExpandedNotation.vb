@@ -118,50 +118,50 @@ Public Class ExpandedNotation
         End If
 
         Dim catInitial As PropertyEnumerator = Nothing
-        Dim pd As PropertyEnumerator = Nothing
+        Dim prop As PropertyEnumerator = Nothing
 
         catInitial = GetInitialProperties(propGrid)
 
         'Use Default Instructions.
-        pd = propGrid.AppendProperty(catInitial, 2, "Use Default Instructions", Me, "UseDefaultInstructions", "")
-        pd.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
-        pd.Property.Value.Look = New PropertyCheckboxLook
-        pd.Property.Tag = PropertyTagEnumeration.Refresh
-        pd.Property.Comment = "Sets whether the default instructions are used in place of any custom instructions."
+        prop = propGrid.AppendProperty(catInitial, 2, "Use Default Instructions", Me, "UseDefaultInstructions", "")
+        prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+        prop.Property.Value.Look = New PropertyCheckboxLook
+        prop.Property.Tag = PropertyTagEnumeration.Refresh
+        prop.Property.Comment = "Sets whether the default instructions are used in place of any custom instructions."
 
         'Task.
-        pd = propGrid.AppendProperty(catInitial, 3, "Task", Me, "Task", "")
-        pd.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-        pd.Property.Value.Look = New PropertyRadioButtonLook
+        prop = propGrid.AppendProperty(catInitial, 3, "Task", Me, "Task", "")
+        prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+        prop.Property.Value.Look = New PropertyRadioButtonLook
         ' The height equals the number of options, so every radio button shows.
-        pd.Property.HeightMultiplier = pd.Property.Value.GetDisplayedValues.Length
-        pd.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdateSecondary
-        pd.Property.Comment = "Sets the activity task."
+        prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdateSecondary
+        prop.Property.Comment = "Sets the activity task."
 
         'Range High.
         Dim msg As String = 1.ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " _
                           & 9999999999999L.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-        pd = propGrid.AppendProperty(catInitial, 1, "Range High", Me, "RangeHigh", "")
-        pd.Property.Comment = "Sets the high end of the value range. Valid values: " & msg
-        pd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop = propGrid.AppendProperty(catInitial, 1, "Range High", Me, "RangeHigh", "")
+        prop.Property.Comment = "Sets the high end of the value range. Valid values: " & msg
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Range Low.
-        pd = propGrid.AppendProperty(catInitial, 1, "Range Low", Me, "RangeLow", "")
-        pd.Property.Comment = "Sets the low end of the value range. Valid values: " & msg
-        pd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop = propGrid.AppendProperty(catInitial, 1, "Range Low", Me, "RangeLow", "")
+        prop.Property.Comment = "Sets the low end of the value range. Valid values: " & msg
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Distribution.
-        pd = propGrid.AppendProperty(catInitial, 3, "Distribution", Me, "Distribution", "")
-        pd.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-        pd.Property.Value.Look = New PropertyRadioButtonLook
-        pd.Property.HeightMultiplier = pd.Property.Value.GetDisplayedValues.Length
-        pd.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
-        pd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop = propGrid.AppendProperty(catInitial, 3, "Distribution", Me, "Distribution", "")
+        prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+        prop.Property.Value.Look = New PropertyRadioButtonLook
+        prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
+        prop.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Decimal Places.
-        pd = propGrid.AppendProperty(catInitial, 8001, "Decimals", Me, "DecimalPlaces", "")
-        pd.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        pd.Property.Comment = "Sets the number of decimal places."
+        prop = propGrid.AppendProperty(catInitial, 8001, "Decimals", Me, "DecimalPlaces", "")
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop.Property.Comment = "Sets the number of decimal places."
 
         GetFinalProperties(propGrid)
 
