@@ -86,36 +86,36 @@ Public Class Factors
             Throw New ArgumentNullException(NameOf(propGrid))
         End If
         Dim thisProp As PropertyEnumerator = Nothing
-        Dim model As PropertyEnumerator = Nothing
+        Dim prop As PropertyEnumerator = Nothing
         thisProp = GetInitialProperties(propGrid)
         ' Matches the 0 to 9999 bounds on the validators, shown in the current culture's number
         ' format, for example "0 to 9,999".
         Dim minMax As String = 0.ToString("N0", CultureInfo.CurrentCulture) _
                                 & " to " & 9999.ToString("N0", CultureInfo.CurrentCulture)
         'RangeHigh-------------------------------------------------------
-        model = propGrid.AppendProperty(thisProp, 1, "Range High", Me, NameOf(RangeHigh), "")
-        model.Property.Comment = "Sets the high end of the value range. Valid values: " & minMax
-        model.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop = propGrid.AppendProperty(thisProp, 1, "Range High", Me, NameOf(RangeHigh), "")
+        prop.Property.Comment = "Sets the high end of the value range. Valid values: " & minMax
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         'RangeLow-------------------------------------------------------
-        model = propGrid.AppendProperty(thisProp, 1, "Range Low", Me, NameOf(RangeLow), "")
-        model.Property.Comment = "Sets the low end of the value range. Valid values: " & minMax
-        model.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop = propGrid.AppendProperty(thisProp, 1, "Range Low", Me, NameOf(RangeLow), "")
+        prop.Property.Comment = "Sets the low end of the value range. Valid values: " & minMax
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         'Distribution-------------------------------------------------------
-        model = propGrid.AppendProperty(thisProp, 3, "Distribution", Me, NameOf(Distribution), "")
-        model.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-        model.Property.Value.Look = New PropertyRadioButtonLook
+        prop = propGrid.AppendProperty(thisProp, 3, "Distribution", Me, NameOf(Distribution), "")
+        prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+        prop.Property.Value.Look = New PropertyRadioButtonLook
         ' One row for each displayed option, two here ("Normal", "Balanced"), so each radio button
         ' has its own line.
-        model.Property.HeightMultiplier = model.Property.Value.GetDisplayedValues.Length
-        model.Property.Comment = "Determines whether numbers have a normal or balanced distribution " _
+        prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
+        prop.Property.Comment = "Determines whether numbers have a normal or balanced distribution " _
             & "of values across the selected range."
-        model.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         'IncludeOneAndNumber---------------------------------------------------------
-        model = propGrid.AppendProperty(thisProp, 2, "Include 1 and Number", Me, NameOf(IncludeOneAndNumber), "")
-        model.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
-        model.Property.Value.Look = New PropertyCheckboxLook
-        model.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
-        model.Property.Comment = "Sets whether 1 and the original number are included in the factors."
+        prop = propGrid.AppendProperty(thisProp, 2, "Include 1 and Number", Me, NameOf(IncludeOneAndNumber), "")
+        prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+        prop.Property.Value.Look = New PropertyCheckboxLook
+        prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
+        prop.Property.Comment = "Sets whether 1 and the original number are included in the factors."
         '(must be last item)---------------------------------------------------------
         GetFinalProperties(propGrid)
     End Sub
