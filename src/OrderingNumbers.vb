@@ -148,7 +148,7 @@ Public Class OrderingNumbers
 
 		' Uses the current culture's group separators, for example "-9,999,999 to 9,999,999" under
 		' en-US.
-		Dim range As String = CInt(-9999999).ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " & CInt(9999999).ToString("N0", Globalization.CultureInfo.CurrentCulture)
+		Dim range As String = (-9999999).ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " & 9999999.ToString("N0", Globalization.CultureInfo.CurrentCulture)
 
 		current = propGrid.AppendProperty(group, 1, "Range High", Me, "RangeHigh", "")
 		current.Property.Comment = "Sets the high end of the value range. Valid values: " & range
