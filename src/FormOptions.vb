@@ -30,7 +30,7 @@ Public Class FormOptions
             Case 2 : RadioButtonSlash.Checked = True
         End Select
         ' Only 0 means standard; any other stored value shows the Spanish layout.
-        If FormWorkspace.AppSettings.VerticalDivisionFormat = 0 Then
+        If FormWorkspace.AppSettings.VerticalDivisionFormat = Enumerations.VerticalDivisionEnum.Standard Then
             RadioButtonStandard.Checked = True
         Else
             RadioButtonSpanish.Checked = True
@@ -148,9 +148,9 @@ Public Class FormOptions
                 Case RadioButtonSlash.Checked : FormWorkspace.AppSettings.HorizontalDivisionFormat = 2
             End Select
             If RadioButtonStandard.Checked Then
-                FormWorkspace.AppSettings.VerticalDivisionFormat = 0
+                FormWorkspace.AppSettings.VerticalDivisionFormat = Enumerations.VerticalDivisionEnum.Standard
             Else
-                FormWorkspace.AppSettings.VerticalDivisionFormat = 1
+                FormWorkspace.AppSettings.VerticalDivisionFormat = Enumerations.VerticalDivisionEnum.Spanish
             End If
             FormWorkspace.AppSettings.MultiplicationOfFormat = TextBoxMultiplicationOf.Text
             FormWorkspace.AppSettings.DigitGrouping = CheckBoxDigitGrouping.Checked
