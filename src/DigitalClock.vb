@@ -301,10 +301,8 @@ Public Class DigitalClock
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clocks As DigitalClock
         ' This is a shallow copy, so the clone shares the same Font object as the original.
-        clocks = CType(Me.MemberwiseClone, DigitalClock)
-        Return clocks
+        Return Me.MemberwiseClone
     End Function
 #End Region
 
