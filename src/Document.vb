@@ -543,9 +543,7 @@ Public Class LineProperties
     Public Function Clone() As Object Implements ICloneable.Clone
         ' Every field is a Boolean, Color or Integer, so the memberwise copy is already
         ' independent of the original.
-        Dim newdoc As LineProperties = CType(Me.MemberwiseClone, LineProperties)
-
-        Return newdoc
+        Return Me.MemberwiseClone
     End Function
 
 End Class
@@ -933,8 +931,7 @@ Public Class NumberingProperties
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' All fields are enums, so the memberwise copy shares nothing with the original.
-        Dim newdoc As NumberingProperties = CType(Me.MemberwiseClone, NumberingProperties)
-        Return newdoc
+        Return Me.MemberwiseClone
 
     End Function
 
