@@ -167,8 +167,7 @@ Public Class ExponentsValueSet
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'shallow copy
-        Dim o As ExponentsValueSet = CType(Me.MemberwiseClone(), ExponentsValueSet)
-        Return o
+        Return Me.MemberwiseClone()
     End Function
 
 End Class
