@@ -84,9 +84,7 @@ Public Class FactorsValueSet 'Factors
     Function Clone() As Object Implements System.ICloneable.Clone
         ' The fields are an Integer, an immutable String and a Boolean, so the shallow copy is
         ' independent of the original.
-        Dim valueSet As FactorsValueSet = CType(MemberwiseClone(), FactorsValueSet)
-
-        Return valueSet
+        Return MemberwiseClone()
     End Function
 
 #End Region 'Methods
