@@ -19,8 +19,7 @@ Public Class FractionsCardinalNumberProperties
     ''' All fields are value types, so the member-wise copy is fully independent of the original.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim cardinalNumberPropertiesClone As FractionsCardinalNumberProperties = CType(Me.MemberwiseClone(), FractionsCardinalNumberProperties)
-        Return cardinalNumberPropertiesClone
+        Return Me.MemberwiseClone()
     End Function
 
     <Browsable(True)> _
