@@ -274,8 +274,7 @@ Public Class InputOutputTable
         ''' object as the original.
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim myCell As Cell = CType(MemberwiseClone(), Cell)
-            Return myCell
+            Return MemberwiseClone()
         End Function
 
     End Class
