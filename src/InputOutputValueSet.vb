@@ -66,7 +66,6 @@ Public Class InputOutputValueSet
     Public Function Clone() As Object Implements ICloneable.Clone
         ' The clone shares the same InputOutputValues collection, so changes through either
         ' object show in both.
-        Dim value As InputOutputValueSet = CType(MemberwiseClone(), InputOutputValueSet)
-        Return value
+        Return MemberwiseClone()
     End Function
 End Class
