@@ -14,8 +14,7 @@ Public Class LimitDifferencesProperties : Implements ICloneable
     Private _differenceMaximum As Integer = 20
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim copy As LimitDifferencesProperties = Me.MemberwiseClone
-        Return copy
+        Return Me.MemberwiseClone
     End Function
 
     <Browsable(True), _
