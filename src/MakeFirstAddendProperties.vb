@@ -11,9 +11,7 @@ Public Class MakeFirstAddendProperties : Implements ICloneable
     Private _distribution As Enumerations.DistributionEnumeration = Enumerations.DistributionEnumeration.Normal
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim cloned As MakeFirstAddendProperties = DirectCast(Me.MemberwiseClone(), MakeFirstAddendProperties)
-
-        Return cloned
+        Return Me.MemberwiseClone()
     End Function
 
     ''' <summary>
