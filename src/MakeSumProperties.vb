@@ -11,9 +11,7 @@ Public Class MakeSumProperties : Implements ICloneable
     Private _distribution As Enumerations.DistributionEnumeration = Enumerations.DistributionEnumeration.Normal
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim cloned As MakeSumProperties = DirectCast(Me.MemberwiseClone(), MakeSumProperties)
-
-        Return cloned
+        Return Me.MemberwiseClone()
     End Function
 
     ''' <summary>
