@@ -60,9 +60,7 @@ Public Class MultiplicationBoxValuesTable
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim newCell As Cell = Me.MemberwiseClone
-
-            Return newCell
+            Return Me.MemberwiseClone
 
         End Function
 
