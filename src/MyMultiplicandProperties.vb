@@ -28,8 +28,7 @@ Public Class MyMultiplicandProperties
     Public Function Clone() As Object Implements ICloneable.Clone
         ' Every field is a value type or a String, so a shallow copy gives an independent settings
         ' object.
-        Dim clonedSettings As MyMultiplicandProperties = MemberwiseClone()
-        Return clonedSettings
+        Return MemberwiseClone()
     End Function
 
     ''' <summary>
