@@ -31,9 +31,7 @@ Public Class NoRemaindersDividendProperties : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Every field is a Long, an enum or a Boolean, so the shallow copy does not share state
         ' with the original.
-        Dim prop As NoRemaindersDividendProperties = DirectCast(MyBase.MemberwiseClone(), NoRemaindersDividendProperties)
-
-        Return prop
+        Return MyBase.MemberwiseClone()
     End Function
 
 #End Region
