@@ -31,9 +31,7 @@ Public Class NoRemaindersDivisorProperties : Implements ICloneable
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Every field is a Long, an enum or a Boolean, so the shallow copy does not share state
         ' with the original.
-        Dim prop As NoRemaindersDivisorProperties = DirectCast(MyBase.MemberwiseClone(), NoRemaindersDivisorProperties)
-
-        Return prop
+        Return MyBase.MemberwiseClone()
     End Function
 
 #End Region
