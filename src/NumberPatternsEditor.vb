@@ -340,8 +340,7 @@ Public Class NumberPatternsValueSet
 
     Public Function Clone() As Object Implements ICloneable.Clone
         ' A shallow copy is enough because both members are immutable strings.
-        Dim copy As NumberPatternsValueSet = DirectCast(MemberwiseClone(), NumberPatternsValueSet)
-        Return copy
+        Return MemberwiseClone()
     End Function
 
 End Class
