@@ -29,8 +29,7 @@ Public Class MeanMedianModeElement
     End Property
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim myClone As MeanMedianModeElement = DirectCast(Me.MemberwiseClone(), MeanMedianModeElement)
-        Return myClone
+        Return Me.MemberwiseClone()
     End Function
 End Class
 
@@ -896,8 +895,7 @@ Public Class MeanMedianModeTable
         End Sub
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim myClone As Cell = DirectCast(Me.MemberwiseClone(), Cell)
-            Return myClone
+            Return Me.MemberwiseClone()
         End Function
     End Class
 
