@@ -319,8 +319,7 @@ Public Class MeanMedianModeValueSet
     End Sub
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' The copy shares the Values and Elements collections with the original.
-        Dim newObject As MeanMedianModeValueSet = CType(MemberwiseClone(), MeanMedianModeValueSet)
-        Return newObject
+        Return MemberwiseClone()
     End Function
 #End Region
 
