@@ -143,8 +143,7 @@ Public Class MeanMedianModeValueSet
         For r As Integer = 0 To values.Count - 1
             sum += values.Item(r)
         Next
-        Dim mean As Decimal = Decimal.Round(sum / (values.Count), 3)
-        Return mean
+        Return Decimal.Round(sum / (values.Count), 3)
     End Function
     Private Function FindTheMedian(ByVal values As MyCollections.TCollection(Of Decimal)) As Decimal
         Dim median As Decimal
@@ -162,8 +161,7 @@ Public Class MeanMedianModeValueSet
     End Function
     Private Function FindTheRange(ByVal values As MyCollections.TCollection(Of Decimal)) As Decimal
         ' Last minus first of the ordered values. For example, 2, 5, 9 gives 7.
-        Dim range As Decimal = values(values.Count - 1) - values(0)
-        Return range
+        Return values(values.Count - 1) - values(0)
     End Function
     Private Function FindTheMode(ByVal values As MyCollections.TCollection(Of Decimal)) As String
         Dim modeText As String = String.Empty
