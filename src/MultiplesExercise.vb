@@ -263,8 +263,6 @@ Public Class MultiplesValueSet
     ''' All fields are integers or strings, so a memberwise copy is independent.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedObject As MultiplesValueSet
-        clonedObject = CType(MemberwiseClone(), MultiplesValueSet)
-        Return clonedObject
+        Return MemberwiseClone()
     End Function
 End Class
