@@ -143,9 +143,7 @@ Public Class MultiplesExercise
         Return False
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim answer As String
-        answer = _valueSet.Solution
-        Return answer
+        Return _valueSet.Solution
     End Function
     Public Overrides Sub SetAnswerLineOptions(ByVal answerLineOptions As Properties.Common.AnswerLineProperties)
         _lines("answerLine").Visible = answerLineOptions.MyAnswerLineVisibility
