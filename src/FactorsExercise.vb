@@ -186,9 +186,7 @@ Public Class FactorsExercise
     ''' Used to fill the answer bank
     ''' </summary>
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim s As String = _valueSet.Solution
-
-        Return s
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineOptions(ByVal answerLineOptions As Properties.Common.AnswerLineProperties)
