@@ -29,10 +29,7 @@ Public Class MultiplicandProperties2
     ''' nothing that a change to one object could alter in the other.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newLayout As MultiplicandProperties2
-
-        newLayout = Me.MemberwiseClone()
-        Return newLayout
+        Return Me.MemberwiseClone()
     End Function
 
 #End Region
@@ -189,10 +186,7 @@ Public Class MultiplierProperties2
 
 #Region "Cloning"
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newLayout As MultiplierProperties2
-
-        newLayout = Me.MemberwiseClone()
-        Return newLayout
+        Return Me.MemberwiseClone()
     End Function
 
 #End Region
