@@ -263,7 +263,7 @@ Public Class OrderingNumbers
 							decimalPlaces = MyMath.Utilities.GetNumberOfDecimalPlaces(currentValue)
 							newValue = newValue * currentValue
 
-							If Not IsDuplicate1(newValue, values) Then
+							If Not IsDuplicate(newValue, values) Then
 								values.Add(newValue)
 								Exit For
 							End If
@@ -294,7 +294,7 @@ Public Class OrderingNumbers
 							newValue = MyRandom.Next(newMin, newMax + 1)
 							newValue = newValue * currentValue
 
-							If Not IsDuplicate1(newValue, values) Then
+							If Not IsDuplicate(newValue, values) Then
 								values.Add(newValue)
 								Exit For
 							End If
@@ -338,7 +338,7 @@ Public Class OrderingNumbers
 		End If
 	End Sub
 
-	Private Function IsDuplicate1(generatedValue As Decimal, generatedValues As TCollection(Of Decimal)) As Boolean
+	Private Function IsDuplicate(generatedValue As Decimal, generatedValues As TCollection(Of Decimal)) As Boolean
 		If generatedValues.Count > 0 Then
 			For ptr As Integer = 0 To generatedValues.Count - 1
 				If generatedValue = generatedValues(ptr) Then
