@@ -204,24 +204,24 @@ Public Class OrderingNumbersExercise
 
     Public Overloads Overrides Sub SetLocationTop(ByVal top As Integer)
         MyBase.SetLocationTop(top)
-        ' Here the index is a running top coordinate in pixels, not a count.
-        Dim index As Integer = top
+        ' labelTop runs down the column in pixels, from the exercise top.
+        Dim labelTop As Integer = top
         Dim answerLineIndex As Integer
         For Each label As Components.XLabel In m_labels
             If label.Key = "unordered" Then
-                label.Top = index
-                index += label.Height
+                label.Top = labelTop
+                labelTop += label.Height
             End If
         Next
 
-        index = top
+        labelTop = top
         For Each label As Components.XLabel In m_labels
             If label.Key = "ordered" Then
-                label.Top = index
-                index += label.Height
+                label.Top = labelTop
+                labelTop += label.Height
 
-                m_answerLines(answerLineIndex).Y1 = CInt(index - label.Height * 0.15)
-                m_answerLines(answerLineIndex).Y2 = CInt(index - label.Height * 0.15)
+                m_answerLines(answerLineIndex).Y1 = CInt(labelTop - label.Height * 0.15)
+                m_answerLines(answerLineIndex).Y2 = CInt(labelTop - label.Height * 0.15)
                 answerLineIndex += 1
             End If
         Next
