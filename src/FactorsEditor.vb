@@ -16,11 +16,11 @@ Public Class FactorsEditor
     End Sub
 
     Private Sub TextBox1_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
-        Dim type As Boolean = True
+        Dim allowed As Boolean = True
         ' The first Case that equals True wins: digits and control keys such as Backspace pass,
         ' and anything else is dropped. Pasted text skips this filter, so IsValidEdit checks
         ' again.
-        Select Case type
+        Select Case allowed
             Case = Char.IsNumber(e.KeyChar)
                 e.Handled = False
             Case = Char.IsControl(e.KeyChar)
