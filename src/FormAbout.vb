@@ -20,7 +20,7 @@ Public Class FormAbout
 
     End Sub
 
-    Private Sub FSplash_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormAbout_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         ' These fonts replace the designer fonts, so the three labels do not follow the form font.
         LabelApplicationName.Font = FontUtilities.GetSafeFont("Segoe UI", 22, FontStyle.Regular)
