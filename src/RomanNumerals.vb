@@ -82,18 +82,18 @@ Public Class RomanNumerals
     If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
     Dim anchor As PropertyEnumerator = Nothing
-    Dim locator As PropertyEnumerator = Nothing
+    Dim propEnum As PropertyEnumerator = Nothing
 
     anchor = GetInitialProperties(propGrid)
 
     '---Conversion
-    locator = propGrid.AppendProperty(anchor, 3, "Conversion", Me, "Conversion", "")
-    locator.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-    locator.Property.Value.Look = New PropertyRadioButtonLook
+    propEnum = propGrid.AppendProperty(anchor, 3, "Conversion", Me, "Conversion", "")
+    propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+    propEnum.Property.Value.Look = New PropertyRadioButtonLook
     ' One row per radio button, so the three conversion choices each get their own line.
-    locator.Property.HeightMultiplier = locator.Property.Value.GetDisplayedValues.Length
-    locator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
-    locator.Property.Comment = "Sets the conversion type."
+    propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues.Length
+    propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+    propEnum.Property.Comment = "Sets the conversion type."
 
     ' These bounds must match the PropertyValidator limits on RangeHigh and RangeLow, or the grid
     ' text will disagree with what is accepted.
@@ -101,22 +101,22 @@ Public Class RomanNumerals
                           (4999).ToString("N0", CultureInfo.CurrentCulture)
 
     '---Range High
-    locator = propGrid.AppendProperty(anchor, 1, "Range High", Me, "RangeHigh", "")
-    locator.Property.Comment = "Sets the high end of the value range. Valid values: " & range
-    locator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+    propEnum = propGrid.AppendProperty(anchor, 1, "Range High", Me, "RangeHigh", "")
+    propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & range
+    propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
     '---Range Low
-    locator = propGrid.AppendProperty(anchor, 1, "Range Low", Me, "RangeLow", "")
-    locator.Property.Comment = "Sets the low end of the value range. Valid values: " & range
-    locator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+    propEnum = propGrid.AppendProperty(anchor, 1, "Range Low", Me, "RangeLow", "")
+    propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & range
+    propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
     '---Distribution
-    locator = propGrid.AppendProperty(anchor, 3, "Distribution", Me, "Distribution", "")
-    locator.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-    locator.Property.Value.Look = New PropertyRadioButtonLook
-    locator.Property.HeightMultiplier = locator.Property.Value.GetDisplayedValues.Length
-    locator.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
-    locator.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
+    propEnum = propGrid.AppendProperty(anchor, 3, "Distribution", Me, "Distribution", "")
+    propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+    propEnum.Property.Value.Look = New PropertyRadioButtonLook
+    propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues.Length
+    propEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
+    propEnum.Property.Tag = Enumerations.PropertyTagEnumeration.ExerciseSetGenerate
 
     GetFinalProperties(propGrid)
   End Sub
