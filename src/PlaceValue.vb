@@ -417,12 +417,12 @@ Public Class PlaceValue
         iteratorRoundToSelections.MoveNext()
         iteratorRoundToSelections = iteratorRoundToSelections.Current.SelectChildren(XPathNodeType.Element)
         If iteratorRoundToSelections.Count > 0 Then
-            Dim permutesSelected As XPathNodeIterator
+            Dim selectionNodes As XPathNodeIterator
             Dim index As Integer
             Do While iteratorRoundToSelections.MoveNext()
-                permutesSelected = iteratorRoundToSelections.Current.SelectChildren(XPathNodeType.Element)
-                permutesSelected.Current.MoveToFirstAttribute()
-                RoundToCollection(index).Active = CBool(permutesSelected.Current.Value)
+                selectionNodes = iteratorRoundToSelections.Current.SelectChildren(XPathNodeType.Element)
+                selectionNodes.Current.MoveToFirstAttribute()
+                RoundToCollection(index).Active = CBool(selectionNodes.Current.Value)
                 index += 1
             Loop
         End If
