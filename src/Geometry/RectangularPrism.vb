@@ -37,7 +37,7 @@ Namespace Geometry
             'retrieve fractional values setting
             FractionalValues = valueSet.FractionalValues
 
-            Dim bias As Decimal = valueSet.ValuesAdjustment
+            Dim adjustment As Decimal = valueSet.ValuesAdjustment
 
             'set fraction values
             Dim wholeNumber1 As Integer = valueSet.Numerator1
@@ -50,9 +50,9 @@ Namespace Geometry
 
 
             'do calculation
-            Dim widthNumerator As Decimal = Width * bias
-            Dim heightNumerator As Decimal = Height * bias
-            Dim depthHumerator As Decimal = Depth * bias
+            Dim widthNumerator As Decimal = Width * adjustment
+            Dim heightNumerator As Decimal = Height * adjustment
+            Dim depthHumerator As Decimal = Depth * adjustment
 
             Dim widthCardinalValue As Decimal
             Dim heightCardinalValue As Decimal
