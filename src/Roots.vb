@@ -102,12 +102,12 @@ Public Class Roots
         pe.Property.HeightMultiplier = pe.Property.Value.GetDisplayedValues.Length
         pe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe.Property.Comment = "Sets the root values to find. NOTE: If no roots are selected, the activity will default to the square root."
-        Dim verificationString As String = 0.ToString("N0", CultureInfo.CurrentCulture) & " to " & 999999.ToString("N0", CultureInfo.CurrentCulture)
+        Dim rangeText As String = 0.ToString("N0", CultureInfo.CurrentCulture) & " to " & 999999.ToString("N0", CultureInfo.CurrentCulture)
         pe = propGrid.AppendProperty(initialpe, 1, "Range High", Me, "RangeHigh", "")
-        pe.Property.Comment = "Sets the high end of the value range. Valid values: " & verificationString
+        pe.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
         pe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe = propGrid.AppendProperty(initialpe, 1, "Range Low", Me, "RangeLow", "")
-        pe.Property.Comment = "Sets the low end of the value range. Valid values: " & verificationString
+        pe.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
         pe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe = propGrid.AppendProperty(initialpe, 3, "Distribution", Me, "Distribution", "")
         pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
