@@ -73,8 +73,8 @@ Public Class MetricMeasureValueSet : Implements ICloneable
 
         ' Decimal keeps the scale of its operands, so 2.5 * 1000 is 2500.0; trailing zeros are
         ' stripped before formatting.
-        Dim rational As Decimal = MyMath.Utilities.RemoveTrailingZerosInDecimal(ConvertedUnit.Value)
-        FormattedSolution = MyMath.Utilities.NumberToCurrentCultureFormat(rational)
+        Dim trimmedValue As Decimal = MyMath.Utilities.RemoveTrailingZerosInDecimal(ConvertedUnit.Value)
+        FormattedSolution = MyMath.Utilities.NumberToCurrentCultureFormat(trimmedValue)
 
     End Sub
 
