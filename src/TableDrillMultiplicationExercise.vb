@@ -118,12 +118,12 @@ Public Class TableDrillMultiplicationExercise
     Public Overrides Function Clone() As Object
         ' MemberwiseClone leaves MyValuesTable shared with the original. Only the flex table, the
         ' hints and the number label are copied.
-        Dim mine As TableDrillMultiplicationExercise = DirectCast(MemberwiseClone(), TableDrillMultiplicationExercise)
-        mine.MyFlexTable = DirectCast(MyFlexTable.Clone, FlexTable)
-        mine.MyHintsCollection = DirectCast(MyHintsCollection.Clone, Hints)
-        mine.ExerciseNumber = DirectCast(ExerciseNumber.Clone, XLabel)
+        Dim clonedExercise As TableDrillMultiplicationExercise = DirectCast(MemberwiseClone(), TableDrillMultiplicationExercise)
+        clonedExercise.MyFlexTable = DirectCast(MyFlexTable.Clone, FlexTable)
+        clonedExercise.MyHintsCollection = DirectCast(MyHintsCollection.Clone, Hints)
+        clonedExercise.ExerciseNumber = DirectCast(ExerciseNumber.Clone, XLabel)
 
-        Return mine
+        Return clonedExercise
     End Function
 
 #End Region
