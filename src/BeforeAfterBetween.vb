@@ -77,38 +77,38 @@ Public Class BeforeAfterBetween
 
     Public Overrides Sub GetProperties(propGrid As PropertyGrid)
         If propGrid Is Nothing Then Throw New ArgumentNullException(NameOf(propGrid))
-        Dim index As PropertyEnumerator = Nothing
-        Dim indexCurrent As PropertyEnumerator = Nothing
-        index = GetInitialProperties(propGrid)
+        Dim category As PropertyEnumerator = Nothing
+        Dim propEnum As PropertyEnumerator = Nothing
+        category = GetInitialProperties(propGrid)
 
         ' ActivityType is treated as a set of flags, so several checkboxes can be ticked at once
         ' and their values combined.
-        indexCurrent = propGrid.AppendProperty(index, 2, "Activity", Me, NameOf(ActivityType), "")
-        indexCurrent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
-        indexCurrent.Property.Value.Look = New PropertyCheckboxLook()
+        propEnum = propGrid.AppendProperty(category, 2, "Activity", Me, NameOf(ActivityType), "")
+        propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
+        propEnum.Property.Value.Look = New PropertyCheckboxLook()
         ' There is one row per displayed option, so Activity takes 4 rows and Distribution takes
         ' 2.
-        indexCurrent.Property.HeightMultiplier = indexCurrent.Property.Value.GetDisplayedValues.Length
-        indexCurrent.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        indexCurrent.Property.Comment = "Sets the activity types." &
+        propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues.Length
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum.Property.Comment = "Sets the activity types." &
             " NOTE: If no activity types are selected, the activity will default to the Before activity type."
 
         Dim valueRange As String = (-9999).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999).ToString("N0", CultureInfo.CurrentCulture)
-        indexCurrent = propGrid.AppendProperty(index, 1, "Range High", Me, NameOf(RangeHigh), "")
-        indexCurrent.Property.Comment = "Sets the high end of the value range. Valid values: " & valueRange
-        indexCurrent.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(category, 1, "Range High", Me, NameOf(RangeHigh), "")
+        propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & valueRange
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        indexCurrent = propGrid.AppendProperty(index, 1, "Range Low", Me, NameOf(RangeLow), "")
-        indexCurrent.Property.Comment = "Sets the low end of the value range. Valid values: " & valueRange
-        indexCurrent.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum = propGrid.AppendProperty(category, 1, "Range Low", Me, NameOf(RangeLow), "")
+        propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & valueRange
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        indexCurrent = propGrid.AppendProperty(index, 3, "Distribution", Me, NameOf(Distribution), "")
-        indexCurrent.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
-        indexCurrent.Property.Value.Look = New PropertyRadioButtonLook()
-        indexCurrent.Property.HeightMultiplier = indexCurrent.Property.Value.GetDisplayedValues.Length
-        indexCurrent.Property.Comment = "Determines whether numbers have a normal or balanced distribution" &
+        propEnum = propGrid.AppendProperty(category, 3, "Distribution", Me, NameOf(Distribution), "")
+        propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
+        propEnum.Property.Value.Look = New PropertyRadioButtonLook()
+        propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues.Length
+        propEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution" &
             " of values across the selected range."
-        indexCurrent.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
+        propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         GetFinalProperties(propGrid)
     End Sub
