@@ -421,7 +421,7 @@ Public Class MetricMeasure
         Dim unitPair As MetricUnitPair
 
         Dim x As Integer
-        Dim newExercise As MetricMeasureValueSet
+        Dim newValueSet As MetricMeasureValueSet
         ' Each pass through x adds exactly one value set, either a unique one or the forced one at
         ' index 1000. So ValueSets(y) for y < x always exists for the duplicate check.
         For x = 0 To NumberOfExercises - 1
@@ -454,13 +454,13 @@ Public Class MetricMeasure
                 Next
 
                 If Not match Then
-                    newExercise = New MetricMeasureValueSet
-                    newExercise.OriginalUnit.Value = newValue
-                    newExercise.OriginalUnit.Abbreviation = unitPair.OriginalUnit.Abbreviation
-                    newExercise.OriginalUnit.Level = unitPair.OriginalUnit.Level
-                    newExercise.ConvertedUnit.Abbreviation = unitPair.ConvertedUnit.Abbreviation
-                    newExercise.ConvertedUnit.Level = unitPair.ConvertedUnit.Level
-                    ValueSets.Add(newExercise)
+                    newValueSet = New MetricMeasureValueSet
+                    newValueSet.OriginalUnit.Value = newValue
+                    newValueSet.OriginalUnit.Abbreviation = unitPair.OriginalUnit.Abbreviation
+                    newValueSet.OriginalUnit.Level = unitPair.OriginalUnit.Level
+                    newValueSet.ConvertedUnit.Abbreviation = unitPair.ConvertedUnit.Abbreviation
+                    newValueSet.ConvertedUnit.Level = unitPair.ConvertedUnit.Level
+                    ValueSets.Add(newValueSet)
                     Exit Do
 
                 Else
@@ -469,13 +469,13 @@ Public Class MetricMeasure
                     ' each exercise slot gets exactly one value set, and ShowDuplicates is raised
                     ' afterwards.
                     If index = 1000 Then
-                        newExercise = New MetricMeasureValueSet
-                        newExercise.OriginalUnit.Value = newValue
-                        newExercise.OriginalUnit.Abbreviation = unitPair.OriginalUnit.Abbreviation
-                        newExercise.OriginalUnit.Level = unitPair.OriginalUnit.Level
-                        newExercise.ConvertedUnit.Abbreviation = unitPair.ConvertedUnit.Abbreviation
-                        newExercise.ConvertedUnit.Level = unitPair.ConvertedUnit.Level
-                        ValueSets.Add(newExercise)
+                        newValueSet = New MetricMeasureValueSet
+                        newValueSet.OriginalUnit.Value = newValue
+                        newValueSet.OriginalUnit.Abbreviation = unitPair.OriginalUnit.Abbreviation
+                        newValueSet.OriginalUnit.Level = unitPair.OriginalUnit.Level
+                        newValueSet.ConvertedUnit.Abbreviation = unitPair.ConvertedUnit.Abbreviation
+                        newValueSet.ConvertedUnit.Level = unitPair.ConvertedUnit.Level
+                        ValueSets.Add(newValueSet)
                         DuplicateCount += 1
                     End If
                 End If
