@@ -490,12 +490,8 @@ Public Class CircleNumbersValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim clonedSet As CircleNumbersValueSet = CType(MemberwiseClone(), CircleNumbersValueSet)
-        clonedSet._numbers = New TCollection(Of Decimal)
-        clonedSet.Copy(_numbers)
-        clonedSet._selectedNumbers = New TCollection(Of Decimal)
-        For i As Integer = 0 To _selectedNumbers.Count - 1
-            clonedSet._selectedNumbers.Add(_selectedNumbers(i))
-        Next
+        clonedSet._numbers = CType(_numbers.Clone(), TCollection(Of Decimal))
+        clonedSet._selectedNumbers = CType(_selectedNumbers.Clone(), TCollection(Of Decimal))
 
         Return clonedSet
     End Function

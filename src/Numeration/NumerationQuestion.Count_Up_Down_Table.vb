@@ -1065,10 +1065,7 @@ Namespace Numeration
         Public Function Clone() As Object Implements System.ICloneable.Clone
             Dim cuvs As CountUpDownValueSet = CType(MyBase.MemberwiseClone(), CountUpDownValueSet)
             cuvs.Hints = CType(Me.Hints.Clone(), Hints)
-            cuvs._values = New TCollection(Of Integer)
-            For Each v As Integer In _values
-                cuvs._values.Add(v)
-            Next
+            cuvs._values = CType(_values.Clone(), TCollection(Of Integer))
             Return cuvs
         End Function
     End Class
