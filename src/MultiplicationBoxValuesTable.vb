@@ -278,21 +278,15 @@ Public Class MultiplicationBoxValuesTable
 
         Dim newTable As MultiplicationBoxValuesTable = Me.MemberwiseClone
 
-        Dim newCells As New MyCollections.TCollection(Of Cell)
-        Dim cellMap As New System.Collections.Generic.Dictionary(Of Cell, Cell)
-        For Each cell As Cell In Cells
-            Dim newCell As Cell = CType(cell.Clone, Cell)
-            cellMap(cell) = newCell
-            newCells.Add(newCell)
-        Next
+        Dim newCells As MyCollections.TCollection(Of Cell) = CType(Cells.Clone, MyCollections.TCollection(Of Cell))
         newTable.Cells = newCells
 
+        ' Build numbers the cells in the order of Cells, so Index finds each cell's copy.
         Dim newColumns As New MyCollections.TCollection(Of Column)
         For Each column As Column In Columns
-            Dim newColumn As Column = CType(column.Clone, Column)
-            newColumn.Cells = New MyCollections.TCollection(Of Cell)
+            Dim newColumn As New Column
             For Each cell As Cell In column.Cells
-                newColumn.Cells.Add(cellMap(cell))
+                newColumn.Cells.Add(newCells(cell.Index))
             Next
             newColumns.Add(newColumn)
         Next
@@ -300,10 +294,9 @@ Public Class MultiplicationBoxValuesTable
 
         Dim newRows As New MyCollections.TCollection(Of Row)
         For Each row As Row In Rows
-            Dim newRow As Row = CType(row.Clone, Row)
-            newRow.Cells = New MyCollections.TCollection(Of Cell)
+            Dim newRow As New Row
             For Each cell As Cell In row.Cells
-                newRow.Cells.Add(cellMap(cell))
+                newRow.Cells.Add(newCells(cell.Index))
             Next
             newRows.Add(newRow)
         Next
