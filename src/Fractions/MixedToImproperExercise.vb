@@ -291,7 +291,12 @@ Namespace Fractions
         End Sub
 
         Public Overrides Sub ApplyKeyColorChange(keyColor As Color)
-            ImproperFractionDisplay.SetColor(keyColor)
+            ' Only the answer side takes the key colour, as in RefreshStructureFormat.
+            If m_valueSet.MixedToImproper Then
+                ImproperFractionDisplay.SetColor(keyColor)
+            Else
+                MixedNumberDisplay.SetColor(keyColor)
+            End If
         End Sub
 
         Public Overrides Sub Draw(graphics As Graphics, offsetLeft As Integer, offsetTop As Integer, zoom As Single, myStringFormat As StringFormat, drawKey As Boolean, toPrinter As Boolean)
