@@ -139,6 +139,13 @@ Namespace Fractions
             Dim mixedNumerator = mixedNumber.Numerator
             Dim mixedDenominator = mixedNumber.Denominator
 
+            ' As in the constructor, a mixed-number answer shows its fraction part reduced.
+            If Not m_valueSet.MixedToImproper AndAlso m_answersInLowestTerms Then
+                Dim m_gcd As Integer = GCD(mixedNumerator, mixedDenominator)
+                mixedNumerator \= m_gcd
+                mixedDenominator \= m_gcd
+            End If
+
             MixedNumberDisplay.SetValues(mixedNumerator, mixedDenominator, mixedNumber.CardinalNumber)
 
         End Sub
