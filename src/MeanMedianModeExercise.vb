@@ -63,7 +63,7 @@ Public Class MeanMedianModeExercise
         Return String.Empty
     End Function
     Public Overrides Sub SetAnswerLineOptions(ByVal answerLineOptions As Properties.Common.AnswerLineProperties)
-        m_Table.SetAnswerLineVisibility(Visible)
+        m_Table.SetAnswerLineVisibility(answerLineOptions.MyAnswerLineVisibility)
     End Sub
     Public Overrides Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
         MyBase.AdjustLocationLeft(leftAdjustment)

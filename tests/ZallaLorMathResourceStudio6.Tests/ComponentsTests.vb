@@ -52,7 +52,7 @@ Public Class ComponentsTests
         Assert.IsType(Of Bitmap)(manager.GetObject("BadImage"))
     End Sub
 
-    Private Shared Function CountPixels(bitmap As Bitmap, wanted As Func(Of Color, Boolean)) As Integer
+    Friend Shared Function CountPixels(bitmap As Bitmap, wanted As Func(Of Color, Boolean)) As Integer
         Dim count As Integer
         For x As Integer = 0 To bitmap.Width - 1
             For y As Integer = 0 To bitmap.Height - 1

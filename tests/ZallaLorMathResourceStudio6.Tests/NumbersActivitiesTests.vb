@@ -276,6 +276,32 @@ Public Class NumbersActivitiesTests
         Assert.Equal(widths(0), widths(1))
     End Sub
 
+    ''' <summary>
+    ''' The answer blanks are underlined as the answer line option says, whatever the exercise's own
+    ''' Visible holds. The text is drawn white, so only the black answer lines count.
+    ''' </summary>
+    <Fact>
+    Public Sub MeanMedianModeAnswerLinesFollowTheAnswerLineOption()
+        Dim valueSet As New MeanMedianModeValueSet
+        valueSet.LoadValues(New MyCollections.TCollection(Of Decimal) From {1D, 2D, 6D}, New ArrayList From {1, 2})
+        Dim font As New System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 12)
+        For Each shown As Boolean In {True, False}
+            Dim exercise As New MeanMedianModeExercise(valueSet) With {.Visible = Not shown}
+            exercise.CreateStructure()
+            exercise.RefreshStructureFormat(font, System.Drawing.Color.White, System.Drawing.Color.White)
+            exercise.RefreshExerciseNumber(font, System.Drawing.Color.White)
+            exercise.SetAnswerLineOptions(New Properties.Common.AnswerLineProperties With {.MyAnswerLineVisibility = shown})
+            exercise.CalculateDimensions()
+            exercise.SetLocationLeft(0, 400)
+            exercise.SetLocationTop(0)
+            Using bitmap As New System.Drawing.Bitmap(400, 100), graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap), format As New System.Drawing.StringFormat
+                graphics.Clear(System.Drawing.Color.White)
+                exercise.Draw(graphics, 0, 0, 1, format, False, False)
+                Assert.Equal(shown, ComponentsTests.CountPixels(bitmap, Function(c) c.R < 90) > 0)
+            End Using
+        Next
+    End Sub
+
     <Fact>
     Public Sub ExponentsOfNegativeBasesAndNegativeExponents()
         Dim enclosed As New ExponentsValueSet With {.Base = -2, .Exponent = 2, .EncloseNegativeValues = True}
