@@ -406,14 +406,14 @@ Namespace Fractions
 
         Public Overrides Function ToString() As String
             Try
-                ' A zero numerator, or a denominator of 0 or 1, prints only the whole part. The
-                ' numerator must therefore already be folded into the whole part, as
-                ' Normalize(True) does.
+                ' A zero numerator, or a denominator of 0, prints only the whole part. A
+                ' denominator of 1 prints the whole value, as ToDecimal gives it: 2/1 (4/2 in
+                ' lowest terms) prints 2.
                 If Me._numerator = 0 Then
                     Return String.Format(CultureInfo.InvariantCulture, "{0}", Utilities.NumberToCurrentCultureFormat(Me._cardinalNumber))
                 End If
                 If Me._denominator = 0 Or Me._denominator = 1 Then
-                    Return String.Format(CultureInfo.InvariantCulture, "{0}", Utilities.NumberToCurrentCultureFormat(Me._cardinalNumber))
+                    Return String.Format(CultureInfo.InvariantCulture, "{0}", Utilities.NumberToCurrentCultureFormat(Me.ToDecimal()))
                 End If
 
                 If CardinalNumber = 0 Then

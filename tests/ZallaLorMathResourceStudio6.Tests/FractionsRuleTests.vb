@@ -158,6 +158,17 @@ Public Class FractionsRuleTests
         Assert.Equal(9.2, readPercent.Solution, 6)
     End Sub
 
+    ''' <summary>In lowest terms 4/2 is 2/1, and a subtraction below zero keeps -2/1 after Normalize.</summary>
+    <Fact>
+    Public Sub AnswersOverOneShowTheirWholeValue()
+        Dim improperRectangle As New FractionRectanglesValueSet With {.Fraction = New Fraction(4, 2, 0), .LowestTerms = True}
+        improperRectangle.CalculateSolution()
+        Assert.Equal("2", improperRectangle.AcquireFormattedSolution())
+        Dim belowZero As New MixedOperationsValueSet With {.Operation = "subtraction", .Fraction1 = New Fraction(1, 2, 0), .Fraction2 = New Fraction(5, 2, 0)}
+        belowZero.CalculateSolution()
+        Assert.Equal("-2", belowZero.AcquireFormattedSolution())
+    End Sub
+
     ''' <summary>
     ''' Runs EditItem on the first exercise while a timer types the values into the editor's boxes
     ''' (in the order they sit in its group box) and presses OK, as a person would.
