@@ -94,12 +94,13 @@ Public Class CountingTableExercise
   End Function
   '------------------------------------------------------------
   Public Overrides Function Clone() As Object
-    ' After MemberwiseClone, the flex table, hints and number label are replaced with clones,
-    ' while MyValuesTable stays shared between the original and the copy.
+    ' After MemberwiseClone, the values table, flex table, hints and number label are replaced
+    ' with clones, so the original and the copy share none of them.
     Dim newTable As CountingTableExercise = CType(Me.MemberwiseClone(), CountingTableExercise)
+    newTable.MyValuesTable = CType(MyValuesTable.Clone, MyMath.ValuesTable)
 
 
-    newTable.MyFlexTable = CType(MyFlexTable.Clone, Components.FlexTable)    '---Values Table can alter shareable
+    newTable.MyFlexTable = CType(MyFlexTable.Clone, Components.FlexTable)
     newTable.MyHintsCollection = CType(MyHintsCollection.Clone, MySystem.Hints)        '---Make a clone of it.
         newTable.ExerciseNumber = CType(ExerciseNumber.Clone(), Components.XLabel)
 

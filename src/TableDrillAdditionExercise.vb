@@ -87,8 +87,9 @@ Public Class TableDrillAdditionExercise
     Public Overrides Function Clone() As Object
         Dim myClone As TableDrillAdditionExercise = DirectCast(Me.MemberwiseClone(), TableDrillAdditionExercise)
 
-        ' The table, hints and label are cloned so that changing the copy's display does not
-        ' change the original.
+        ' The values table, table, hints and label are cloned so that changing the copy's values
+        ' or display does not change the original.
+        myClone.MyValuesTable = DirectCast(Me.MyValuesTable.Clone(), MyMath.ValuesTable)
         myClone.MyFlexTable = DirectCast(Me.MyFlexTable.Clone(), Components.FlexTable)
         myClone.MyHintsCollection = DirectCast(Me.MyHintsCollection.Clone(), MySystem.Hints)
         myClone.ExerciseNumber = DirectCast(Me.ExerciseNumber.Clone, Components.XLabel)

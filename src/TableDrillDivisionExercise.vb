@@ -75,9 +75,9 @@ Public Class TableDrillDivisionExercise
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MyValuesTable is not reassigned here, so the copy and the original share the same values
-        ' table.
+        ' The values table is copied too, so the copy and the original do not share it.
         Dim c As TableDrillDivisionExercise = CType(MemberwiseClone(), TableDrillDivisionExercise)   'create a shallow copy
+        c.MyValuesTable = CType(Me.MyValuesTable.Clone, MyMath.ValuesTable)
         c.MyFlexTable = CType(Me.MyFlexTable.Clone, Components.FlexTable)
         c.MyHintsCollection = CType(Me.MyHintsCollection.Clone, MySystem.Hints)
         c.ExerciseNumber = CType(Me.ExerciseNumber.Clone, Components.XLabel)

@@ -116,9 +116,10 @@ Public Class TableDrillMultiplicationExercise
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone leaves MyValuesTable shared with the original. Only the flex table, the
-        ' hints and the number label are copied.
+        ' The values table, the flex table, the hints and the number label are copied, so the copy
+        ' shares none of them with the original.
         Dim clonedExercise As TableDrillMultiplicationExercise = DirectCast(MemberwiseClone(), TableDrillMultiplicationExercise)
+        clonedExercise.MyValuesTable = DirectCast(MyValuesTable.Clone, MyMath.ValuesTable)
         clonedExercise.MyFlexTable = DirectCast(MyFlexTable.Clone, FlexTable)
         clonedExercise.MyHintsCollection = DirectCast(MyHintsCollection.Clone, Hints)
         clonedExercise.ExerciseNumber = DirectCast(ExerciseNumber.Clone, XLabel)

@@ -64,9 +64,10 @@ Public Class TableDrillSubtractionExercise
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone leaves MyValuesTable shared with the original; only the flex table,
-        ' hints and exercise number are cloned separately.
+        ' The values table, flex table, hints and exercise number are cloned separately, so the
+        ' copy shares none of them with the original.
         Dim TDSE As TableDrillSubtractionExercise = DirectCast(MemberwiseClone(), TableDrillSubtractionExercise)
+        TDSE.MyValuesTable = DirectCast(MyValuesTable.Clone, MyMath.ValuesTable)
         TDSE.MyFlexTable = DirectCast(MyFlexTable.Clone, Components.FlexTable)
         TDSE.MyHintsCollection = DirectCast(MyHintsCollection.Clone, MySystem.Hints)
         TDSE.ExerciseNumber = DirectCast(ExerciseNumber.Clone, Components.XLabel)

@@ -160,6 +160,28 @@ Public Class ExerciseFamiliesTests
         End Try
     End Sub
 
+    ''' <summary>A copy of a table exercise keeps its own numbers: changing and working out the copy leaves the original as it was.</summary>
+    <Theory>
+    <InlineData("Table Drills Addition")>
+    <InlineData("Table Drills Subtraction")>
+    <InlineData("Table Drills Multiplication")>
+    <InlineData("Table Drills Division")>
+    <InlineData("Counting Tables")>
+    Public Sub CopiedTableExerciseKeepsItsOwnValues(listName As String)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Try
+            Dim original As TableExercise = CType(AddFromMenu(workspace, listName).Items(0), TableExercise)
+            Dim values As Func(Of TableExercise, Integer()) = Function(exercise) exercise.MyValuesTable.Cells.Select(Function(cell) cell.Value).ToArray()
+            Dim before As Integer() = values(original)
+            Dim copy As TableExercise = CType(original.Clone(), TableExercise)
+            copy.MyValuesTable.Cells(1).Value += 5
+            copy.CalculateSolution()
+            Assert.Equal(before, values(original))
+        Finally
+            workspace.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>Ones set to regroup and tens set not to: every sum carries from the ones and not from the tens.</summary>
     <Fact>
     Public Sub RegroupingFollowsTheColumnSettings()
