@@ -148,9 +148,12 @@ Namespace Items
 		End Sub
 
 		Public Overrides Function Clone() As Object
-			' MemberwiseClone copies field references, so the clone and this item share the same
-			' tick and label collections.
+			' MemberwiseClone copies field references, so the tick and label collections are cloned
+			' for the clone to move apart from this item.
 			Dim myLine As FractionLineItem = CType(Me.MemberwiseClone, FractionLineItem)
+			myLine.UnitLabels = CType(UnitLabels.Clone(), XLabelCollection)
+			myLine.UnitLines = CType(UnitLines.Clone(), XLineCollection)
+			myLine.FractionLines = CType(FractionLines.Clone(), XLineCollection)
 			Return myLine
 		End Function
 
