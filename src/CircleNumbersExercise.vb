@@ -243,6 +243,9 @@ Public Class CircleNumbersExercise
                 If form.TextBoxArray(i).Text <> String.Empty Then
                     number = CDec(form.TextBoxArray(i).Text)
                     m_valueSet.Numbers.Add(number)
+                    ' Matched grouping shows every number to DecimalPlaces, so they grow to the places
+                    ' of a typed number instead of rounding it.
+                    m_valueSet.DecimalPlaces = Math.Max(m_valueSet.DecimalPlaces, GetNumberOfDecimalPlaces(number))
                 End If
             Next
 

@@ -284,6 +284,9 @@ Public Class OrderingNumbersExercise
                     ' not a number.
                     number = CType(editDialog.TextBoxArray(index).Text, Decimal)
                     m_valueSet.Numbers.Add(number)
+                    ' Matched grouping shows every number to DecimalPlaces, so they grow to the places
+                    ' of a typed number instead of rounding it.
+                    m_valueSet.DecimalPlaces = Math.Max(m_valueSet.DecimalPlaces, MyMath.Utilities.GetNumberOfDecimalPlaces(number))
                 End If
 
             Next

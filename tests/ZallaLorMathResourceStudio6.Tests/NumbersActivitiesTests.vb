@@ -136,6 +136,39 @@ Public Class NumbersActivitiesTests
     End Sub
 
     ''' <summary>
+    ''' 4.5 typed into a number of a matched set of whole numbers shows as 4.5, not rounded to the
+    ''' set's places (to 5, like a 5 beside it).
+    ''' </summary>
+    <Theory>
+    <InlineData("Ordering Numbers", GetType(OrderingNumbersExercise))>
+    <InlineData("Circle the Numbers", GetType(CircleNumbersExercise))>
+    Public Sub MatchedNumbersSetShowsAnEditedDecimalAsTyped(listName As String, exerciseType As Type)
+        Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
+        Dim typed As String = 4.5D.ToString(Globalization.CultureInfo.CurrentCulture)
+        Dim editorFill As New Timer With {.Interval = 200}
+        AddHandler editorFill.Tick, Sub()
+                                        For Each editor As OrderingNumbersEditor In Application.OpenForms.OfType(Of OrderingNumbersEditor)().ToList()
+                                            editor.TextBoxArray(0).Text = typed
+                                            CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
+                                        Next
+                                    End Sub
+        Try
+            Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, listName)
+            Dim view As UDocumentView = TimeMeasureGeometryActivityTests.SelectedView(workspace)
+            CallByName(added, "Grouping", CallType.Let, 1)
+            added.ExerciseSetGenerate()
+            editorFill.Start()
+            Assert.True(added.EditItem(added.Items(0)))
+            DocumentTests.Run(view, "RefreshActiveElementAndBuild")
+            Dim labels As Components.XLabelCollection = CType(exerciseType.GetField("m_labels", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(added.Items(0)), Components.XLabelCollection)
+            Assert.Contains(typed, labels.Cast(Of Components.XLabel)().Select(Function(label) label.Text))
+        Finally
+            editorFill.Dispose()
+            workspace.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A root of 0 pasted into the Roots editor is refused on OK (the set offers roots 2 to 6), so
     ''' the exercise keeps its root and Cancel then closes the editor.
     ''' </summary>
