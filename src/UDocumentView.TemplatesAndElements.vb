@@ -658,6 +658,9 @@ Partial Public Class UDocumentView
         ' Selection and page are refreshed only when the move succeeded.
         If activeSection.MoveElementUp() Then
             Try
+                ' The moved element is a clone: its exercises are rebuilt on the data its set saves,
+                ' as after Paste.
+                activeSection.AcquireActiveDataElement().SetupAfterOpen(DocumentPages.PageInsideWidth)
                 ' Refresh after successfully moving the object.
                 Me.DocumentData.SelectedObject = activeSection.AcquireActiveDataElement()
                 LoadElementPropertyGrid(Me.DocumentData.SelectedObject)
@@ -684,6 +687,7 @@ Partial Public Class UDocumentView
     Public Sub MoveItemDown()
         Dim activeSection As Section = Me.AcquireActiveDataSection()
         If activeSection.MoveElementDown Then
+            activeSection.AcquireActiveDataElement().SetupAfterOpen(DocumentPages.PageInsideWidth)
             ' Refresh after successfully moving the object.
 
             Me.DocumentData.SelectedObject = activeSection.AcquireActiveDataElement()

@@ -80,14 +80,15 @@ Public Class TimeMeasureGeometryActivityTests
     End Sub
 
     ''' <summary>
-    ''' Edit on one money exercise, after Shuffle or after Undo (which puts back a clone of the set),
-    ''' takes the new amount from its editor and changes that exercise's answer, in the set and in
-    ''' the document saved and opened again.
+    ''' Edit on one money exercise, after Shuffle, after Undo (which puts back a clone of the set) or
+    ''' after Move Up (which moves a clone of it), takes the new amount from its editor and changes
+    ''' that exercise's answer, in the set and in the document saved and opened again.
     ''' </summary>
     <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub EditingAMoneyExerciseChangesItsAnswer(afterUndo As Boolean)
+    <InlineData("Shuffle")>
+    <InlineData("Undo")>
+    <InlineData("Move")>
+    Public Sub EditingAMoneyExerciseChangesItsAnswer(after As String)
         Dim workspace As FormWorkspace = NumberFactsRuleTests.StartWorkspace()
         Dim editorFill As New Timer With {.Interval = 200}
         AddHandler editorFill.Tick, Sub()
@@ -96,15 +97,19 @@ Public Class TimeMeasureGeometryActivityTests
                                             CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
                                         Next
                                     End Sub
-        Dim filePath As String = Path.Combine(Path.GetTempPath(), "money-edit-" & afterUndo & ".mrd")
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), "money-edit-" & after & ".mrd")
         Try
             Dim added As ExerciseSet = ExerciseFamiliesTests.AddFromMenu(workspace, "Money in Words")
             Dim view As UDocumentView = SelectedView(workspace)
-            If afterUndo Then
+            If after = "Undo" Then
                 ' Changed instructions put the document on the undo stack.
                 added.Instructions.Text = "Write the amounts in words."
                 DocumentTests.Run(view, "RefreshActiveElementAndBuild")
                 view.Undo()
+                added = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+            ElseIf after = "Move" Then
+                ExerciseFamiliesTests.AddFromMenu(workspace, "Money in Words")
+                view.MoveItemUp()
                 added = CType(view.DocumentData.Sections(0).DataElements(0), ExerciseSet)
             Else
                 added.Shuffle()
