@@ -313,9 +313,12 @@ Public Class MultiplicationXWholeNumbersExercise
 
     Public Overrides Function Clone() As Object
         Dim item As MultiplicationXWholeNumbersExercise
-        ' MemberwiseClone shares references, so the displays, labels, lines and exercise number
-        ' are cloned separately. Otherwise, moving the copy would also move the original.
+        ' MemberwiseClone shares references, so the value set, displays, labels, lines and exercise
+        ' number are cloned separately. Otherwise, moving or editing the copy would also change the
+        ' original.
         item = MyBase.MemberwiseClone()
+
+        item._valueSet = CType(_valueSet.Clone(), MultiplicationXWholeNumbersValueSet)
 
         item.Fraction1Display = Fraction1Display.Clone
         item.Fraction2Display = Fraction2Display.Clone

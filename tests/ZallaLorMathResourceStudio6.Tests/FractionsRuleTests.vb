@@ -233,6 +233,22 @@ Public Class FractionsRuleTests
         Assert.Equal("2 2/3", CType(mixed.Items(0), Items.Exercise).AcquireFormattedSolution())
     End Sub
 
+    ''' <summary>A copy of a set (as Copy and Move up/down make it) is edited without changing what the original saves.</summary>
+    <Fact>
+    Public Sub EditingACopiedSetLeavesTheOriginalAsItWas()
+        Dim edits As New Dictionary(Of DocData.ExerciseSet, String()) From {
+            {New MultiplicationXWholeNumbers, {"2", "4", "3"}}
+        }
+        For Each edit As KeyValuePair(Of DocData.ExerciseSet, String()) In edits
+            edit.Key.ExerciseSetGenerate()
+            Dim saved As New StringWriter(), savedAfter As New StringWriter()
+            edit.Key.WriteElement(New XmlTextWriter(saved)).Flush()
+            Assert.True(EditFirst(CType(edit.Key.Clone(), DocData.ExerciseSet), edit.Value))
+            edit.Key.WriteElement(New XmlTextWriter(savedAfter)).Flush()
+            Assert.Equal(saved.ToString(), savedAfter.ToString())
+        Next
+    End Sub
+
     Private Shared Function RoundTrip(write As Func(Of XmlTextWriter, XmlTextWriter)) As Xml.XPath.XPathNodeIterator
         Dim sw As New StringWriter()
         write(New XmlTextWriter(sw)).Flush()
