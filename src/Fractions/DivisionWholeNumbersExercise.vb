@@ -274,9 +274,11 @@ Namespace Fractions
 
         Public Overrides Function Clone() As Object
             ' MemberwiseClone shares references, so every drawable part is replaced to let the
-            ' copy be positioned on its own. _valueSet is not replaced, so the clone and the
-            ' original hold the same value set.
+            ' copy be positioned on its own, and _valueSet is cloned so that editing the copy
+            ' leaves the original's values alone.
             Dim clonedExercise As DivisionWholeNumbersExercise = CType(Me.MemberwiseClone, DivisionWholeNumbersExercise)
+
+            clonedExercise._valueSet = CType(_valueSet.Clone, DivisionWholeNumbersValueSet)
 
             clonedExercise._fraction1Display = CType(_fraction1Display.Clone, XFractionLabel)
             clonedExercise._fraction2Display = CType(_fraction2Display.Clone, XFractionLabel)
