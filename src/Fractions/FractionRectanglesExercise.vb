@@ -305,6 +305,7 @@ Public Class FractionRectanglesExercise
         'shallow clone
         Dim e As FractionRectanglesExercise = CType(MemberwiseClone(), FractionRectanglesExercise)
         'deep cloning of members
+        e.ValueSet = CType(ValueSet.Clone(), FractionRectanglesValueSet)
         e.m_rectangle = CType(m_rectangle.Clone(), FractionRectangle)
         e.m_fractionLabel = CType(m_fractionLabel.Clone(), XFractionLabel)
         e.m_labels = CType(m_labels.Clone(), XLabelCollection)

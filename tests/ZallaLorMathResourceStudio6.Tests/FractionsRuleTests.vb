@@ -238,7 +238,8 @@ Public Class FractionsRuleTests
     Public Sub EditingACopiedSetLeavesTheOriginalAsItWas()
         Dim edits As New Dictionary(Of DocData.ExerciseSet, String()) From {
             {New MultiplicationXWholeNumbers, {"2", "4", "3"}},
-            {New DivisionWholeNumbers With {.Task = TaskEnumeration.FractionsByWholeNumbers}, {"2", "4", "3"}}
+            {New DivisionWholeNumbers With {.Task = TaskEnumeration.FractionsByWholeNumbers}, {"2", "4", "3"}},
+            {New FractionRectangles, {"9", "7"}}
         }
         For Each edit As KeyValuePair(Of DocData.ExerciseSet, String()) In edits
             edit.Key.ExerciseSetGenerate()
