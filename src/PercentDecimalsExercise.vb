@@ -382,6 +382,7 @@ Public Class PercentDecimalsExercise
         Dim newCopy As PercentDecimalsExercise = DirectCast(Me.MemberwiseClone(), PercentDecimalsExercise)
 
         'convert shallow copy of references to deep copy references
+        newCopy.ValueSet = DirectCast(ValueSet.Clone(), PercentDecimalsValueSet)
         newCopy.m_fractionDisplay = DirectCast(m_fractionDisplay.Clone(), XFractionLabel)
         newCopy.m_labels = DirectCast(m_labels.Clone(), XLabelCollection)
         newCopy.m_lines = DirectCast(m_lines.Clone(), XLineCollection)

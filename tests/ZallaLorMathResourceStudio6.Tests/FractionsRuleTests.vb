@@ -239,7 +239,8 @@ Public Class FractionsRuleTests
         Dim edits As New Dictionary(Of DocData.ExerciseSet, String()) From {
             {New MultiplicationXWholeNumbers, {"2", "4", "3"}},
             {New DivisionWholeNumbers With {.Task = TaskEnumeration.FractionsByWholeNumbers}, {"2", "4", "3"}},
-            {New FractionRectangles, {"9", "7"}}
+            {New FractionRectangles, {"9", "7"}},
+            {New PercentDecimals, {"9", "7", "3"}}
         }
         For Each edit As KeyValuePair(Of DocData.ExerciseSet, String()) In edits
             edit.Key.ExerciseSetGenerate()
