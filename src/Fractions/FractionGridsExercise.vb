@@ -332,10 +332,10 @@ Public Class FractionGridsExercise
 
 #Region " Clone "
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone shares reference fields, so each drawn part is replaced with its own
-        ' clone and moving the copy leaves the original in place. ValueSet is not replaced, so
-        ' both exercises refer to the same value set.
+        ' MemberwiseClone shares reference fields, so the value set and each drawn part are
+        ' replaced with their own clones: moving or editing the copy leaves the original as it is.
         Dim exercise As FractionGridsExercise = MemberwiseClone()
+        exercise.ValueSet = ValueSet.Clone
         exercise.m_grid = m_grid.Clone
         exercise.m_fractionLabel = m_fractionLabel.Clone
         exercise.m_labels = m_labels.Clone
