@@ -253,8 +253,10 @@ Public Class FractionsDecimalsExercise
 
     Public Overrides Function Clone() As Object
         ' MemberwiseClone is shallow, so each drawn part is cloned to let the copy be laid out on
-        ' its own. ValueSet is not cloned and stays the same object in both.
+        ' its own, and ValueSet is cloned so that editing the copy leaves the original's values
+        ' alone.
         Dim cloneExercise As FractionsDecimalsExercise = CType(MemberwiseClone(), FractionsDecimalsExercise)
+        cloneExercise.ValueSet = CType(ValueSet.Clone, FractionsDecimalsValueSet)
         cloneExercise.FractionDisplay = CType(FractionDisplay.Clone, XFractionLabel)
         cloneExercise._labels = CType(_labels.Clone(), XLabelCollection)
         cloneExercise._lines = CType(_lines.Clone, XLineCollection)
