@@ -389,13 +389,14 @@ Namespace Fractions
         End Function
 
         ''' <summary>
-        ''' MemberwiseClone shares every reference, so the values, displays, labels, lines and
-        ''' number label are replaced with copies so that laying out the copy leaves the original in
-        ''' place. m_valueSet is not replaced, so both exercises refer to the same value set.
+        ''' MemberwiseClone shares every reference, so the value set, values, displays, labels, lines
+        ''' and number label are replaced with copies so that laying out or editing the copy leaves
+        ''' the original as it is.
         ''' </summary>
         Public Overrides Function Clone() As Object
             Dim freshMixedToImproperExercise = CType(MemberwiseClone(), MixedToImproperExercise)
 
+            freshMixedToImproperExercise.m_valueSet = CType(m_valueSet.Clone(), MixedToImproperValueSet)
             freshMixedToImproperExercise.MixedNumber = DirectCast(MixedNumber.Clone(), Fraction)
             freshMixedToImproperExercise.MixedNumberDisplay = DirectCast(MixedNumberDisplay.Clone(), XFractionLabel)
             freshMixedToImproperExercise.ImproperFractionDisplay = DirectCast(ImproperFractionDisplay.Clone(), XFractionLabel)

@@ -242,7 +242,8 @@ Public Class FractionsRuleTests
             {New FractionRectangles, {"9", "7"}},
             {New PercentDecimals, {"9", "7", "3"}},
             {New FractionGrids, {"9", "7"}},
-            {New FractionsDecimals, {"9", "7", "3"}}
+            {New FractionsDecimals, {"9", "7", "3"}},
+            {New MixedToImproper, {"9", "7", "3"}}
         }
         For Each edit As KeyValuePair(Of DocData.ExerciseSet, String()) In edits
             edit.Key.ExerciseSetGenerate()
