@@ -217,19 +217,7 @@ Public Class FractionsRuleTests
     Public Sub EditedMixedNumberAnswerIsInLowestTerms()
         Dim mixed As New MixedToImproper With {.NumberOfExercises = 4, .MixedToImproper = False, .AnswersInLowestTerms = True}
         mixed.ExerciseSetGenerate()
-        Using fill As New Timer With {.Interval = 100}
-            AddHandler fill.Tick, Sub()
-                                      For Each editor As MixedToImproperEditor In Application.OpenForms.OfType(Of MixedToImproperEditor)().ToList()
-                                          fill.Stop()
-                                          editor.Controls.Find("txtWhl1", True)(0).Text = "2"
-                                          editor.Controls.Find("txtNum1", True)(0).Text = "4"
-                                          editor.Controls.Find("txtDen1", True)(0).Text = "6"
-                                          CType(editor.Controls.Find("ButtonOk", True)(0), Button).PerformClick()
-                                      Next
-                                  End Sub
-            fill.Start()
-            Assert.True(mixed.EditItem(mixed.Items(0)))
-        End Using
+        Assert.True(EditFirst(mixed, {"6", "4", "2"}))
         Assert.Equal("2 2/3", CType(mixed.Items(0), Items.Exercise).AcquireFormattedSolution())
     End Sub
 
